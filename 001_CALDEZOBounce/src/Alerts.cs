@@ -13,7 +13,7 @@ namespace CALDEZO.Bounce
     /// </summary>
     class Alerts
     {
-        public static bool InsertAlert(AlertDefinitions.AlertType atype, AlertDefinitions.AlertLevel alevel, string message, string key, string localisation_key, string[] data)
+        public static bool InsertAlert(AlertDefinitions.AlertType atype, AlertDefinitions.AlertLevel alevel, string message, string key, string localisation_key, params string[] data)
         {
             bool result = false;
             DbCommand cmd = null;

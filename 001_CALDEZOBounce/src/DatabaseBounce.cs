@@ -5,7 +5,6 @@ using System.Data.Common;
 
 using System.Globalization;
 using System.Collections.Generic;
-using CALDEZO.BounceCommunicate.Utility;
 using CALDEZO.BounceCommunicate.Constants;
 using System.ServiceProcess;
 using Microsoft.SqlServer.Management.Common;

@@ -1,7 +1,6 @@
 using System.Drawing;
 using System.Collections.Generic;
 
-using CALDEZO.Utility;
 
 using LicenceKeyLib;
 

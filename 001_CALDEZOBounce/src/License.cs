@@ -60,8 +60,8 @@ namespace CALDEZO.Bounce
                 // result is ok or warning.
                 LicenceKey.LicenceState result = lkey.Decode(licences);
 
-                if (result == LicenceKey.LicenceState.ok ||
-                    result == LicenceKey.LicenceState.warning)
+                if (result == LicenceKey.LicenceState.DecodeSuccess ||
+                    result == LicenceKey.LicenceState.DecodePartialSuccess)
                 {
                     LicenseRfVersion = 3;
                     // The company name comes from the first row only, whatever the number of rows.

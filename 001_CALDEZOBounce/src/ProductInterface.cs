@@ -8,7 +8,6 @@ using System.Drawing;
 using System.IO;
 using System.Diagnostics;
 using LicenceKeyLib;
-using Logger;
 
 namespace CALDEZO.Bounce
 {
@@ -1866,8 +1865,8 @@ namespace CALDEZO.Bounce
                             res = ProductRes.FailedPageNotSupportedBySystem;
                             Logger.Instance.appendError("InvalidateProductPage(): ret = " + res);
                             // Send an alert to inform the user to get a new license key
-                            CALDEZO.BounceCommunicate.Constants.AlertDefinitions.AlertType alert_type = CALDEZO.BounceCommunicate.Constants.AlertDefinitions.AlertType.BOUNCE_API;
-                            CALDEZO.BounceCommunicate.Constants.AlertDefinitions.AlertLevel alert_level = CALDEZO.BounceCommunicate.Constants.AlertDefinitions.AlertLevel.ALERT_WARNING;
+                            CALDEZO.BounceCommunicate.Constants.AlertDefinitions.AlertType alert_type = CALDEZO.BounceCommunicate.Constants.AlertDefinitions.AlertType.LicenseDoesNotSupportPage;
+                            CALDEZO.BounceCommunicate.Constants.AlertDefinitions.AlertLevel alert_level = CALDEZO.BounceCommunicate.Constants.AlertDefinitions.AlertLevel.Warning;
                             String alert_message = String.Format("Pages up to and including {0} are supported by the license key", License.MaxSupportedPages);
                             String alert_id = "SYS_ALERT_LICENSE_DOES_NOT_SUPPORT_PAGE_USE";
                             String[] alert_params = { String.Format("{0}", License.MaxSupportedPages) };
@@ -1890,7 +1889,7 @@ namespace CALDEZO.Bounce
                             dbc.Parameters.Add(database.AddParameter(dbc, "@p_externalIdentifier", DbType.String, ProductIIDSize, external_product_id));
                             dbc.Parameters.Add(database.AddParameter(dbc, "@p_page", DbType.Int32, (int)page));
                             dbc.Parameters.Add(database.AddParameter(dbc, "@p_application_id", DbType.Int32, UpdateInterface.ApplicationId));
-                            dbc.Parameters.Add(database.AddParameter(dbc, "@p_cAction", DbType.Int32, (int)UpdateInterface.CAction.Action_Live));
+                            dbc.Parameters.Add(database.AddParameter(dbc, "@p_cAction", DbType.Int32, (int)SystemInterface.InternalcActions.EpopInvalidatePage));
                             // A null tag is stored as DBNull, not an empty string, so untagged
                             // updates are NULL in update_tag.
                             if (update_tag == null)
@@ -2209,8 +2208,8 @@ namespace CALDEZO.Bounce
                 {
                     Logger.Instance.appendWarn(String.Format("The number of epops in the system has reached the maximum allowed {0}",License.MaxSupportedEpops.ToString()));
                     // Send an alert that the limit has been reached.
-                    CALDEZO.BounceCommunicate.Constants.AlertDefinitions.AlertType alert_type = CALDEZO.BounceCommunicate.Constants.AlertDefinitions.AlertType.BOUNCE_API;
-                    CALDEZO.BounceCommunicate.Constants.AlertDefinitions.AlertLevel alert_level = CALDEZO.BounceCommunicate.Constants.AlertDefinitions.AlertLevel.ALERT_WARNING;
+                    CALDEZO.BounceCommunicate.Constants.AlertDefinitions.AlertType alert_type = CALDEZO.BounceCommunicate.Constants.AlertDefinitions.AlertType.MaxNumberEpopsExceeded;
+                    CALDEZO.BounceCommunicate.Constants.AlertDefinitions.AlertLevel alert_level = CALDEZO.BounceCommunicate.Constants.AlertDefinitions.AlertLevel.Warning;
                     String alert_message = String.Format("The number of epops in the system has reached the maximum allowed {0}", License.MaxSupportedEpops);
                     String alert_id = "SYS_ALERT_MAX_NUMBER_OF_EPOPS_REACHED";
                     String[] alert_params = { String.Format("{0}", License.MaxSupportedEpops.ToString()) };

@@ -1128,7 +1128,7 @@ namespace CALDEZO.Bounce
             EPOPFirmwareUpgrade = 11
         }
 
-        private enum InternalcActions
+        internal enum InternalcActions
         {
             Undefined = -1,
             NetworkConfigure = 0,
@@ -3173,13 +3173,13 @@ namespace CALDEZO.Bounce
 
                 LicenceKeyLib.LicenceKey.LicenceState retVal = new_license_set.Decode(license_file);
 
-                if ((retVal == LicenceKeyLib.LicenceKey.LicenceState.Valid) || (retVal == LicenceKeyLib.LicenceKey.LicenceState.Partial))
+                if ((retVal == LicenceKeyLib.LicenceKey.LicenceState.DecodeSuccess) || (retVal == LicenceKeyLib.LicenceKey.LicenceState.DecodePartialSuccess))
                 {
                     // Each key is handled in file order. The first failure ends the loop, but keys
                     // applied before it are kept.
                     foreach (LicenceKeyLib.LicenceKey.KeyState license in new_license_set.Keys)
                     {
-                        if (license.state == LicenceKeyLib.LicenceKey.LicenceState.Valid)
+                        if (license.state == LicenceKeyLib.LicenceKey.LicenceState.DecodeSuccess)
                         {
                             // Every key in the file must carry the same company name as the first
                             // key already on the system. A mismatch stops processing of the
@@ -3189,7 +3189,7 @@ namespace CALDEZO.Bounce
                                 RetVal = SystemRes.FailedToApplyLicense;
 
                                 Alerts.InsertAlert(
-                                    CALDEZO.BounceCommunicate.Constants.AlertDefinitions.AlertType.APINotification,
+                                    CALDEZO.BounceCommunicate.Constants.AlertDefinitions.AlertType.LicenseFailedToApply,
                                     CALDEZO.BounceCommunicate.Constants.AlertDefinitions.AlertLevel.Critical,
                                     string.Format("Failed to apply license {0}|{1}", license.companyName, license.key),
                                     license.key, 
@@ -3222,7 +3222,7 @@ namespace CALDEZO.Bounce
                                             RetVal = SystemRes.FailedToApplyLicense;
 
                                             Alerts.InsertAlert(
-                                                CALDEZO.BounceCommunicate.Constants.AlertDefinitions.AlertType.APINotification,
+                                                CALDEZO.BounceCommunicate.Constants.AlertDefinitions.AlertType.LicenseFailedToApply,
                                                 CALDEZO.BounceCommunicate.Constants.AlertDefinitions.AlertLevel.Critical,
                                                 string.Format("Failed to apply license {0}|{1}", license.companyName, license.key),
                                                 license.key, 
@@ -3235,7 +3235,7 @@ namespace CALDEZO.Bounce
                                         }
 
                                         Alerts.InsertAlert(
-                                                   CALDEZO.BounceCommunicate.Constants.AlertDefinitions.AlertType.APIInformation,
+                                                   CALDEZO.BounceCommunicate.Constants.AlertDefinitions.AlertType.LicenseSuccessullyApplied,
                                                    CALDEZO.BounceCommunicate.Constants.AlertDefinitions.AlertLevel.Critical,
                                                    string.Format("Successfully applied license {0}|{1}", license.companyName, license.key),
                                                    license.key,
@@ -3248,7 +3248,7 @@ namespace CALDEZO.Bounce
                                         RetVal = SystemRes.FailedToApplyLicense;
 
                                         Alerts.InsertAlert(
-                                                CALDEZO.BounceCommunicate.Constants.AlertDefinitions.AlertType.APINotification,
+                                                CALDEZO.BounceCommunicate.Constants.AlertDefinitions.AlertType.LicenseFailedToApply,
                                                 CALDEZO.BounceCommunicate.Constants.AlertDefinitions.AlertLevel.Critical,
                                                 string.Format("Failed to apply license {0}|{1}", license.companyName, license.key),
                                                 license.key ,
@@ -3259,12 +3259,12 @@ namespace CALDEZO.Bounce
                                         break;
                                     }
                                 }
-                                else if (license.type == LicenceKeyLib.LicenceKey.LicenceType.Vap)
+                                else if (license.type == LicenceKeyLib.LicenceKey.LicenceType.VAP)
                                 {
                                     if (InsertVapLicense(license))
                                     {
                                         Alerts.InsertAlert(
-                                            CALDEZO.BounceCommunicate.Constants.AlertDefinitions.AlertType.APIInformation,
+                                            CALDEZO.BounceCommunicate.Constants.AlertDefinitions.AlertType.LicenseSuccessullyApplied,
                                             CALDEZO.BounceCommunicate.Constants.AlertDefinitions.AlertLevel.Critical,
                                             string.Format("Successfully applied license {0}|{1}", license.companyName, license.key),
                                             license.key, 
@@ -3277,7 +3277,7 @@ namespace CALDEZO.Bounce
                                     else
                                     {
                                         Alerts.InsertAlert(
-                                            CALDEZO.BounceCommunicate.Constants.AlertDefinitions.AlertType.APINotification,
+                                            CALDEZO.BounceCommunicate.Constants.AlertDefinitions.AlertType.LicenseFailedToApply,
                                             CALDEZO.BounceCommunicate.Constants.AlertDefinitions.AlertLevel.Critical,
                                             string.Format("Failed to apply license {0}|{1}", license.companyName, license.key),
                                             license.key, 
@@ -3303,7 +3303,7 @@ namespace CALDEZO.Bounce
                             RetVal = SystemRes.FailedToApplyLicense;
 
                             Alerts.InsertAlert(
-                                CALDEZO.BounceCommunicate.Constants.AlertDefinitions.AlertType.APINotification,
+                                CALDEZO.BounceCommunicate.Constants.AlertDefinitions.AlertType.LicenseFailedToApply,
                                 CALDEZO.BounceCommunicate.Constants.AlertDefinitions.AlertLevel.Critical,
                                 string.Format("Failed to apply license {0}|{1}", license.companyName, license.key),
                                 license.key, 
@@ -3479,14 +3479,14 @@ namespace CALDEZO.Bounce
             // fails, the method reports failure, but the licence row stays inserted.
             if (RetVal)
             {
-                if (vap_license.vapType == LicenceKeyLib.LicenceKey.VAPType.AdditionalPages)
+                if (vap_license.vapType == LicenceKeyLib.LicenceKey.VAPType.MaxPages6)
                 {
                     if (!LicenseKey_SetMaxPagesSupported(6))
                     {
                         RetVal = false;
                     }
                 }
-                else if (vap_license.vapType == LicenceKeyLib.LicenceKey.VAPType.AdditionalRadios)
+                else if (vap_license.vapType == LicenceKeyLib.LicenceKey.VAPType.EnableAntennaDiversity)
                 {
                     if (!LicenseKey_SetRadiosEnabled(0))
                     {
@@ -3544,11 +3544,11 @@ namespace CALDEZO.Bounce
                 if (lkey_list.Count > 0)
                 {
                     LicenceKeyLib.LicenceKey.LicenceState decoderes = current_keys.Decode(lkey_list);
-                    if ((decoderes == LicenceKeyLib.LicenceKey.LicenceState.Valid) || (decoderes == LicenceKeyLib.LicenceKey.LicenceState.Partial))
+                    if ((decoderes == LicenceKeyLib.LicenceKey.LicenceState.DecodeSuccess) || (decoderes == LicenceKeyLib.LicenceKey.LicenceState.DecodePartialSuccess))
                     {
                         // A Partial decode still counts as success, so the system keeps working
                         // with the valid keys; the invalid VAP keys are only logged.
-                        if (decoderes == LicenceKeyLib.LicenceKey.LicenceState.Partial)
+                        if (decoderes == LicenceKeyLib.LicenceKey.LicenceState.DecodePartialSuccess)
                         {
                             Logger.Instance.appendError("Invalid license key (VAP) in the system");
                         }
@@ -3775,7 +3775,7 @@ namespace CALDEZO.Bounce
                     }
                     else if (enum_str.ToUpper().Equals("EU"))
                     {
-                        country = LicenceKeyLib.LicenceKey.Country.Europe;
+                        country = LicenceKeyLib.LicenceKey.Country.EU;
                     }
                     else
                     {

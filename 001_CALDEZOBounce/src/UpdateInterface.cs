@@ -461,6 +461,23 @@ namespace CALDEZO.Bounce
             UpdateSuccessful = 2
         };
 
+        /// <summary>
+        /// Failure codes the Bounce server writes to display_tbl.lastFailedReason and to the
+        /// batch views' failure_reason when an EPOP update completes without success.
+        /// </summary>
+        internal enum WGUEAction
+        {
+            completeInvalidImage = 1,
+            completePageNotSupported = 2,
+            completePageNotSupportedByEpopFirmware = 3,
+            completeBatteryError = 4,
+            completeTempSensorError = 5,
+            completeNoLut = 6,
+            completeLowBattery = 7,
+            completeExpiredLut = 8,
+            completeCommunicationError = 9
+        };
+
         public enum CompletedUpdateResult
         {
             UpdateFailed_InvalidImage = -8,
@@ -669,7 +686,7 @@ namespace CALDEZO.Bounce
         }
 
         /// <summary>
-        /// Only eUpdateDisplay and eUpdateSegmentDisplay map to a job type. For eUpdateDisplay,
+        /// Only EpopAPIImageUpdate and EpopDisplayImage map to a job type. For EpopAPIImageUpdate,
         /// show_update 1 means the image was displayed, and any other value means it was only
         /// downloaded.
         /// </summary>
@@ -679,7 +696,7 @@ namespace CALDEZO.Bounce
 
             switch (cAction)
             {
-                case (int)BounceManagerCommandType_t.eUpdateDisplay:
+                case (int)SystemInterface.InternalcActions.EpopAPIImageUpdate:
                     {
                         if (show_update == 1)
                         {
@@ -691,7 +708,7 @@ namespace CALDEZO.Bounce
                         }
                     }
                     break;
-                case (int)BounceManagerCommandType_t.eUpdateSegmentDisplay:
+                case (int)SystemInterface.InternalcActions.EpopDisplayImage:
                     {
                         job = JobType.DisplayProductImage;
                     }
@@ -734,8 +751,8 @@ namespace CALDEZO.Bounce
                 Logger.Instance.appendWarn(String.Format("Maximum pages supported is limited by the license key to {0}", License.MaxSupportedPages));
                 
                 // tell the database
-                AlertDefinitions.AlertType atype = (AlertDefinitions.AlertType)(AlertDefinitions.ALERT_GROUP_SYSTEM + AlertDefinitions.ALERT_SYSTEM_LICENSING);
-                AlertDefinitions.AlertLevel alevel = AlertDefinitions.AlertLevel.WARN;
+                AlertDefinitions.AlertType atype = AlertDefinitions.AlertType.LicenseDoesNotSupportPage;
+                AlertDefinitions.AlertLevel alevel = AlertDefinitions.AlertLevel.Warning;
                 string adesc = String.Format("Pages up to and including {0} are supported by the license key", License.MaxSupportedPages);
                 string amessage = "SYS_ALERT_LICENSE_DOES_NOT_SUPPORT_PAGE_USE";
                 string[] amessageArgs = { License.MaxSupportedPages.ToString() };
@@ -3099,8 +3116,8 @@ namespace CALDEZO.Bounce
                     Logger.Instance.appendError("UpdateProductImageInternal(): ret = " + result);
 
 
-                    AlertDefinitions.AlertType atype = (AlertDefinitions.AlertType)(AlertDefinitions.ALERT_GROUP_SYSTEM + AlertDefinitions.ALERT_SYSTEM_LICENSING);
-                    AlertDefinitions.AlertLevel alevel = AlertDefinitions.AlertLevel.WARN;
+                    AlertDefinitions.AlertType atype = AlertDefinitions.AlertType.LicenseDoesNotSupportPage;
+                    AlertDefinitions.AlertLevel alevel = AlertDefinitions.AlertLevel.Warning;
                     string adesc = String.Format("Pages up to and including {0} are supported by the license key", License.MaxSupportedPages);
                     string amessage = "SYS_ALERT_LICENSE_DOES_NOT_SUPPORT_PAGE_USE";
                     string[] amessageArgs = { License.MaxSupportedPages.ToString() };
@@ -3242,8 +3259,8 @@ namespace CALDEZO.Bounce
                         {
                             result = BounceUpdateRequest.FailedPageNotSupportedBySystem;
 
-                            AlertDefinitions.AlertType atype = (AlertDefinitions.AlertType)(AlertDefinitions.ALERT_GROUP_SYSTEM + AlertDefinitions.ALERT_SYSTEM_LICENSING);
-                            AlertDefinitions.AlertLevel alevel = AlertDefinitions.AlertLevel.WARN;
+                            AlertDefinitions.AlertType atype = AlertDefinitions.AlertType.LicenseDoesNotSupportPage;
+                            AlertDefinitions.AlertLevel alevel = AlertDefinitions.AlertLevel.Warning;
                             string adesc = String.Format("Pages up to and including {0} are supported by the license key", License.MaxSupportedPages);
                             string amessage = "SYS_ALERT_LICENSE_DOES_NOT_SUPPORT_PAGE_USE";
                             string[] amessageArgs = { License.MaxSupportedPages.ToString() };
@@ -4365,8 +4382,8 @@ namespace CALDEZO.Bounce
                     Logger.Instance.appendWarn("RequestGroupUpdate(): ret = " + result);
 
 
-                    AlertDefinitions.AlertType atype = (AlertDefinitions.AlertType)(AlertDefinitions.ALERT_GROUP_SYSTEM + AlertDefinitions.ALERT_SYSTEM_LICENSING);
-                    AlertDefinitions.AlertLevel alevel = AlertDefinitions.AlertLevel.WARN;
+                    AlertDefinitions.AlertType atype = AlertDefinitions.AlertType.LicenseDoesNotSupportPage;
+                    AlertDefinitions.AlertLevel alevel = AlertDefinitions.AlertLevel.Warning;
                     string adesc = String.Format("Pages up to and including {0} are supported by the license key", License.MaxSupportedPages);
                     string amessage = "SYS_ALERT_LICENSE_DOES_NOT_SUPPORT_PAGE_USE";
                     string[] amessageArgs = { License.MaxSupportedPages.ToString() };

@@ -2,8 +2,6 @@ using System;
 using System.Reflection;
 using System.ServiceProcess;
 using System.IO;
-using CALDEZO.Logging;
-using CALDEZO.Database;
 
 namespace CALDEZO.Bounce
 {
@@ -75,7 +73,7 @@ namespace CALDEZO.Bounce
             // caller.
             try
             {
-                Database.Database _database = new Database.Database();
+                Database _database = new Database();
                 AppDomain.CurrentDomain.UnhandledException += new UnhandledExceptionEventHandler( CurrentDomain_UnhandledException );
                 ApplicationName = app_name;
                 setup_logging_configuration_file();
@@ -107,7 +105,7 @@ namespace CALDEZO.Bounce
         {
             try
             {
-                Database.Database _database = new Database.Database();
+                Database _database = new Database();
                 AppDomain.CurrentDomain.UnhandledException += new UnhandledExceptionEventHandler( CurrentDomain_UnhandledException );
                 ApplicationName = app_name;
                 // The path is used exactly as given, and the entry assembly's directory is never

@@ -109,6 +109,7 @@ namespace LicenceKeyLib
             Trial,
             Standard,
             Enterprise,
+            NAorKorea,
             Volume = 4
         }
 
