@@ -23,6 +23,10 @@ namespace CALDEZO.Bounce
         public enum ProductRes : int
         {
             /// <summary>
+            /// Failed the item probably exists already.
+            /// </summary>
+            ProbableAlreadyExists = -21,
+            /// <summary>
             /// A maximum number of Epops reached check license key.
             /// </summary>
             FailedMaxEpopLimitReached = -20,
@@ -105,7 +109,15 @@ namespace CALDEZO.Bounce
             SuccessAutoUpdateQueued = 2,
             SuccessProductAlreadyExists = 3,
             SuccessProductModified = 4,
-            SuccessEpopNotAssignedToProduct = 5
+            SuccessEpopNotAssignedToProduct = 5,
+            /// <summary>
+            /// Success, the product will be deleted once pending work is done.
+            /// </summary>
+            DeletePending = 6,
+            /// <summary>
+            /// Success, the Epop will be deleted once pending work is done.
+            /// </summary>
+            EpopDeletelPending = 7
         }
 
         /// <summary>

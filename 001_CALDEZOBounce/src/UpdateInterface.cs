@@ -458,7 +458,8 @@ namespace CALDEZO.Bounce
             UpdateFailed = -1,			// job failed
             UpdateQueued = 0,
             UpdateInProgress = 1,
-            UpdateSuccessful = 2
+            UpdateSuccessful = 2,
+            PendingAbort = 3			// job is being cancelled
         };
 
         /// <summary>

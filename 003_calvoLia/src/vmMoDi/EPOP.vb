@@ -1,4 +1,4 @@
-Imports calvoLia.General
+Imports calvoLia.vmMoDi.General
 Imports System.Data.SqlClient
 Imports CALDEZO.Bounce
 Imports System.IO
@@ -128,12 +128,12 @@ Public Class EPOP
                 Console.WriteLine("Attempt product update.")
                 ' Handle is filled in by the call. It starts at -1, so a request that never sets
                 ' it counts as invalid.
-                updRes = bouAPI.updateInterface.UpdateProductImage(imageObj, mMoDiID, UpdateInterface.BounceUpdatePriority.Medium, "viewMAX update", UpdateEmbedded, Handle)
+                updRes = bouAPI.updateInterface.UpdateProductImage(imageObj, mMoDiID, UpdateInterface.BounceUpdatePriority.MediumPriority, "viewMAX update", UpdateEmbedded, Handle)
                 Console.WriteLine(Handle.ToString & " {0}", updRes)
                 If Handle > 0 Then
-                    ' Starting from StatusUnavailable means the first polled status is printed
-                    ' unless it is also StatusUnavailable.
-                    lastStatus = UpdateInterface.BounceUpdaterStatus.StatusUnavailable
+                    ' Starting from Unknown means the first polled status is printed
+                    ' unless it is also Unknown.
+                    lastStatus = UpdateInterface.BounceUpdaterStatus.Unknown
                     Console.WriteLine("{0}", lastStatus)
                     While True
                         currStatus = bouAPI.updateInterface.GetProductUpdateStatus(Handle)
@@ -400,12 +400,12 @@ Public Class EPOP
         Try
             If BounceInstanceOK() = True Then
                 epopRes = bouAPI.productInterface.AddProduct(mMoDiID, mMoDiID & " : added by viewMAX", Now.ToString())
-                If epopRes = ProductInterface.ProductRes.Ok Then
+                If epopRes = ProductInterface.ProductRes.Success Then
                     epopOK = 1
                     frmMain.UpdateLog("Task #D" & mTaskID.ToString & " [" & mConnectorName & "] : Product " & mMoDiID & " added")
                     vmLog.WriteToDBLog("viewMAX Connector", "Task #D" & mTaskID.ToString & " [" & mConnectorName & "] : Product " & mMoDiID & " added")
                     Console.WriteLine("MoDi product added " & Now.ToLongTimeString & " - " & mMoDiID)
-                ElseIf epopRes = ProductInterface.ProductRes.ProductExists Or epopRes = ProductInterface.ProductRes.AlreadyAttachedError Then
+                ElseIf epopRes = ProductInterface.ProductRes.SuccessProductAlreadyExists Or epopRes = ProductInterface.ProductRes.FailedEpopAlreadyExists Then
                     ' An existing product and an already attached one are both reported as 2.
                     epopOK = 2
                     frmMain.UpdateLog("Task #D" & mTaskID.ToString & " [" & mConnectorName & "] : Product " & mMoDiID & " already exist")
@@ -437,7 +437,7 @@ Public Class EPOP
     End Function
 
     ''' <summary>
-    ''' Ok or AlreadyAttachedError returns True. ProbableAlreadyExists and every other result return
+    ''' Success or FailedEpopAlreadyExists returns True. ProbableAlreadyExists and every other result return
     ''' False without a log line.
     ''' </summary>
     Function AddMoDi() As Boolean
@@ -450,7 +450,7 @@ Public Class EPOP
                 epopRes = bouAPI.productInterface.AddEpop(mMoDiID)
                 If epopRes = ProductInterface.ProductRes.ProbableAlreadyExists Then
 
-                ElseIf epopRes = ProductInterface.ProductRes.Ok Or epopRes = ProductInterface.ProductRes.AlreadyAttachedError Then
+                ElseIf epopRes = ProductInterface.ProductRes.Success Or epopRes = ProductInterface.ProductRes.FailedEpopAlreadyExists Then
                     epopOK = True
                     frmMain.UpdateLog("Task #D" & mTaskID.ToString & " [" & mConnectorName & "] : MoDi " & mMoDiID & " added")
                     vmLog.WriteToDBLog("viewMAX Connector", "Task #D" & mTaskID.ToString & " [" & mConnectorName & "] : MoDi " & mMoDiID & " added")
@@ -476,7 +476,7 @@ Public Class EPOP
     End Function
 
     ''' <summary>
-    ''' Assigns the device to the product of the same ID, as created by AddMoDiProduct. Only Ok
+    ''' Assigns the device to the product of the same ID, as created by AddMoDiProduct. Only Success
     ''' returns True.
     ''' </summary>
     Function AssignMoDi2Product() As Boolean
@@ -490,7 +490,7 @@ Public Class EPOP
 
                 If epopRes = ProductInterface.ProductRes.ProbableAlreadyExists Then
 
-                ElseIf epopRes = ProductInterface.ProductRes.Ok Then
+                ElseIf epopRes = ProductInterface.ProductRes.Success Then
                     epopOK = True
                     frmMain.UpdateLog("Task #D" & mTaskID.ToString & " [" & mConnectorName & "] : MoDi " & mMoDiID & " assigned")
                     vmLog.WriteToDBLog("viewMAX Connector", "Task #D" & mTaskID.ToString & " [" & mConnectorName & "] : MoDi " & mMoDiID & " assigned")
@@ -516,7 +516,7 @@ Public Class EPOP
 
     Function DeleteProduct(ByVal strMoDiID As String) As Boolean
 
-        ' Starts True, so any result code from DeleteProduct returns True, not only Ok or
+        ' Starts True, so any result code from DeleteProduct returns True, not only Success or
         ' DeletePending; only a missing Bounce instance or an exception returns False. Callers
         ' that go on to DeleteMoDi depend on this.
         Dim blnDeleteProduct As Boolean = True
@@ -530,7 +530,7 @@ Public Class EPOP
             If BounceInstanceOK() = True Then
                 epopRes = bouAPI.productInterface.DeleteProduct(strMoDiID)
                 stopTime = Now
-                If epopRes = ProductInterface.ProductRes.Ok Or epopRes = ProductInterface.ProductRes.DeletePending Then
+                If epopRes = ProductInterface.ProductRes.Success Or epopRes = ProductInterface.ProductRes.DeletePending Then
                     blnDeleteProduct = True
                     frmMain.UpdateLog("Task #D" & mTaskID.ToString & " [" & mConnectorName & "] : Product " & strMoDiID & " deleted ")
                     vmLog.WriteToDBLog("viewMAX Connector", "Task #D" & mTaskID.ToString & " [" & mConnectorName & "] : Product " & strMoDiID & " deleted ")
@@ -568,7 +568,7 @@ Public Class EPOP
             If BounceInstanceOK() = True Then
                 epopRes = bouAPI.productInterface.DeleteEpop(strMoDiID)
                 stopTime = Now
-                If epopRes = ProductInterface.ProductRes.Ok Or epopRes = ProductInterface.ProductRes.EpopDeletelPending Then
+                If epopRes = ProductInterface.ProductRes.Success Or epopRes = ProductInterface.ProductRes.EpopDeletelPending Then
                     blnDeleteMoDi = True
                     frmMain.UpdateLog("Task #D" & strMoDiID.ToString & " [" & mConnectorName & "] : MoDi " & strMoDiID & " deleted ")
                     vmLog.WriteToDBLog("viewMAX Connector", "Task #D" & strMoDiID.ToString & " [" & mConnectorName & "] : MoDi " & strMoDiID & " deleted ")
@@ -608,11 +608,11 @@ Public Class EPOP
             ' Reset before each call so the state tested is the one this poll wrote.
             current_state = CType(0, ProductInterface.EpopConfigurationState)
             bouAPI.productInterface.GetEpopStatus(mMoDiID, current_state)
-            If current_state = ProductInterface.EpopConfigurationState.CfgStateCompletion Then
+            If current_state = ProductInterface.EpopConfigurationState.FullyConfigured Then
                 Console.WriteLine("MoDi {0} configuration complete (res = {1})", mMoDiID, current_state)
                 bSuccess = True
                 Exit Do
-            ElseIf current_state = ProductInterface.EpopConfigurationState.CfgStateFailure Or current_state = ProductInterface.EpopConfigurationState.CfgStateUnknown Then
+            ElseIf current_state = ProductInterface.EpopConfigurationState.FailedNetworkConfiguration Or current_state = ProductInterface.EpopConfigurationState.FailedSystemConfiguration Or current_state = ProductInterface.EpopConfigurationState.Unknown Then
                 Console.WriteLine("MoDi {0} Failed configuration", mMoDiID)
                 bSuccess = False
                 Exit Do
