@@ -167,6 +167,38 @@ Public Class frmMain
     End Sub
 
     ''' <summary>
+    ''' Takes the connection string from My.Settings, puts the window into the system tray, shows
+    ''' today's date for the day-change check in timPolling_Tick, restores the saved window bounds
+    ''' and starts timRetryDBConnect, which loads the configuration and starts polling.
+    ''' </summary>
+    Private Sub frmMain_Load(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        Try
+            strDBConnection = My.Settings.ConnectionString
+
+            ntiInterface.Icon = Me.Icon
+            ntiInterface.Text = viewMAXModule
+            ntiInterface.Visible = True
+
+            AddHandler ntiInterface.Click, AddressOf ntiInterface_Click
+
+            labDate.Text = Today.ToShortDateString
+
+            With Me
+                .WindowState = My.Settings.WindowState
+                .Top = My.Settings.top
+                .Left = My.Settings.left
+                .Width = My.Settings.width
+                .Height = My.Settings.height
+            End With
+
+            timRetryDBConnect.Enabled = True
+
+        Catch ex As Exception
+            Console.WriteLine(ex.ToString)
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' Losing focus hides the window, so the form behaves as a tray window and not as a taskbar
     ''' window.
     ''' </summary>
@@ -609,6 +641,7 @@ Public Class frmMain
             Return True
         Catch ex As Exception
             Console.WriteLine(ex.ToString)
+            LoadConfiguration = False
         End Try
     End Function
 
@@ -2476,6 +2509,8 @@ Public Class frmMain
             strSQLQuery = strSQLQuery & objCynoRia.Notes3
 
             objCynoRia.MD5Hash = CreateMDStringHash(strSQLQuery)
+
+            viewMAXInterfaceItems.Add(objCynoRia)
 
         Catch ex As Exception
             Console.WriteLine(ex.ToString)

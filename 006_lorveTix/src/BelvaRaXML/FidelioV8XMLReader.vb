@@ -2,7 +2,7 @@ Imports System.IO
 Imports System.Xml
 Imports System.Collections.Generic
 
-Namespace BelvaRaXML
+Namespace ViewMAXXML
     ''' <summary>
     ''' Parses exports in which each row element contains child elements named by the caller, and
     ''' each child's "name" attribute says which item field its text fills.
