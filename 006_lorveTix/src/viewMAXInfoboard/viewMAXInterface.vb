@@ -31,7 +31,7 @@ Namespace viewMAXInfoboard
             ' The Displays instance is built from the current frmMain settings before the
             ' shared Update calls run. ResetRooms comes last, after every display type has
             ' been updated.
-            Dim clasDisplay As New talvaTix.viewMAXScreen.Displays(frmMain.bolLicenseValid, _
+            Dim clasDisplay As New talvaTix.belvaRaScreen.Displays(frmMain.bolLicenseValid, _
                                                                           frmMain.strDoNotShow, _
                                                                           frmMain.bolShowNextEvent, _
                                                                           frmMain.intPreStart, _
@@ -43,14 +43,14 @@ Namespace viewMAXInfoboard
                                                                           frmMain.dblDefaultEndTime, _
                                                                           frmMain.strDBConnection)
 
-            talvaTix.viewMAXScreen.Displays.UpdateRoomBoards()
+            talvaTix.belvaRaScreen.Displays.UpdateRoomBoards()
             ' intDaysInAdvance is 2 and is passed to the public, group and cluster updates
             ' only.
-            talvaTix.viewMAXScreen.Displays.UpdatePublicDisplays(intDaysInAdvance)
-            talvaTix.viewMAXScreen.Displays.UpdateGroupDisplays(intDaysInAdvance)
-            talvaTix.viewMAXScreen.Displays.UpdateClusterDisplays(intDaysInAdvance)
-            talvaTix.viewMAXScreen.Displays.UpdateConfig(1)
-            talvaTix.viewMAXScreen.Displays.ResetRooms()
+            talvaTix.belvaRaScreen.Displays.UpdatePublicDisplays(intDaysInAdvance)
+            talvaTix.belvaRaScreen.Displays.UpdateGroupDisplays(intDaysInAdvance)
+            talvaTix.belvaRaScreen.Displays.UpdateClusterDisplays(intDaysInAdvance)
+            talvaTix.belvaRaScreen.Displays.UpdateConfig(1)
+            talvaTix.belvaRaScreen.Displays.ResetRooms()
         End Sub
 
         Public Shared Sub InsertInfoBoard(ByVal InterfaceData As SqlDataReader, ByVal strIFCDoNotShow As String)
