@@ -144,7 +144,7 @@ CREATE TABLE NVRoom (
 	StaticField5 nvarchar(200) NULL,
 	StaticImage image NULL,
 	Size int NULL,
-	Changed int NULL
+	Changed int NULL DEFAULT 0
 )
 go
 
