@@ -732,7 +732,7 @@ Public Class vmFTP
                 ' RemoveMovieFile is called only when PhysicalPath exists on this machine. The
                 ' database rows are deleted either way.
                 If File.Exists(strPhysicalPath) Then
-                    RemoveMovieFile(blnLocal, intMovieID, strFileHash, strPhysicalPath, mDBConnectString)
+                    vmMedia.RemoveMovieFile(blnLocal, intMovieID, strFileHash, strPhysicalPath, mDBConnectString)
                 End If 'File Exist
 
                 ' Delete the movie before the task rows. This join reaches the movie through the

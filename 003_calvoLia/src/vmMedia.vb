@@ -303,17 +303,17 @@ Public Class vmMedia
                 ' so a task starting in the current second already counts.
                 strSQL = strSQL & "and CONVERT(varchar,NVFTPUpload.DateTime_From,120) <= CONVERT(varchar,GetDate(),120) "
                 strSQL = strSQL & "and ("
-                ' SCHEDULE_TYPE values are joined into the SQL text as numbers, so adding a type
+                ' The picture and sequence task types are joined into the SQL text as numbers, so adding a type
                 ' means adding a line here.
-                strSQL = strSQL & "NVFTPUpload.Type = " & SCHEDULE_TYPE.IMAGE & " "
-                strSQL = strSQL & "or NVFTPUpload.Type = " & SCHEDULE_TYPE.SEQUENCE & " "
-                strSQL = strSQL & "or NVFTPUpload.Type = " & SCHEDULE_TYPE.MJPEG_LOCAL & " "
-                strSQL = strSQL & "or NVFTPUpload.Type = " & SCHEDULE_TYPE.MOVEI & " "
-                strSQL = strSQL & "or NVFTPUpload.Type = " & SCHEDULE_TYPE.PLAYLIST & " "
-                strSQL = strSQL & "or NVFTPUpload.Type = " & SCHEDULE_TYPE.LIVESTREAM & " "
-                strSQL = strSQL & "or NVFTPUpload.Type = " & SCHEDULE_TYPE.LIVESTREAM_MJPEG & " "
-                strSQL = strSQL & "or NVFTPUpload.Type = " & SCHEDULE_TYPE.MJPEG & " "
-                strSQL = strSQL & "or NVFTPUpload.Type = " & SCHEDULE_TYPE.SNMP & " "
+                strSQL = strSQL & "NVFTPUpload.Type = " & ComChannel.TaskType.vmDefaultScreen & " "
+                strSQL = strSQL & "or NVFTPUpload.Type = " & ComChannel.TaskType.vmScreen & " "
+                strSQL = strSQL & "or NVFTPUpload.Type = " & ComChannel.TaskType.vmPublicScreen & " "
+                strSQL = strSQL & "or NVFTPUpload.Type = " & ComChannel.TaskType.vmManualScreen & " "
+                strSQL = strSQL & "or NVFTPUpload.Type = " & ComChannel.TaskType.vmManualDefaultScreen & " "
+                strSQL = strSQL & "or NVFTPUpload.Type = " & ComChannel.TaskType.vmPublicMultiScreen & " "
+                strSQL = strSQL & "or NVFTPUpload.Type = " & ComChannel.TaskType.vmMultiScreen & " "
+                strSQL = strSQL & "or NVFTPUpload.Type = " & ComChannel.TaskType.vmPublicDefaultScreen & " "
+                strSQL = strSQL & "or NVFTPUpload.Type = " & ComChannel.TaskType.vmManualMultiScreen & " "
                 strSQL = strSQL & ") "
                 strSQL = strSQL & "order by DateTime_From desc "
 

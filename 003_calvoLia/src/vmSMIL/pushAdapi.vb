@@ -1,5 +1,5 @@
 Imports calvoLia.Adapi
-Imports calvoLia.General
+Imports calvoLia.vmSMIL.General
 Imports System.Net
 Imports System.Data.SqlClient
 
@@ -609,7 +609,7 @@ Public Class pushAdapi
                                 ' slideshow of that task's sequence. Any other type places it over
                                 ' a single uploaded image.
                                 Select Case mCurrentTaskID.Type
-                                    Case vmMedia.enumTask.TaskType.Normal, vmMedia.enumTask.TaskType.Sequence, vmMedia.enumTask.TaskType.Prepare
+                                    Case ComChannel.TaskType.vmPublicMultiScreen, ComChannel.TaskType.vmMultiScreen, ComChannel.TaskType.vmManualMultiScreen
                                         Dim mySequenceDetails As vmMedia.sSequence = vmMedia.GetSequenceDetails(mCurrentTaskID.ID, mDBConnectString)
                                         ' The return values of the uploads are not checked here.
                                         ' The SMIL is built either way.
