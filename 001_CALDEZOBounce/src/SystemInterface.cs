@@ -539,7 +539,7 @@ namespace CALDEZO.Bounce
             // gets its own name and earlier backups are kept. The ".gz" name is given before
             // compression; the same path first holds the plain XML and is then overwritten with
             // the gzip data.
-            string destination = destination_directory + "\\BounceSystemBackup-" + DateTime.Now.ToFileTimeUtc() + ".gz";
+            string destination = Path.Combine(destination_directory, "BounceSystemBackup-" + DateTime.Now.ToFileTimeUtc() + ".gz");
             Database db = new Database();
 
             try
@@ -852,7 +852,7 @@ namespace CALDEZO.Bounce
             System.Xml.XmlReader xmlConfigReader = null;
             try
             {
-                fstream = new FileStream(path + "\\" + config_file, FileMode.Open, FileAccess.Read, FileShare.Read);
+                fstream = new FileStream(Path.Combine(path, config_file), FileMode.Open, FileAccess.Read, FileShare.Read);
                 if (fstream != null)
                 {
                     xmlConfigReader = System.Xml.XmlReader.Create(fstream);
@@ -862,10 +862,10 @@ namespace CALDEZO.Bounce
                         if (xmlConfigReader.MoveToContent() == System.Xml.XmlNodeType.Element && xmlConfigReader.Name.Equals("Directory"))
                         {
                             // The value of the first Directory element is returned with a leading
-                            // backslash, so it can be appended straight to the common application
+                            // directory separator, so it can be appended straight to the common application
                             // data folder. A missing file or missing element yields null, and the
                             // caller then returns "".
-                            RetVal = @"\" + xmlConfigReader.ReadElementString();
+                            RetVal = Path.DirectorySeparatorChar + xmlConfigReader.ReadElementString();
                             break;
                         }
                         else
