@@ -138,7 +138,7 @@ Public Class ClusterDisplay
 
         Catch ex As Exception
             Console.WriteLine(ex.ToString)
-            belvaRaLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & ex.ToString)
+            viewMAXLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & ex.ToString)
         End Try
 
     End Sub
@@ -219,7 +219,7 @@ Public Class ClusterDisplay
 
         Catch ex As Exception
             Console.WriteLine(ex.ToString)
-            belvaRaLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & ex.ToString)
+            viewMAXLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & ex.ToString)
         End Try
 
     End Sub
@@ -259,7 +259,7 @@ Public Class ClusterDisplay
 
         Catch ex As Exception
             Console.WriteLine(ex.ToString)
-            belvaRaLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & ex.ToString)
+            viewMAXLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & ex.ToString)
         End Try
 
         Return ArrAllTerminals
@@ -337,7 +337,7 @@ Public Class ClusterDisplay
 
         Catch ex As Exception
             Console.WriteLine(ex.ToString)
-            belvaRaLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & ex.ToString)
+            viewMAXLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & ex.ToString)
         End Try
 
     End Sub
@@ -402,7 +402,7 @@ Public Class ClusterDisplay
 
         Catch ex As Exception
             Console.WriteLine(ex.ToString)
-            belvaRaLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & ex.ToString)
+            viewMAXLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & ex.ToString)
             TMPactiveTerminals = Nothing
         End Try
 
@@ -462,7 +462,7 @@ Public Class ClusterDisplay
 
         Catch ex As Exception
             Console.WriteLine(ex.ToString)
-            belvaRaLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & ex.ToString)
+            viewMAXLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & ex.ToString)
         End Try
 
     End Sub
@@ -522,7 +522,7 @@ Public Class ClusterDisplay
                             strParameterXML = xmlPar.Create
 
                             'giving back the Rectangle (objBmpRectangle) for the creation of the background
-                            belvaRaDrawing.PictureSize(belvaRaModule, _
+                            viewMAXDrawing.PictureSize(belvaRaModule, _
                                                    strDBConnection, _
                                                    CInt(rdr("PicSize")), _
                                                    objBmp, _
@@ -553,7 +553,7 @@ Public Class ClusterDisplay
                                 intGradient = CInt(rdr("GradientType"))
 
                                 ' The stored gradient type is passed one higher.
-                                belvaRaDrawing.ChangeColor(objGraphic, objBmpRectangle, Color1, Color2, intGradient + 1)
+                                viewMAXDrawing.ChangeColor(objGraphic, objBmpRectangle, Color1, Color2, intGradient + 1)
 
                             ElseIf CInt(rdr("BackGroundType")) = 1 Then
                                 'fullimage()
@@ -635,7 +635,7 @@ Public Class ClusterDisplay
 
         Catch ex As Exception
             Console.WriteLine(ex.ToString)
-            belvaRaLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & ex.ToString)
+            viewMAXLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & ex.ToString)
         End Try
 
     End Sub
@@ -805,7 +805,7 @@ Public Class ClusterDisplay
 
         Catch ex As Exception
             Console.WriteLine(ex.ToString)
-            belvaRaLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & ex.ToString)
+            viewMAXLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & ex.ToString)
         End Try
 
         Return objGraphic
@@ -927,7 +927,7 @@ Public Class ClusterDisplay
                             Next
 
                             'giving back the Rectangle (objBmpRectangle) for the creation of the background
-                            belvaRaDrawing.PictureSize(belvaRaModule, _
+                            viewMAXDrawing.PictureSize(belvaRaModule, _
                                                    strDBConnection, _
                                                    CInt(rdr("PicSize")), _
                                                    objBmp, _
@@ -956,7 +956,7 @@ Public Class ClusterDisplay
                                 Dim intGradient As Integer
                                 intGradient = CInt(rdr("GradientType"))
 
-                                belvaRaDrawing.ChangeColor(objGraphic, objBmpRectangle, Color1, Color2, intGradient + 1)
+                                viewMAXDrawing.ChangeColor(objGraphic, objBmpRectangle, Color1, Color2, intGradient + 1)
 
                             ElseIf CInt(rdr("BackGroundType")) = 1 Then
                                 'fullimage()
@@ -1032,7 +1032,7 @@ Public Class ClusterDisplay
 
         Catch ex As Exception
             Console.WriteLine(ex.ToString)
-            belvaRaLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & ex.ToString)
+            viewMAXLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & ex.ToString)
         End Try
 
     End Sub
@@ -1160,7 +1160,7 @@ Public Class ClusterDisplay
 
         Catch ex As Exception
             Console.WriteLine(ex.ToString)
-            belvaRaLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & ex.ToString)
+            viewMAXLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & ex.ToString)
         End Try
 
         Return (objGraphic)
@@ -1379,7 +1379,7 @@ Public Class ClusterDisplay
 
         Catch ex As Exception
             Console.WriteLine(ex.ToString)
-            belvaRaLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & ex.ToString)
+            viewMAXLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & ex.ToString)
         End Try
 
         Return objGraphic
@@ -1615,7 +1615,7 @@ Public Class ClusterDisplay
 
         Catch ex As Exception
             Console.WriteLine(ex.ToString)
-            belvaRaLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & ex.ToString)
+            viewMAXLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & ex.ToString)
         End Try
 
         Return objGraphic
@@ -1671,7 +1671,7 @@ Public Class ClusterDisplay
             Return objGraphic
 
         Catch ex As Exception
-            belvaRaLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & ex.ToString)
+            viewMAXLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & ex.ToString)
             Return Nothing
         End Try
 
@@ -1709,7 +1709,7 @@ Public Class ClusterDisplay
                 ePara = New EncoderParameter(System.Drawing.Imaging.Encoder.Quality, 95L)
 
                 ePAra2.Param(0) = ePara
-                eInfo = belvaRaDrawing.GetEncoderInfo("image/jpeg")
+                eInfo = viewMAXDrawing.GetEncoderInfo("image/jpeg")
 
                 TmpBitmap.Save(ms, eInfo, ePAra2)
 
@@ -1731,7 +1731,7 @@ Public Class ClusterDisplay
                     With cmd
 
                         .Parameters.Add(New SqlParameter("@NVTerminalID", SqlDbType.BigInt)).Value = intTerminalID
-                        .Parameters.Add(New SqlParameter("@Type", SqlDbType.Int)).Value = belvaRaDrawing.ImageType.vmPublicScreen
+                        .Parameters.Add(New SqlParameter("@Type", SqlDbType.Int)).Value = viewMAXDrawing.ImageType.vmPublicScreen
                         .Parameters.Add(New SqlParameter("@Image", SqlDbType.Image)).Value = CType(bJpgImage, Object)
                         .Parameters.Add(New SqlParameter("@Name", SqlDbType.NVarChar)).Value = strImageName
 
@@ -1920,7 +1920,7 @@ Public Class ClusterDisplay
 
         Catch ex As Exception
             Console.WriteLine(ex.ToString)
-            belvaRaLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & ex.ToString)
+            viewMAXLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & ex.ToString)
         End Try
 
     End Sub

@@ -3,7 +3,7 @@ Imports System.Drawing.Imaging
 Imports System.Drawing.Drawing2D
 Imports System.Drawing.Text
 Imports System.IO
-Imports talvaTix.belvaRaGroups
+Imports talvaTix.viewMAXGroups
 
 ''' <summary>
 ''' Builds and stores the screen images for one terminal per call to CreateGroupDisplay. All
@@ -128,7 +128,7 @@ Public Class GroupDisplay
 
         Catch exp As Exception
             Console.WriteLine(exp.ToString)
-            belvaRaLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & exp.ToString)
+            viewMAXLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & exp.ToString)
         End Try
 
     End Sub
@@ -243,7 +243,7 @@ Public Class GroupDisplay
 
         Catch exp As Exception
             Console.WriteLine(exp.ToString)
-            belvaRaLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & exp.ToString)
+            viewMAXLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & exp.ToString)
         End Try
 
     End Sub
@@ -305,7 +305,7 @@ Public Class GroupDisplay
 
         Catch exp As Exception
             Console.WriteLine(exp.ToString)
-            belvaRaLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & exp.ToString)
+            viewMAXLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & exp.ToString)
         End Try
 
     End Sub
@@ -318,7 +318,7 @@ Public Class GroupDisplay
 
         Dim cmd As SqlCommand
         Dim intRoomOrder As Integer = 0
-        Dim belvaRaGroupItem As belvaRaGroups.GroupItems = Nothing
+        Dim belvaRaGroupItem As viewMAXGroups.GroupItems = Nothing
         Dim strSQL As String = ""
 
         Try
@@ -363,7 +363,7 @@ Public Class GroupDisplay
                     ' row on the screen.
                     If Not rcdset.Read Then
 
-                        belvaRaGroupItem = New belvaRaGroups.GroupItems()
+                        belvaRaGroupItem = New viewMAXGroups.GroupItems()
 
                         belvaRaGroupItem.ID = intGroupID
                         belvaRaGroupItem.DisplayText1 = strDefaultText
@@ -380,7 +380,7 @@ Public Class GroupDisplay
                         ' that row is stored here. The While loop below then continues from
                         ' the second row. Folding this block into the loop would drop the
                         ' first event of every group.
-                        belvaRaGroupItem = New belvaRaGroups.GroupItems()
+                        belvaRaGroupItem = New viewMAXGroups.GroupItems()
 
                         belvaRaGroupItem.ID = intGroupID
                         ' ToString on a DBNull column yields an empty string, so NULL texts
@@ -398,7 +398,7 @@ Public Class GroupDisplay
 
                         While rcdset.Read
 
-                            belvaRaGroupItem = New belvaRaGroups.GroupItems()
+                            belvaRaGroupItem = New viewMAXGroups.GroupItems()
 
                             belvaRaGroupItem.ID = intGroupID
                             belvaRaGroupItem.RoomName = rcdset.Item("RoomName").ToString
@@ -424,7 +424,7 @@ Public Class GroupDisplay
 
         Catch exp As Exception
             Console.WriteLine(exp.ToString)
-            belvaRaLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & exp.ToString)
+            viewMAXLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & exp.ToString)
         End Try
 
     End Sub
@@ -477,7 +477,7 @@ Public Class GroupDisplay
 
                         ' PictureSize supplies the target bitmap and its rectangle from the
                         ' PicSize code. Everything below draws into that bitmap.
-                        belvaRaDrawing.PictureSize(belvaRaModule, strDBConnection, CInt(rcdset.Item("PicSize")), TmpBitmap, rectBitmap)
+                        viewMAXDrawing.PictureSize(belvaRaModule, strDBConnection, CInt(rcdset.Item("PicSize")), TmpBitmap, rectBitmap)
 
                         imgScreenGraphic = Graphics.FromImage(TmpBitmap)
 
@@ -506,7 +506,7 @@ Public Class GroupDisplay
                             ' one-based. It has no NULL check, so a NULL throws and the catch
                             ' ends this screen.
                             Dim gtype As Integer = rcdset.Item("GradientType")
-                            belvaRaDrawing.ChangeColor(imgScreenGraphic, rectBitmap, color1, color2, gtype + 1)
+                            viewMAXDrawing.ChangeColor(imgScreenGraphic, rectBitmap, color1, color2, gtype + 1)
 
                         ElseIf CInt(rcdset.Item("BackGroundType")) = 1 Then
 
@@ -588,7 +588,7 @@ Public Class GroupDisplay
 
         Catch exp As Exception
             Console.WriteLine(exp.ToString)
-            belvaRaLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & exp.ToString)
+            viewMAXLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & exp.ToString)
         End Try
 
     End Sub
@@ -725,7 +725,7 @@ Public Class GroupDisplay
 
         Catch exp As Exception
             Console.WriteLine(exp.ToString)
-            belvaRaLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & exp.ToString)
+            viewMAXLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & exp.ToString)
         End Try
 
         Return objGraphic
@@ -801,7 +801,7 @@ Public Class GroupDisplay
                             ' Each page gets a new bitmap and a redrawn background, because
                             ' every page is stored as its own image.
                             Dim TmpBitmap As Bitmap = Nothing
-                            belvaRaDrawing.PictureSize(belvaRaModule, strDBConnection, CInt(rcdset.Item("PicSize")), TmpBitmap, rectBitmap)
+                            viewMAXDrawing.PictureSize(belvaRaModule, strDBConnection, CInt(rcdset.Item("PicSize")), TmpBitmap, rectBitmap)
                             imgScreenGraphic = Graphics.FromImage(TmpBitmap)
 
                             If CInt(rcdset.Item("BackGroundType")) = 0 Then
@@ -820,7 +820,7 @@ Public Class GroupDisplay
                                 End If
 
                                 Dim gtype As Integer = rcdset.Item("GradientType")
-                                belvaRaDrawing.ChangeColor(imgScreenGraphic, rectBitmap, color1, color2, gtype + 1)
+                                viewMAXDrawing.ChangeColor(imgScreenGraphic, rectBitmap, color1, color2, gtype + 1)
 
                             ElseIf CInt(rcdset.Item("BackGroundType")) = 1 Then
 
@@ -927,7 +927,7 @@ Public Class GroupDisplay
 
         Catch exp As Exception
             Console.WriteLine(exp.ToString)
-            belvaRaLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & exp.ToString)
+            viewMAXLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & exp.ToString)
         End Try
 
     End Sub
@@ -968,7 +968,7 @@ Public Class GroupDisplay
 
                     If rcdset.Read Then
 
-                        belvaRaDrawing.PictureSize(belvaRaModule, strDBConnection, CInt(rcdset.Item("PicSize")), TmpBitmap, rectBitmap)
+                        viewMAXDrawing.PictureSize(belvaRaModule, strDBConnection, CInt(rcdset.Item("PicSize")), TmpBitmap, rectBitmap)
 
                         imgScreenGraphic = Graphics.FromImage(TmpBitmap)
 
@@ -988,7 +988,7 @@ Public Class GroupDisplay
                             End If
 
                             Dim gtype As Integer = rcdset.Item("GradientType")
-                            belvaRaDrawing.ChangeColor(imgScreenGraphic, rectBitmap, color1, color2, gtype + 1)
+                            viewMAXDrawing.ChangeColor(imgScreenGraphic, rectBitmap, color1, color2, gtype + 1)
 
                         ElseIf CInt(rcdset.Item("BackGroundType")) = 1 Then
 
@@ -1056,7 +1056,7 @@ Public Class GroupDisplay
 
         Catch exp As Exception
             Console.WriteLine(exp.ToString)
-            belvaRaLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & exp.ToString)
+            viewMAXLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & exp.ToString)
         End Try
 
         Return intAdd
@@ -1196,7 +1196,7 @@ Public Class GroupDisplay
 
         Catch exp As Exception
             Console.WriteLine(exp.ToString)
-            belvaRaLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & exp.ToString)
+            viewMAXLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & exp.ToString)
         End Try
 
         Return objGraphic
@@ -1396,7 +1396,7 @@ Public Class GroupDisplay
 
         Catch exp As Exception
             Console.WriteLine(exp.ToString)
-            belvaRaLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & exp.ToString)
+            viewMAXLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & exp.ToString)
         End Try
 
         Return objGraphic
@@ -1542,7 +1542,7 @@ Public Class GroupDisplay
 
         Catch exp As Exception
             Console.WriteLine(exp.ToString)
-            belvaRaLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & exp.ToString)
+            viewMAXLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & exp.ToString)
             Return Nothing
         End Try
 
@@ -1586,7 +1586,7 @@ Public Class GroupDisplay
             Return objGraphic
 
         Catch exp As Exception
-            belvaRaLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & exp.ToString)
+            viewMAXLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & exp.ToString)
             Return Nothing
         End Try
 
@@ -1614,7 +1614,7 @@ Public Class GroupDisplay
                 Dim myEncoderParameters As New EncoderParameters(1)
                 Dim myEncoderParameter As New EncoderParameter(System.Drawing.Imaging.Encoder.Quality, 95L)
                 myEncoderParameters.Param(0) = myEncoderParameter
-                Dim myImageCodecInfo As ImageCodecInfo = belvaRaDrawing.GetEncoderInfo("image/jpeg")
+                Dim myImageCodecInfo As ImageCodecInfo = viewMAXDrawing.GetEncoderInfo("image/jpeg")
 
                 TmpBitmap.Save(BackImage, myImageCodecInfo, myEncoderParameters)
 
@@ -1635,7 +1635,7 @@ Public Class GroupDisplay
 
                     With cmd
                         .Parameters.Add(New SqlParameter("@NVTerminalID", SqlDbType.BigInt)).Value = intTerminalID
-                        .Parameters.Add(New SqlParameter("@Type", SqlDbType.Int)).Value = belvaRaDrawing.ImageType.vmPublicScreen
+                        .Parameters.Add(New SqlParameter("@Type", SqlDbType.Int)).Value = viewMAXDrawing.ImageType.vmPublicScreen
                         .Parameters.Add(New SqlParameter("@Image", SqlDbType.Image)).Value = rawData
                         .Parameters.Add(New SqlParameter("@Name", SqlDbType.NVarChar)).Value = strImageName
                     End With
@@ -1648,7 +1648,7 @@ Public Class GroupDisplay
 
         Catch exp As Exception
             Console.WriteLine(exp.ToString)
-            belvaRaLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & exp.ToString)
+            viewMAXLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & exp.ToString)
         End Try
 
         Return intImageID
@@ -1701,7 +1701,7 @@ Public Class GroupDisplay
 
         Catch exp As Exception
             Console.WriteLine(exp.ToString)
-            belvaRaLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & exp.ToString)
+            viewMAXLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & exp.ToString)
         End Try
 
     End Sub
@@ -1734,7 +1734,7 @@ Public Class GroupDisplay
 
                     With cmd
                         .Parameters.Add(New SqlParameter("@NVTerminalID", SqlDbType.BigInt)).Value = intTerminalID
-                        .Parameters.Add(New SqlParameter("@Type", SqlDbType.Int)).Value = belvaRaDrawing.ImageType.vmPublicMultiScreen
+                        .Parameters.Add(New SqlParameter("@Type", SqlDbType.Int)).Value = viewMAXDrawing.ImageType.vmPublicMultiScreen
                         .Parameters.Add(New SqlParameter("@Name", SqlDbType.NVarChar)).Value = strSequenceName
                         .Parameters.Add(New SqlParameter("@BlendingType", SqlDbType.Int)).Value = intBlendingType
                         .Parameters.Add(New SqlParameter("@Interval", SqlDbType.Int)).Value = intBlendingTime
@@ -1748,7 +1748,7 @@ Public Class GroupDisplay
 
         Catch exp As Exception
             Console.WriteLine(exp.ToString)
-            belvaRaLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & exp.ToString)
+            viewMAXLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & exp.ToString)
         End Try
 
         Return intMultiImageID
@@ -1783,7 +1783,7 @@ Public Class GroupDisplay
 
         Catch exp As Exception
             Console.WriteLine(exp.ToString)
-            belvaRaLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & exp.ToString)
+            viewMAXLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & exp.ToString)
         End Try
 
     End Sub
@@ -1810,7 +1810,7 @@ Public Class GroupDisplay
                 Dim myEncoderParameters As New EncoderParameters(1)
                 Dim myEncoderParameter As New EncoderParameter(System.Drawing.Imaging.Encoder.Quality, 95L)
                 myEncoderParameters.Param(0) = myEncoderParameter
-                Dim myImageCodecInfo As ImageCodecInfo = belvaRaDrawing.GetEncoderInfo("image/jpeg")
+                Dim myImageCodecInfo As ImageCodecInfo = viewMAXDrawing.GetEncoderInfo("image/jpeg")
 
                 TmpBitmap.Save(BackImage, myImageCodecInfo, myEncoderParameters)
 
@@ -1831,7 +1831,7 @@ Public Class GroupDisplay
                     With cmd
                         .Parameters.Add(New SqlParameter("@NVTerminalID", SqlDbType.BigInt)).Value = intTerminalID
                         .Parameters.Add(New SqlParameter("@NVSequenceID", SqlDbType.BigInt)).Value = intSequenceID
-                        .Parameters.Add(New SqlParameter("@Type", SqlDbType.Int)).Value = belvaRaDrawing.ImageType.vmPublicMultiScreen
+                        .Parameters.Add(New SqlParameter("@Type", SqlDbType.Int)).Value = viewMAXDrawing.ImageType.vmPublicMultiScreen
                         .Parameters.Add(New SqlParameter("@Image", SqlDbType.Image)).Value = rawData
                         .Parameters.Add(New SqlParameter("@Name", SqlDbType.NVarChar)).Value = strImageName
                         .Parameters.Add(New SqlParameter("@SequenceOrder", SqlDbType.BigInt)).Value = intOrder
@@ -1845,7 +1845,7 @@ Public Class GroupDisplay
 
         Catch exp As Exception
             Console.WriteLine(exp.ToString)
-            belvaRaLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & exp.ToString)
+            viewMAXLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & exp.ToString)
         End Try
 
         Return intImageID
@@ -1879,7 +1879,7 @@ Public Class GroupDisplay
                     With cmd
                         .Parameters.Add(New SqlParameter("@DateTime_From", SqlDbType.DateTime, 8)).Value = datReference
                         .Parameters.Add(New SqlParameter("@NVTerminalID", SqlDbType.Int)).Value = intTerminalID
-                        .Parameters.Add(New SqlParameter("@Type", SqlDbType.Int)).Value = belvaRaDrawing.ImageType.vmPublicMultiScreen
+                        .Parameters.Add(New SqlParameter("@Type", SqlDbType.Int)).Value = viewMAXDrawing.ImageType.vmPublicMultiScreen
                         .Parameters.Add(New SqlParameter("@Status", SqlDbType.Char)).Value = "N" 'wait
                         .Parameters.Add(New SqlParameter("@Note", SqlDbType.VarChar)).Value = strImageName
                         .Parameters.Add(New SqlParameter("@Counter", SqlDbType.Int)).Value = 0
@@ -1895,7 +1895,7 @@ Public Class GroupDisplay
 
         Catch exp As Exception
             Console.WriteLine(exp.ToString)
-            belvaRaLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & exp.ToString)
+            viewMAXLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & exp.ToString)
         End Try
 
     End Sub
@@ -1952,7 +1952,7 @@ Public Class GroupDisplay
 
         Catch exp As Exception
             Console.WriteLine(exp.ToString)
-            belvaRaLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & exp.ToString)
+            viewMAXLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & exp.ToString)
         End Try
 
     End Sub
@@ -2014,7 +2014,7 @@ Public Class GroupDisplay
 
         Catch exp As Exception
             Console.WriteLine(exp.ToString)
-            belvaRaLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & exp.ToString)
+            viewMAXLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & exp.ToString)
         End Try
 
     End Sub

@@ -308,7 +308,7 @@ Public Class RoomBoards
                                     ' no next-event layout, and then no screen is created.
                                     If CInt(readSQLTerminal("NextEventTemplateID")) > -1 Then
                                         intTemplateID = readSQLTerminal("NextEventTemplateID")
-                                        With New viewMAXScreen.Screen(bolLicenseValid, intTerminalID, readSQLTerminal("Protocol"), readSQLTerminal("Rotate"), _
+                                        With New belvaRaScreen.Screen(bolLicenseValid, intTerminalID, readSQLTerminal("Protocol"), readSQLTerminal("Rotate"), _
                                                                      readSQLTerminal("TerminalName").ToString, intTemplateID, datStartDate, intQuality, intBrightness, _
                                                                      eviEventItem, strDoNotShow, dblDefaultStartTime, dblDefaultEndTime, _
                                                                      readSQLTerminal("StatusLEDColor"), readSQLTerminal("StatusLEDLevel"), _
@@ -320,7 +320,7 @@ Public Class RoomBoards
                                 Else
                                     ' intTemplateID is still 0 on this path, so the screen is
                                     ' created with template 0.
-                                    With New viewMAXScreen.Screen(bolLicenseValid, intTerminalID, readSQLTerminal("Protocol"), readSQLTerminal("Rotate"), _
+                                    With New belvaRaScreen.Screen(bolLicenseValid, intTerminalID, readSQLTerminal("Protocol"), readSQLTerminal("Rotate"), _
                                                                  readSQLTerminal("TerminalName").ToString, intTemplateID, datStartDate, intQuality, intBrightness, _
                                                                  eviEventItem, strDoNotShow, dblDefaultStartTime, dblDefaultEndTime, _
                                                                  readSQLTerminal("StatusLEDColor"), readSQLTerminal("StatusLEDLevel"), _
@@ -331,7 +331,7 @@ Public Class RoomBoards
                                 End If
                             Else
                                 intTemplateID = eviEventItem.TemplateID
-                                With New viewMAXScreen.Screen(bolLicenseValid, intTerminalID, readSQLTerminal("Protocol"), readSQLTerminal("Rotate"), _
+                                With New belvaRaScreen.Screen(bolLicenseValid, intTerminalID, readSQLTerminal("Protocol"), readSQLTerminal("Rotate"), _
                                                          readSQLTerminal("TerminalName").ToString, intTemplateID, datStartDate, intQuality, intBrightness, _
                                                          eviEventItem, strDoNotShow, dblDefaultStartTime, dblDefaultEndTime, _
                                                          readSQLTerminal("StatusLEDColor"), readSQLTerminal("StatusLEDLevel"), _

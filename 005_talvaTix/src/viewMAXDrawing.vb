@@ -29,6 +29,46 @@ Public Class viewMAXDrawing
         vmContentScreens = 21
         vmContentMovie = 22
         vmAlias = 99
+        ' Names the callers use for the same task types: the public default screen (ad panel),
+        ' a manual image, a manual slide show and a manual movie.
+        vmAdPanels = vmPublicDefaultScreen
+        FTPUpImage = vmManualScreen
+        Slideshow = vmManualMultiScreen
+        Movie = vmMovie
+    End Enum
+
+    ''' <summary>
+    ''' NVTempText.TextAlign values, the same as ContentAlignment.
+    ''' </summary>
+    Public Enum Align
+        vmTopLeft = ContentAlignment.TopLeft
+        vmTopCenter = ContentAlignment.TopCenter
+        vmTopRight = ContentAlignment.TopRight
+        vmMiddleLeft = ContentAlignment.MiddleLeft
+        vmMiddleCenter = ContentAlignment.MiddleCenter
+        vmMiddleRight = ContentAlignment.MiddleRight
+        vmBottomLeft = ContentAlignment.BottomLeft
+        vmBottomCenter = ContentAlignment.BottomCenter
+        vmBottomRight = ContentAlignment.BottomRight
+    End Enum
+
+    ''' <summary>
+    ''' NVTerminal.Rotate values.
+    ''' </summary>
+    Public Enum Rotate
+        vmRotate000 = 0
+        vmRotate090 = 1
+        vmRotate180 = 2
+        vmRotate270 = 3
+    End Enum
+
+    ''' <summary>
+    ''' NVTemplate.BackGroundType values: colour fill (ChangeColor), full image, tiled small image.
+    ''' </summary>
+    Public Enum BackGroundColor
+        vmSolid = 0
+        vmImage = 1
+        vmTexture = 2
     End Enum
 
     Shared strDBConnection As String
@@ -110,6 +150,26 @@ Public Class viewMAXDrawing
             sender.FillRectangle(myGradientBrush, Rec)
         End If
 
+    End Sub
+
+    ' New bitmap and its rectangle in the size of the NVScreenSizes row intScreenSizeID (NVTemplate.PicSize)
+    Public Shared Sub PictureSize(ByVal viewMAXModule As String, ByVal strDBConnection As String, ByVal intScreenSizeID As Integer, ByRef objBitmap As Bitmap, ByRef objRectangle As Rectangle)
+        Try
+            Using cn As New SqlClient.SqlConnection(strDBConnection)
+                cn.Open()
+                Using cm As New SqlClient.SqlCommand("select Width, Height from NVScreenSizes where ID = @ID", cn)
+                    cm.Parameters.AddWithValue("@ID", intScreenSizeID)
+                    Using dr As SqlClient.SqlDataReader = cm.ExecuteReader
+                        If dr.Read Then
+                            objRectangle = New Rectangle(0, 0, CInt(dr("Width")), CInt(dr("Height")))
+                            objBitmap = New Bitmap(objRectangle.Width, objRectangle.Height)
+                        End If
+                    End Using
+                End Using
+            End Using
+        Catch myException As Exception
+            viewMAXLog.WriteToLog(viewMAXModule, strDBConnection, "ERROR > " & myException.ToString)
+        End Try
     End Sub
 
     ' Write a Demo Text onto the graphic

@@ -126,7 +126,7 @@ Public Class Displays
             ' Errors are written to the console and the log and are not rethrown, so a caller
             ' cannot tell a failed run from a successful one.
             Console.WriteLine(ex.ToString)
-            belvaRaLog.WriteToLog(mModule, mDBConnection, "ERROR > " & ex.ToString)
+            viewMAXLog.WriteToLog(mModule, mDBConnection, "ERROR > " & ex.ToString)
         End Try
     End Sub
     ''' <summary>
@@ -278,14 +278,14 @@ Public Class Displays
                             ' terminal ends the run for every terminal after it. The outer catch
                             ' only sees failures opening cn or running the terminal query.
                             Console.WriteLine(ex.ToString)
-                            belvaRaLog.WriteToLog(mModule, mDBConnection, "ERROR > " & ex.ToString)
+                            viewMAXLog.WriteToLog(mModule, mDBConnection, "ERROR > " & ex.ToString)
                         End Try
                     End Using
                 End Using
             End Using
         Catch ex As Exception
             Console.WriteLine(ex.ToString)
-            belvaRaLog.WriteToLog(mModule, mDBConnection, "ERROR > " & ex.ToString)
+            viewMAXLog.WriteToLog(mModule, mDBConnection, "ERROR > " & ex.ToString)
         End Try
         Console.WriteLine("PD End time: {0}", Now)
     End Sub
@@ -395,14 +395,14 @@ Public Class Displays
                             End Using
                         Catch ex As Exception
                             Console.WriteLine(ex.ToString)
-                            belvaRaLog.WriteToLog(mModule, mDBConnection, "ERROR > " & ex.ToString)
+                            viewMAXLog.WriteToLog(mModule, mDBConnection, "ERROR > " & ex.ToString)
                         End Try
                     End Using
                 End Using
             End Using
         Catch ex As Exception
             Console.WriteLine(ex.ToString)
-            belvaRaLog.WriteToLog(mModule, mDBConnection, "ERROR > " & ex.ToString)
+            viewMAXLog.WriteToLog(mModule, mDBConnection, "ERROR > " & ex.ToString)
         End Try
     End Sub
     ''' <summary>
@@ -514,14 +514,14 @@ Public Class Displays
                             End Using
                         Catch ex As Exception
                             Console.WriteLine(ex.ToString)
-                            belvaRaLog.WriteToLog(mModule, mDBConnection, "ERROR > " & ex.ToString)
+                            viewMAXLog.WriteToLog(mModule, mDBConnection, "ERROR > " & ex.ToString)
                         End Try
                     End Using
                 End Using
             End Using
         Catch ex As Exception
             Console.WriteLine(ex.ToString)
-            belvaRaLog.WriteToLog(mModule, mDBConnection, "ERROR > " & ex.ToString)
+            viewMAXLog.WriteToLog(mModule, mDBConnection, "ERROR > " & ex.ToString)
         End Try
     End Sub
     ''' <summary>
@@ -549,7 +549,7 @@ Public Class Displays
             End Using
         Catch ex As Exception
             Console.WriteLine(ex.ToString)
-            belvaRaLog.WriteToLog(mModule, mDBConnection, "ERROR > " & ex.ToString)
+            viewMAXLog.WriteToLog(mModule, mDBConnection, "ERROR > " & ex.ToString)
         End Try
     End Sub
     ''' <summary>
@@ -572,7 +572,7 @@ Public Class Displays
             End Using
         Catch ex As Exception
             Console.WriteLine(ex.ToString)
-            belvaRaLog.WriteToLog(mModule, mDBConnection, "ERROR > " & ex.ToString)
+            viewMAXLog.WriteToLog(mModule, mDBConnection, "ERROR > " & ex.ToString)
         End Try
     End Sub
     ''' <summary>
@@ -598,7 +598,7 @@ Public Class Displays
             End Using
         Catch ex As Exception
             Console.WriteLine(ex.ToString)
-            belvaRaLog.WriteToLog(mModule, mDBConnection, "ERROR > " & ex.ToString)
+            viewMAXLog.WriteToLog(mModule, mDBConnection, "ERROR > " & ex.ToString)
         End Try
     End Sub
     '

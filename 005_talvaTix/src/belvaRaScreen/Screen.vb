@@ -9,7 +9,7 @@ Imports System.Drawing.Drawing2D
 Imports System.Drawing.Text
 Imports System.IO
 Imports System.Runtime.InteropServices
-Imports talvaTix.belvaRaEvent
+Imports talvaTix.viewMAXEvent
 
 Namespace belvaRaScreen
     ''' <summary>
@@ -40,7 +40,7 @@ Namespace belvaRaScreen
         Private Shared mDoNotShow As String
 
         'User
-        Private Shared mEventItem As talvaTix.belvaRaEvent.EventItem
+        Private Shared mEventItem As talvaTix.viewMAXEvent.EventItem
 
         Private Shared mStatusLEDColor As Long
         Private Shared mStatusLEDLevel As Integer
@@ -114,11 +114,11 @@ Namespace belvaRaScreen
             End Set
         End Property
 
-        Public Shared Property EventItem() As belvaRaEvent.EventItem
+        Public Shared Property EventItem() As viewMAXEvent.EventItem
             Get
                 Return mEventItem
             End Get
-            Set(ByVal Value As belvaRaEvent.EventItem)
+            Set(ByVal Value As viewMAXEvent.EventItem)
                 mEventItem = Value
             End Set
         End Property
@@ -204,7 +204,7 @@ Namespace belvaRaScreen
             Catch f As Exception
 
                 Console.WriteLine(f.ToString)
-                belvaRaLog.WriteToLog(mModule, mDBConnection, "ERROR > " & f.ToString)
+                viewMAXLog.WriteToLog(mModule, mDBConnection, "ERROR > " & f.ToString)
 
             End Try
 
@@ -251,7 +251,7 @@ Namespace belvaRaScreen
 
                                 ' The code below draws into objBitmap and objRectangle as set by
                                 ' PictureSize for this PicSize code.
-                                Call belvaRaDrawing.PictureSize(mModule, mDBConnection, CInt(dtr("PicSize")), objBitmap, objRectangle)
+                                Call viewMAXDrawing.PictureSize(mModule, mDBConnection, CInt(dtr("PicSize")), objBitmap, objRectangle)
 
                                 Dim objGraphic As Graphics
                                 objGraphic = Graphics.FromImage(objBitmap)
@@ -285,7 +285,7 @@ Namespace belvaRaScreen
                                     ' stored 0 arrives as 1.
                                     inta = CInt(dtr("GradientType"))
 
-                                    Call belvaRaDrawing.ChangeColor(objGraphic, objRectangle, objColor1, objColor2, inta + 1)
+                                    Call viewMAXDrawing.ChangeColor(objGraphic, objRectangle, objColor1, objColor2, inta + 1)
 
                                 ElseIf CInt(dtr("BackGroundType")) = 1 Then
 
@@ -336,7 +336,7 @@ Namespace belvaRaScreen
 
                                 'Copy layer for demo license
                                 If mLicenseValid = False Then
-                                    objGraphic = belvaRaDrawing.WriteDemoText(mModule, mDBConnection, objGraphic, New Rectangle(0, 0, objBitmap.Width, objBitmap.Height))
+                                    objGraphic = viewMAXDrawing.WriteDemoText(mModule, mDBConnection, objGraphic, New Rectangle(0, 0, objBitmap.Width, objBitmap.Height))
                                 End If
 
                                 'Graphics Roatate
@@ -358,7 +358,7 @@ Namespace belvaRaScreen
                                     ' The conversion for protocols 3 and 5 runs after rotation and
                                     ' replaces objBitmap. The returned bitmap is the converted
                                     ' one.
-                                    objBitmap = belvaRaDrawing.ConvertToBitmap(objBitmap, mBrightness)
+                                    objBitmap = viewMAXDrawing.ConvertToBitmap(objBitmap, mBrightness)
                                 End If
 
                                 ' The template's status LED values replace the ones passed to the
@@ -380,7 +380,7 @@ Namespace belvaRaScreen
             Catch f As Exception
 
                 Console.WriteLine(f.ToString)
-                belvaRaLog.WriteToLog(mModule, mDBConnection, "ERROR > " & f.ToString)
+                viewMAXLog.WriteToLog(mModule, mDBConnection, "ERROR > " & f.ToString)
                 Return Nothing
 
             End Try
@@ -430,7 +430,7 @@ Namespace belvaRaScreen
 
                             If dtr.Read = True Then
 
-                                Call belvaRaDrawing.PictureSize(mModule, mDBConnection, CInt(dtr("PicSize")), objBitmap, objRectangle)
+                                Call viewMAXDrawing.PictureSize(mModule, mDBConnection, CInt(dtr("PicSize")), objBitmap, objRectangle)
 
                                 Dim objGraphic As Graphics
 
@@ -459,7 +459,7 @@ Namespace belvaRaScreen
 
                                     inta = CInt(dtr("GradientType"))
 
-                                    Call belvaRaDrawing.ChangeColor(objGraphic, objRectangle, objColor1, objColor2, inta + 1)
+                                    Call viewMAXDrawing.ChangeColor(objGraphic, objRectangle, objColor1, objColor2, inta + 1)
 
                                 ElseIf CInt(dtr("BackGroundType")) = 1 Then
 
@@ -507,7 +507,7 @@ Namespace belvaRaScreen
 
                                 'Copy layer for demo license
                                 If mLicenseValid = False Then
-                                    objGraphic = belvaRaDrawing.WriteDemoText(mModule, mDBConnection, objGraphic, New Rectangle(0, 0, objBitmap.Width, objBitmap.Height))
+                                    objGraphic = viewMAXDrawing.WriteDemoText(mModule, mDBConnection, objGraphic, New Rectangle(0, 0, objBitmap.Width, objBitmap.Height))
                                 End If
 
                                 'Graphics Rotate
@@ -523,7 +523,7 @@ Namespace belvaRaScreen
 
                                 'Convert to Bitmap
                                 If mProtocol = 3 Or mProtocol = 5 Then
-                                    objBitmap = belvaRaDrawing.ConvertToBitmap(objBitmap, mBrightness)
+                                    objBitmap = viewMAXDrawing.ConvertToBitmap(objBitmap, mBrightness)
                                 End If
 
                                 mStatusLEDColor = CLng(dtr("StatusLEDColor"))
@@ -541,7 +541,7 @@ Namespace belvaRaScreen
             Catch f As Exception
 
                 Console.WriteLine(f.ToString)
-                belvaRaLog.WriteToLog(mModule, mDBConnection, "ERROR > " & f.ToString)
+                viewMAXLog.WriteToLog(mModule, mDBConnection, "ERROR > " & f.ToString)
                 Return Nothing
 
             End Try
@@ -609,7 +609,7 @@ Namespace belvaRaScreen
             Catch f As Exception
 
                 Console.WriteLine(f.ToString)
-                belvaRaLog.WriteToLog(mModule, mDBConnection, "ERROR > " & f.ToString)
+                viewMAXLog.WriteToLog(mModule, mDBConnection, "ERROR > " & f.ToString)
 
             End Try
 
@@ -1233,7 +1233,7 @@ Namespace belvaRaScreen
 
                                         ' Only the plain {$QRCode} token passes RoomID to
                                         ' CreateQRCode, using the field rectangle and colours.
-                                        SharedFunctions.CreateQRCode(objGraphic, mEventItem.RoomID, "", StringAlignment.Center, nXval, nYval, nWidth, nHeight, objForeColor, objBackColor)
+                                        viewMAXScreen.SharedFunctions.CreateQRCode(objGraphic, mEventItem.RoomID, "", StringAlignment.Center, nXval, nYval, nWidth, nHeight, objForeColor, objBackColor)
 
                                     End If
 
@@ -1294,7 +1294,7 @@ Namespace belvaRaScreen
             Catch f As Exception
 
                 Console.WriteLine(f.ToString)
-                belvaRaLog.WriteToLog(mModule, mDBConnection, "ERROR > " & f.ToString)
+                viewMAXLog.WriteToLog(mModule, mDBConnection, "ERROR > " & f.ToString)
 
             End Try
 
@@ -1434,7 +1434,7 @@ Namespace belvaRaScreen
             Catch f As Exception
 
                 Console.WriteLine(f.ToString)
-                belvaRaLog.WriteToLog(mModule, mDBConnection, "ERROR > " & f.ToString)
+                viewMAXLog.WriteToLog(mModule, mDBConnection, "ERROR > " & f.ToString)
 
             End Try
 
@@ -1486,7 +1486,7 @@ Namespace belvaRaScreen
             Catch f As Exception
 
                 Console.WriteLine(f.ToString)
-                belvaRaLog.WriteToLog(mModule, mDBConnection, "ERROR > " & f.ToString)
+                viewMAXLog.WriteToLog(mModule, mDBConnection, "ERROR > " & f.ToString)
 
             End Try
 
@@ -1560,7 +1560,7 @@ Namespace belvaRaScreen
                         With cmd
                             .Parameters.Add(New SqlParameter("@NVTerminalID", SqlDbType.BigInt)).Value = mTerminalID
                             .Parameters.Add(New SqlParameter("@NVInfoBoardID", SqlDbType.BigInt)).Value = mInfoID
-                            .Parameters.Add(New SqlParameter("@Type", SqlDbType.Int)).Value = belvaRaDrawing.ImageType.vmScreen
+                            .Parameters.Add(New SqlParameter("@Type", SqlDbType.Int)).Value = viewMAXDrawing.ImageType.vmScreen
                             .Parameters.Add(New SqlParameter("@Image", SqlDbType.Image)).Value = imgBits
                             .Parameters.Add(New SqlParameter("@Name", SqlDbType.NVarChar, 255)).Value = "ID:" & mTerminalID.ToString & " - " & mTerminalName
 
@@ -1576,7 +1576,7 @@ Namespace belvaRaScreen
 
                     ' The upload row's status comes from the terminal's expiration check for
                     ' mStartDate, not from a fixed value.
-                    strStatus = belvaRaEvent.EventDBTask.CheckForExpiration(mModule, mDBConnection, mTerminalID, mStartDate)
+                    strStatus = viewMAXEvent.EventDBTask.CheckForExpiration(mModule, mDBConnection, mTerminalID, mStartDate)
 
                     strSQL = "insert "
                     strSQL += "into NVFTPUpload "
@@ -1592,7 +1592,7 @@ Namespace belvaRaScreen
                         With cmdInsert
                             .Parameters.Add(New SqlParameter("@DateTime_From", SqlDbType.DateTime, 8)).Value = mStartDate
                             .Parameters.Add(New SqlParameter("@NVTerminalID", SqlDbType.Int)).Value = mTerminalID
-                            .Parameters.Add(New SqlParameter("@Type", SqlDbType.Int)).Value = belvaRaDrawing.ImageType.vmScreen
+                            .Parameters.Add(New SqlParameter("@Type", SqlDbType.Int)).Value = viewMAXDrawing.ImageType.vmScreen
                             .Parameters.Add(New SqlParameter("@NVImageID", SqlDbType.Int)).Value = intImageID
                             .Parameters.Add(New SqlParameter("@NVInfoBoardID", SqlDbType.Int)).Value = mInfoID
                             .Parameters.Add(New SqlParameter("@Status", SqlDbType.Char)).Value = strStatus
@@ -1613,7 +1613,7 @@ Namespace belvaRaScreen
             Catch f As Exception
 
                 Console.WriteLine(f.ToString)
-                belvaRaLog.WriteToLog(mModule, mDBConnection, "ERROR > " & f.ToString)
+                viewMAXLog.WriteToLog(mModule, mDBConnection, "ERROR > " & f.ToString)
 
             End Try
 
@@ -1739,7 +1739,7 @@ Namespace belvaRaScreen
                             .Parameters.Add(New SqlParameter("@NVTerminalID", SqlDbType.Int)).Value = intTerminalID
                             .Parameters.Add(New SqlParameter("@NVInfoBoardID", SqlDbType.Int)).Value = mInfoID
                             .Parameters.Add(New SqlParameter("@NVMovieID", SqlDbType.Int)).Value = intMovieID
-                            .Parameters.Add(New SqlParameter("@Type", SqlDbType.Int)).Value = belvaRaDrawing.ImageType.vmMovieSys
+                            .Parameters.Add(New SqlParameter("@Type", SqlDbType.Int)).Value = viewMAXDrawing.ImageType.vmMovieSys
                             ' The movie job always starts with status N, unlike the image job,
                             ' whose status comes from the expiration check.
                             .Parameters.Add(New SqlParameter("@Status", SqlDbType.Char)).Value = "N"
@@ -1758,7 +1758,7 @@ Namespace belvaRaScreen
             Catch f As Exception
 
                 Console.WriteLine(f.ToString)
-                belvaRaLog.WriteToLog(mModule, mDBConnection, "ERROR > " & f.ToString)
+                viewMAXLog.WriteToLog(mModule, mDBConnection, "ERROR > " & f.ToString)
 
             End Try
 
@@ -1803,7 +1803,7 @@ Namespace belvaRaScreen
             Catch f As Exception
 
                 Console.WriteLine(f.ToString)
-                belvaRaLog.WriteToLog(mModule, mDBConnection, "ERROR > " & f.ToString)
+                viewMAXLog.WriteToLog(mModule, mDBConnection, "ERROR > " & f.ToString)
 
             End Try
 
@@ -1874,7 +1874,7 @@ Namespace belvaRaScreen
             Catch f As Exception
 
                 Console.WriteLine(f.ToString)
-                belvaRaLog.WriteToLog(mModule, mDBConnection, "ERROR > " & f.ToString)
+                viewMAXLog.WriteToLog(mModule, mDBConnection, "ERROR > " & f.ToString)
 
             End Try
 
@@ -1947,7 +1947,7 @@ Namespace belvaRaScreen
             Catch f As Exception
 
                 Console.WriteLine(f.ToString)
-                belvaRaLog.WriteToLog(mModule, mDBConnection, "ERROR > " & f.ToString)
+                viewMAXLog.WriteToLog(mModule, mDBConnection, "ERROR > " & f.ToString)
 
             End Try
 
@@ -2172,7 +2172,7 @@ Namespace belvaRaScreen
             Catch f As Exception
 
                 Console.WriteLine(f.ToString)
-                belvaRaLog.WriteToLog(mModule, mDBConnection, "ERROR > " & f.ToString)
+                viewMAXLog.WriteToLog(mModule, mDBConnection, "ERROR > " & f.ToString)
 
             End Try
 

@@ -23,4 +23,11 @@ Namespace belvaRaScreen
         vmLCtag
         vmHTML5
     End Enum
+
+    ' NVTerminal.TerminalType values under the names Displays uses.
+    Enum NVTerminalTypes
+        TerminalPhone = TerminalType.vmRoomDisplay
+        PublicDisplay = TerminalType.vmPublicDisplay
+        Group = TerminalType.vmGroupDisplay
+    End Enum
 End Namespace
