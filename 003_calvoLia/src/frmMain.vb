@@ -93,9 +93,13 @@ Public Class frmMain
     ''' Stays -1 until ReadConfig finds a row, and becomes 0 when it falls back to My.Settings.
     ''' </summary>
     Public intConnectorID As Integer = -1
-    Public intUploadTimeOut As Integer = 30
+    ''' <summary>
+    ''' Shared, like bolDBStatus, so job threads (frmMain.intUploadTimeOut, frmMain.intUploadRetries) read
+    ''' the values ReadConfig set: a default instance is made per thread.
+    ''' </summary>
+    Public Shared intUploadTimeOut As Integer = 30
     Public intUploadInterval As Integer = 15
-    Public intUploadRetries As Integer = 10
+    Public Shared intUploadRetries As Integer = 10
     Public intCheckInterval As Integer = 5
     Public intMaxThreads As Integer = 10
     Public strConnectorName As String = ""
@@ -160,7 +164,7 @@ Public Class frmMain
                 ' The unescaped path has no leading slash, so "viewMAX/12/index.html" splits into
                 ' {"viewMAX", "12", "index.html"}. Only when the first element is the base path is
                 ' the terminal's LastConnected stamped.
-                bolNotFound = Not (pathElements(0) = My.Forms.frmMain.strWebServerBasePath)
+                bolNotFound = Not (pathElements(0) = caller.strWebServerBasePath)
                 If Not bolNotFound Then
                     SetTerminalLastConnected(localPath)
                 End If
@@ -170,7 +174,7 @@ Public Class frmMain
                 ' BaseDirectory\b\x.png. With no middle element the loop does not run and filePath
                 ' stays empty, so the file name is combined with an empty path.
                 For i As Integer = 1 To UBound(pathElements) - 1
-                    filePath = System.IO.Path.Combine(My.Forms.frmMain.strWebServerBaseDirectory, pathElements(i))
+                    filePath = System.IO.Path.Combine(caller.strWebServerBaseDirectory, pathElements(i))
                 Next
                 filePath = System.IO.Path.Combine(filePath, pathElements(UBound(pathElements)))
                 contentType = GetMediaType(filePath)
@@ -181,7 +185,7 @@ Public Class frmMain
                 ' A 404 is returned when the resolved file lies outside the base directory or does
                 ' not exist. GetFullPath inside IsInsideBaseDirectory collapses ".." segments
                 ' before the prefix test.
-                bolNotFound = Not IsInsideBaseDirectory(filePath, My.Forms.frmMain.strWebServerBaseDirectory) OrElse Not System.IO.File.Exists(filePath)
+                bolNotFound = Not IsInsideBaseDirectory(filePath, caller.strWebServerBaseDirectory) OrElse Not System.IO.File.Exists(filePath)
                 If bolNotFound Then
                     'Return Not Found
                     caller.UpdateWebServerLog("Error 404: " + filePath + " - not found")
@@ -349,6 +353,7 @@ Public Class frmMain
 
     Private Sub frmMain_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim strConnection As String = Nothing
+        frmLoaded = Me
         Try
             ntiConnector.Icon = Me.Icon
             ntiConnector.Text = "viewMAX Connector"
@@ -844,14 +849,14 @@ Public Class frmMain
     End Sub
 
     ''' <summary>
-    ''' Broadcasts "ConnectorID,Status" in ASCII to port 40723 on the limited broadcast address:
+    ''' Sends "ConnectorID,Status" in ASCII to port 40723 of My.Settings.HeartBeatAddress (default: the limited broadcast address):
     ''' connector 5 with status 0 sends "5,0". It then stamps LastHeartBeat. A failed Send throws to
     ''' the caller.
     ''' </summary>
     Public Sub SendHeartbeat()
         ' Use UdpClient to send a broadcast on the port
         Dim udpClient As New System.Net.Sockets.UdpClient
-        Dim broadcast As New System.Net.IPEndPoint(System.Net.IPAddress.Broadcast, intHeartBeatPort)
+        Dim broadcast As New System.Net.IPEndPoint(System.Net.IPAddress.Parse(My.Settings.HeartBeatAddress), intHeartBeatPort)
         ' Compose the message string
         Dim message As String = intConnectorID.ToString & "," & intLastStatus.ToString
 
@@ -2183,11 +2188,21 @@ Public Class frmMain
 
     Private Delegate Sub updateMessageLog(ByVal strMessage As String)
 
-    Public Sub UpdateLog(ByVal [strMessage] As String)
+    ''' <summary>
+    ''' The form that was loaded. Job threads log as frmMain.UpdateLog; a default instance would be
+    ''' a new hidden form on each thread, so the line goes to this one.
+    ''' </summary>
+    Private Shared frmLoaded As frmMain
+
+    Public Shared Sub UpdateLog(ByVal [strMessage] As String)
+        frmLoaded.UpdateLogText(strMessage)
+    End Sub
+
+    Private Sub UpdateLogText(ByVal [strMessage] As String)
         ' InvokeRequired required compares the thread ID of the
         ' calling thread to the thread ID of the creating thread.
         If Me.InvokeRequired Then
-            Dim d As New updateMessageLog(AddressOf UpdateLog)
+            Dim d As New updateMessageLog(AddressOf UpdateLogText)
             Me.Invoke(d, New String() {[strMessage]})
         Else
             ' The newest line comes first, and the text is cut to 5000 characters, which drops the

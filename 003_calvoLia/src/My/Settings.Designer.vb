@@ -224,6 +224,30 @@ Namespace My
                 Me("FTPPassiveMode") = value
             End Set
         End Property
+
+        <Global.System.Configuration.UserScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("255.255.255.255")>  _
+        Public Property HeartBeatAddress() As String
+            Get
+                Return CType(Me("HeartBeatAddress"),String)
+            End Get
+            Set
+                Me("HeartBeatAddress") = value
+            End Set
+        End Property
+
+        <Global.System.Configuration.UserScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Data Source=(local)\SQLBOUNCE; Initial Catalog=Bounce; Integrated Security=True")>  _
+        Public Property BounceConnectionString() As String
+            Get
+                Return CType(Me("BounceConnectionString"),String)
+            End Get
+            Set
+                Me("BounceConnectionString") = value
+            End Set
+        End Property
     End Class
 End Namespace
 

@@ -19,10 +19,10 @@ Public Class EPOP
     Private bouAPI As CALDEZO.Bounce.Bounce
 
     ''' <summary>
-    ''' The Bounce API uses this local instance, separate from mDBConnectString, which holds the
-    ''' NVTerminal and NVFTPUpload tables.
+    ''' The Bounce API uses this database (My.Settings; by default the local SQLBOUNCE instance),
+    ''' separate from mDBConnectString, which holds the NVTerminal and NVFTPUpload tables.
     ''' </summary>
-    Private strDBBounce As String = "Data Source=(local)\SQLBOUNCE; Initial Catalog=Bounce; Integrated Security=True"
+    Private strDBBounce As String = My.Settings.BounceConnectionString
 
     Private vmlWrite As New vmLog
 
