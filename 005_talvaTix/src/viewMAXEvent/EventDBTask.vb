@@ -156,7 +156,7 @@ Namespace viewMAXEvent
                     strSQL = strSQL & "and (select Status from NVTerminalSchedule where t1.DateTime_from between NVTerminalSchedule.DateTime_from and NVTerminalSchedule.DateTime_To) = 0"
 
                     Using command As New SqlClient.SqlCommand(strSQL, cn)
-                        If command.ExecuteNonQuery > 0 Then
+                        If command.ExecuteScalar IsNot Nothing Then
                             CheckTaskForPause = True
                         End If
                     End Using
@@ -526,7 +526,7 @@ Namespace viewMAXEvent
                     strSQL = strSQL & "select DateTime_To from NVFTPUpload where ID = " & intUploadID
                     strSQL = strSQL & ") "
                     Using command As New SqlClient.SqlCommand(strSQL, cn)
-                        If command.ExecuteNonQuery > 0 Then
+                        If command.ExecuteScalar IsNot Nothing Then
                             CheckTasksForSameEnding = True
                         End If
                     End Using
