@@ -30,12 +30,25 @@ namespace SqlServerStub
             db = new SqliteConnection(new SqliteConnectionStringBuilder { DataSource = file, DefaultTimeout = 120, Pooling = false }.ToString());
             db.Open();
             Types.Register(db);
+            db.CreateFunction("object_id", (string n) => ObjectId(n), false);
+            db.CreateFunction("object_id", (string n, string type) => ObjectId(n), false);
             Exec("PRAGMA busy_timeout = 120000");
             try { Exec("PRAGMA journal_mode = WAL"); } catch (SqliteException) { }
             Exec("CREATE TABLE IF NOT EXISTS __procs (name TEXT PRIMARY KEY COLLATE NOCASE, src TEXT)");
         }
 
         public void Dispose() => db.Dispose();
+
+        /// <summary>OBJECT_ID(name): an id for a table, view or procedure of this database, else NULL.</summary>
+        object ObjectId(string n)
+        {
+            if (n == null) return null;
+            n = ProcName(n.Replace("[", "").Replace("]", ""));
+            using var c = db.CreateCommand();
+            c.CommandText = "SELECT rowid FROM sqlite_master WHERE name = @n COLLATE NOCASE AND type IN ('table', 'view') UNION ALL SELECT rowid + 1000000 FROM __procs WHERE name = @n";
+            c.Parameters.AddWithValue("@n", n);
+            return c.ExecuteScalar();
+        }
 
         void Exec(string sql)
         {
@@ -283,7 +296,7 @@ namespace SqlServerStub
             var sb = new StringBuilder(it[0].S);
             int k = 1;
             string type = Sql.Unquote(it[k++].S).ToLowerInvariant();
-            if (k < it.Count && it[k].K == K.LP) { int e = Sql.Close(it, k); type += Sql.Join(it.Skip(k).Take(e - k + 1)).Replace(" ", ""); k = e + 1; }
+            if (k < it.Count && it[k].K == K.LP) { int e = Sql.Close(it, k); type += Sql.Join(it.Skip(k).Take(e - k + 1)).Replace(" ", "").Replace("(max)", "", StringComparison.OrdinalIgnoreCase); k = e + 1; }
             string notNull = "", extra = "";
             while (k < it.Count)
             {
@@ -303,6 +316,7 @@ namespace SqlServerStub
                     int e = k;
                     if (it[k].K == K.LP) e = Sql.Close(it, k);
                     else if (it[k].K == K.Op && k + 1 < it.Count) e = k + 1;
+                    else if (k + 1 < it.Count && it[k + 1].K == K.LP) e = Sql.Close(it, k + 1);
                     var d = it.Skip(k).Take(e - k + 1).ToList();
                     Sql.Expressions(d);
                     string ds = Sql.Join(d);
