@@ -27,8 +27,8 @@ Public Class PublicDisplay
     End Enum
 
     ''' <summary>
-    ''' Compared against NVTerminal.Protocol in AddMovieToDB. Only vmFTP, vmSMILRest and vmSMILad
-    ''' get a movie parameter file there.
+    ''' vmFTP is compared against NVTerminal.Protocol in AddMovieToDB; the SMIL players there are
+    ''' found by the NVTerminal.Protocol values of belvaRaScreen.eProtocol.
     ''' </summary>
     Public Enum eProtocol
         vmFTP = 0
@@ -2713,8 +2713,8 @@ Public Class PublicDisplay
                                                                                   intMovieWidth, intMovieHeight, intBuffer, _
                                                                                   bolSound, bytRecurrence, strMovieLocation)
                         strParameterXML = objHTMLParameterFile.Create
-                    Case talvaTix.PublicDisplay.eProtocol.vmSMILRest, _
-                                talvaTix.PublicDisplay.eProtocol.vmSMILad
+                    Case talvaTix.belvaRaScreen.eProtocol.vmSMILre, _
+                                talvaTix.belvaRaScreen.eProtocol.vmSMILad
                         Dim objSmilParameterFile As New xmlMovie.SMILParameterFile(bolLoop, intRecurr_Parameter_1, intRecurr_Parameter_2, _
                                                                                    intPositionX, intPositionY, _
                                                                                    intMovieWidth, intMovieHeight, strMovieLocation)

@@ -1,0 +1,83 @@
+Imports talvaTix
+Imports talvaTix.viewMAXDrawing
+Imports Xunit
+
+''' <summary>Public, group and cluster terminals through belvaRaScreen.Displays, as 006 viewMAXInterface runs it.</summary>
+Public Class ListScreenTests
+    Inherits Harness
+
+    Public Sub New(ByVal db As ViewMAXDatabase)
+        MyBase.New(db)
+    End Sub
+
+    ''' <summary>Two rooms, each with an event listed publicly from half an hour ago for an hour and a half.</summary>
+    Private Function EventRooms() As Integer()
+        Dim rooms(1) As Integer
+        For i As Integer = 0 To 1
+            rooms(i) = Insert("insert into NVRoom (Name, DispOrder, NVTemplateID, Changed) values (@p0, @p1, 0, 0)", "Hall " & i, i)
+            Board(rooms(i), 0, "Event " & i, datNow.AddMinutes(-30), datNow.AddMinutes(60))
+        Next
+        Return rooms
+    End Function
+
+    <Fact>
+    Public Sub PublicDisplayListsEventsOnOnePageOrOnSeveral()
+        Dim rooms() As Integer = EventRooms()
+        Dim intDefault As Integer = Template("{$Today}")
+        Dim intOnePage As Integer = Terminal("Lobby", 1, Template("{RoomName} {BigDisplayText1}"), intDefault)
+        Dim intPaged As Integer = Terminal("Foyer", 1, Template("{RoomName} {BigDisplayText1}", 1), intDefault)
+        For Each intTerminal As Integer In {intOnePage, intPaged}
+            For Each intRoom As Integer In rooms
+                Exec("insert into NVTermiRoom (NVTerminalID, NVRoomID, Direction) values (@p0, @p1, 'left')", intTerminal, intRoom)
+            Next
+        Next
+
+        Displays()
+        belvaRaScreen.Displays.UpdatePublicDisplays(0)
+
+        ' Now both events on one page; when they end, the terminal's default screen.
+        Dim jobs As List(Of Object()) = Uploads(intOnePage)
+        Assert.Equal({ImageType.vmPublicScreen, ImageType.vmAdPanels}, jobs.Select(Function(r) CType(r(1), ImageType)).ToArray())
+        Assert.InRange(CDate(jobs(0)(3)), datNow.AddMinutes(-1), Now)
+        Assert.Equal(datNow.AddMinutes(60).ToString("s"), CDate(jobs(1)(3)).ToString("s"))
+        AssertScreen(jobs(0)(4))
+        AssertScreen(jobs(1)(4))
+
+        ' One event per page: a sequence of two images.
+        jobs = Uploads(intPaged)
+        Assert.Equal(ImageType.vmPublicMultiScreen, CType(jobs(0)(1), ImageType))
+        Dim pages As List(Of Object()) = Rows("select ID, SequenceOrder from NVImages where NVSequenceID = @p0 order by SequenceOrder", jobs(0)(6))
+        Assert.Equal({1, 2}, pages.Select(Function(r) CInt(r(1))).ToArray())
+        Assert.Equal(2, CInt(Scalar("select ImageCount from NVSequences where ID = @p0", jobs(0)(6))))
+        AssertScreen(pages(0)(0))
+        AssertScreen(pages(1)(0))
+    End Sub
+
+    <Fact>
+    Public Sub MovieTokenQueuesMovieWithFtpOrSmilParameters()
+        Dim intTemplate As Integer = Template("{$Today}")
+        Exec("insert into NVTempText (NVTemplateID, Name, DefValue, XVal, YVal, Width, Height, bcolor, fcolor, fontsize, fontname, fontstyle, TextAlign) " &
+             "values (@p0, 'Movie', '#{$Movie(http://media/clip.mp4)}', 40, 200, 640, 360, -1, -1, 10, 'DejaVu Sans', 'Regular', 1)", intTemplate)
+        Dim intFtp As Integer = Terminal("Bar", 1, intTemplate, 0, 0)       ' protocol FTP
+        Dim intSmil As Integer = Terminal("Spa", 1, intTemplate, 0, 1)      ' protocol SMIL (ad)
+        Exec("update NVTerminal set SendDef = 0")
+
+        Displays()
+        belvaRaScreen.Displays.UpdatePublicDisplays(0)
+
+        For Each intTerminal As Integer In {intFtp, intSmil}
+            Dim movie As Object() = Uploads(intTerminal).Single(Function(r) CInt(r(1)) = ImageType.vmMovieSys)
+            Assert.InRange(CDate(movie(3)), datNow.AddMinutes(-1), Now)
+            Assert.Equal({"http://media/clip.mp4", "40", "200", "640", "360"},
+                         Rows("select URL, X, Y, Width, Height from NVMovies where ID = @p0", movie(8))(0).Select(Function(v) v.ToString()).ToArray())
+            If intTerminal = intFtp Then
+                Dim xml As New Xml.XmlDocument()
+                xml.LoadXml(movie(7).ToString())
+                Assert.Equal("http://media/clip.mp4", xml.SelectSingleNode("/parameter/source").InnerText)
+            Else
+                Assert.Contains("<region regionName=""overlay"" left=""40"" top=""200"" width=""640"" height=""360"" z-index=""2"" />", movie(7).ToString())
+                Assert.Contains("<video src=""http://media/clip.mp4"" region=""overlay"" />", movie(7).ToString())
+            End If
+        Next
+    End Sub
+End Class
