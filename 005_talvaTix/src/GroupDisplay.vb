@@ -117,10 +117,9 @@ Public Class GroupDisplay
             GetTemplate(belvaRaModule, strDBConnection, intTerminalID, bolLicenseValid)
             GetAllGroups(belvaRaModule, strDBConnection, intTerminalID, datReference, strDoNotShow)
 
-            ' This tests intItemCount, not belvaRaGroupItems.Count. The collection always
-            ' holds at least one item per assigned group, because groups without events get a
-            ' default-text item.
-            If intItemCount = 0 And bolSendDefaultScreen Then
+            ' GetAllGroups counts the items in intRowCount. It holds at least one item per
+            ' assigned group, because groups without events get a default-text item.
+            If intRowCount = 0 And bolSendDefaultScreen Then
                 GetDefaultTemplate(belvaRaModule, strDBConnection, datReference, bolLicenseValid)
             Else
                 GetTemplateDetails(belvaRaModule, strDBConnection, intTemplateID, datReference, bolLicenseValid)

@@ -80,4 +80,53 @@ Public Class ListScreenTests
             End If
         Next
     End Sub
+    <Fact>
+    Public Sub GroupDisplayListsEachGroupWithItsEventsOrDefaultText()
+        Dim rooms() As Integer = EventRooms()
+        Dim intTerminal As Integer = Terminal("Hall", 4, Template("{RoomName} {GroupDisplayText1}"), Template("{$Today}"))
+        For i As Integer = 0 To 1
+            Dim intGroup As Integer = Insert("insert into NVGroups (Name, DisplayName, DefaultText, GroupOrder) values (@p0, @p0, 'Free', @p1)", "Wing " & i, i)
+            Exec("insert into NVTerminalGroups (NVTerminalID, NVGroupID) values (@p0, @p1)", intTerminal, intGroup)
+            If i = 0 Then Exec("insert into NVGroupsRooms (NVGroupID, NVRoomID) values (@p0, @p1)", intGroup, rooms(0))
+        Next
+
+        Displays()
+        belvaRaScreen.Displays.UpdateGroupDisplays(0)
+
+        ' The groups are listed now and, with their default text, once the event has ended.
+        Dim jobs As List(Of Object()) = Uploads(intTerminal)
+        Assert.Equal({ImageType.vmPublicScreen, ImageType.vmPublicScreen}, jobs.Select(Function(r) CType(r(1), ImageType)).ToArray())
+        Assert.InRange(CDate(jobs(0)(3)), datNow.AddMinutes(-1), Now)
+        Assert.Equal(datNow.AddMinutes(60).ToString("s"), CDate(jobs(1)(3)).ToString("s"))
+        AssertScreen(jobs(0)(4))
+        AssertScreen(jobs(1)(4))
+    End Sub
+
+    <Fact>
+    Public Sub ClusterDisplayPutsOnePageOnEachAllocatedTerminal()
+        Dim rooms() As Integer = EventRooms()
+        Dim intDefault As Integer = Template("{$Today}")
+        Dim terminals() As Integer = Enumerable.Range(0, 3).Select(Function(i) Terminal("Stair " & i, 3, 0, intDefault)).ToArray()
+        Dim intCluster As Integer = Insert("insert into NVClusters (Name, Allocation, NVTemplateID) values ('Stairs', @p0, @p1)",
+                                           terminals(0) & ":" & terminals(0) & "," & terminals(1), Template("{RoomName} {BigDisplayText1}", 1))
+        For Each intTerminal As Integer In terminals
+            Exec("insert into NVClusterTerminals (NVClusterID, NVTerminalID) values (@p0, @p1)", intCluster, intTerminal)
+        Next
+        For Each intRoom As Integer In rooms
+            Exec("insert into NVClusterRooms (NVClusterID, NVRoomID) values (@p0, @p1)", intCluster, intRoom)
+        Next
+
+        Displays()
+        belvaRaScreen.Displays.UpdateClusterDisplays(0)
+
+        ' Two pages for the two terminals of the second allocation, the default screen on the third, and default
+        ' screens on all once the events have ended.
+        For i As Integer = 0 To 2
+            Dim jobs As List(Of Object()) = Uploads(terminals(i))
+            Assert.Equal({If(i < 2, ImageType.vmPublicScreen, ImageType.vmPublicDefaultScreen), ImageType.vmPublicDefaultScreen},
+                         jobs.Select(Function(r) CType(r(1), ImageType)).ToArray())
+            Assert.Equal(datNow.AddMinutes(60).ToString("s"), CDate(jobs(1)(3)).ToString("s"))
+            AssertScreen(jobs(0)(4))
+        Next
+    End Sub
 End Class
