@@ -598,7 +598,7 @@ namespace CALDEZO.Bounce.Tests
             {
                 Assert.Equal(ProductRes.FailedMaxEpopLimitReached, products.AddEpop(s));
                 Assert.Equal(ProductRes.FailedMaxEpopLimitReached, products.AssignEpop(s, p));
-                Assert.Equal(1, Sql("SELECT COUNT(*) FROM alert_tbl WHERE alert_type = 8 AND localisation_key = 'SYS_ALERT_MAX_NUMBER_OF_EPOPS_REACHED'") is int n && n > 0 ? 1 : 0);
+                Assert.True((int)Sql("SELECT COUNT(*) FROM alert_tbl WHERE alert_type = 8 AND localisation_key = 'SYS_ALERT_MAX_NUMBER_OF_EPOPS_REACHED'") > 0);
                 max.SetValue(null, (int)max.GetValue(null) + 1);
                 Assert.Equal(ProductRes.Success, products.AddEpop(s));
             }
