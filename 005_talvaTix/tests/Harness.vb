@@ -39,10 +39,13 @@ Public MustInherit Class Harness
     Protected Const White As Integer = -1
     Protected Const ModuleName As String = "talvaTix.Tests"
     Protected ReadOnly cs As String
-    Protected ReadOnly datNow As Date = Now
+    Protected ReadOnly datNow As Date
 
     Protected Sub New(ByVal db As ViewMAXDatabase)
         cs = db.Server.ConnectionString()
+        ' Whole seconds, as the datetime columns keep them exactly.
+        Dim datStart As Date = Now
+        datNow = datStart.AddTicks(-(datStart.Ticks Mod TimeSpan.TicksPerSecond))
         For Each strTable As String In {"NVLog", "NVImages", "NVFTPUpload", "NVSequences", "NVMovies", "NVInfoBoard", "NVRoom", "NVTerminal",
                                         "NVTemplate", "NVTempText", "NVTempPic", "NVTermiRoom", "NVGroups", "NVGroupsRooms", "NVTerminalGroups",
                                         "NVClusters", "NVClusterTerminals", "NVClusterRooms", "NVInfoText", "NVInfoTextSchedule",

@@ -51,7 +51,7 @@ Public Class TaskTests
         Dim intDefault As Integer = Template("{RoomName}")
         Dim intT1 As Integer = Terminal("E", 0, 0, intDefault)
         Dim intT2 As Integer = Terminal("F", 0, 0, intDefault)
-        Dim intEvent As Integer = Job(intT1, 1, datNow.AddMinutes(-60), Nothing, "EX")
+        Dim intEvent As Integer = Job(intT1, 1, datNow.AddMinutes(-10), Nothing, "EX")
         Dim intManual As Integer = Job(intT1, 3, datNow.AddMinutes(-1), datNow.AddMinutes(60))
         Dim intOldImage As Integer = Insert("insert into NVImages (NVTerminalID, Type, Name) values (@p0, 4, 'end')", intT1)
         Dim intOldEnd As Integer = Job(intT1, 4, datNow.AddMinutes(-5), Nothing, "N", 0, intOldImage)
