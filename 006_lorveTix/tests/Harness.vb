@@ -1,0 +1,124 @@
+Imports System.Data.SqlClient
+Imports System.Globalization
+Imports System.IO
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports lorveTix
+
+<Assembly: Xunit.CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' Runs lorveTix as the program joins its parts: My.Settings hands frmMain its connection string,
+''' frmMain_Load starts the retry timer that loads NVConfig, and File > Get data now (F5) runs a poll
+''' cycle. The database is the SQL Server stand-in holding 004's update.sql schema. The import classes
+''' keep the first connection string they see, so one database serves every test and each test
+''' empties the tables it reads.
+''' </summary>
+Friend Module Harness
+    Friend ReadOnly Work As String = Path.Combine(Path.GetTempPath(), "lorveTix.Tests")
+    Friend ConnectionString As String
+    Friend Room1, Room2, Terminal As Integer
+
+    ''' <summary>Empty booking tables, two rooms with these interface keys, NVConfig as 004 saves it.</summary>
+    Friend Sub NewDatabase(ByVal key1 As String, ByVal key2 As String, ByVal ifcType As Integer, ByVal address As String, Optional ByVal schema As String = "0", Optional ByVal separator As Integer = 9)
+        If ConnectionString Is Nothing Then StartDatabase()
+        If Directory.Exists(Work) Then Directory.Delete(Work, True)
+        Directory.CreateDirectory(Work)
+        ' The import code builds and parses day-first dates (dd.MM.yyyy), as on the German systems it
+        ' was written for.
+        Threading.Thread.CurrentThread.CurrentCulture = New CultureInfo("de-DE")
+        frmMain.strMessage = ""
+        For Each strTable As String In {"NVInterface", "NVInfoBoard", "NVLog", "NVImages", "NVFTPUpload", "NVTerminal", "NVRoom", "NVTemplate", "NVTempText"}
+            Exec("delete from " & strTable)
+        Next
+        Room1 = Scalar("insert into NVRoom (Name, InterfaceID, Changed) values ('Room 1', @p0, 0); select SCOPE_IDENTITY()", key1)
+        Room2 = Scalar("insert into NVRoom (Name, InterfaceID, Changed) values ('Room 2', @p0, 0); select SCOPE_IDENTITY()", key2)
+        ' Room 1 has a door display whose template shows one text, so 005 renders its screens.
+        Dim intTemplate As Integer = Scalar("insert into NVTemplate (Name, PicSize, BackGroundType, GradientType, color1, color2, StatusLEDColor, StatusLEDLevel, " &
+                                            "HideText_1, NVNextEventTemplateID, RowsHeight, MaxRowsPerScreen, SortOrder, BlendingType, BlendingTime) " &
+                                            "values ('Door', 0, 0, 0, -1, -1, 0, 0, 0, -1, 50, 0, 1, 1, 5); select SCOPE_IDENTITY()")
+        Exec("insert into NVTempText (NVTemplateID, Name, DefValue, XVal, YVal, Width, Height, bcolor, fcolor, fontsize, fontname, fontstyle, TextAlign) " &
+             "values (@p0, 'Text', '#Text', 20, 20, 760, 100, -1, -16777216, 28, 'DejaVu Sans', 'Bold', 1)", intTemplate)
+        Exec("update NVRoom set NVTemplateID = @p0 where ID = @p1", intTemplate, Room1)
+        Terminal = Scalar("insert into NVTerminal (Name, TerminalType, Protocol, Rotate, Res_Horizontal, Res_Vertical, SendDef, NVRoomID, NVDefaultScreenID, " &
+                          "AllowInfoText, ShowAllRooms, PlayerType) values ('Door 1', 0, 0, 0, 800, 600, 1, @p0, @p1, 0, 0, 0); select SCOPE_IDENTITY()", Room1, intTemplate)
+        Exec("update NVTerminal set NVParentTerminalID = ID")
+        Exec("update NVConfig set IFCType = @p0, IFCAddress = @p1, IFCPollingInterval = 120, IFCLogging = 1, IFCDataSchema = @p2, " &
+             "IFCSeparationChar = @p3, IFCEncoding = 65001, IFCUser = 'ifc', IFCPassword = 'secret', IFCExchangeAccount = 'svc@hotel.test', " &
+             "IFCExchangePassword = 'secret', IFCExchangeDomain = 'HOTEL', DefaultPrivateMessage = 'Private meeting'", ifcType, address, schema, separator)
+    End Sub
+
+    Private Server As SqlStub.SqlStubServer
+
+    ''' <summary>One stand-in for the whole run, with 004's update.sql schema; it stops with the process.</summary>
+    Private Sub StartDatabase()
+        Server = SqlStub.SqlStubServer.Start()
+        AddHandler AppDomain.CurrentDomain.ProcessExit, Sub() Server.Dispose()
+        Server.RunScript(Path.Combine(AppContext.BaseDirectory, "update.sql"))
+        ConnectionString = Server.ConnectionString()
+    End Sub
+
+    Friend Sub Exec(ByVal strSQL As String, ByVal ParamArray args() As Object)
+        Using cn As New SqlConnection(ConnectionString), cmd As New SqlCommand(strSQL, cn)
+            cn.Open()
+            For i As Integer = 0 To args.Length - 1
+                cmd.Parameters.AddWithValue("@p" & i, args(i))
+            Next
+            cmd.ExecuteNonQuery()
+        End Using
+    End Sub
+
+    Friend Function Scalar(ByVal strSQL As String, ByVal ParamArray args() As Object) As Object
+        Return Rows(strSQL, args).Select(Function(r) r(0)).FirstOrDefault()
+    End Function
+
+    Friend Function Rows(ByVal strSQL As String, ByVal ParamArray args() As Object) As List(Of Object())
+        Dim result As New List(Of Object())
+        Using cn As New SqlConnection(ConnectionString), cmd As New SqlCommand(strSQL, cn)
+            cn.Open()
+            For i As Integer = 0 To args.Length - 1
+                cmd.Parameters.AddWithValue("@p" & i, args(i))
+            Next
+            Using dr As SqlDataReader = cmd.ExecuteReader()
+                While dr.Read()
+                    Dim values(dr.FieldCount - 1) As Object
+                    dr.GetValues(values)
+                    result.Add(values)
+                End While
+            End Using
+        End Using
+        Return result
+    End Function
+
+    ''' <summary>Starts frmMain with the connection string in My.Settings and waits until it polls.</summary>
+    Friend Function Start() As frmMain
+        SetConnection()
+        Dim f As New frmMain
+        f.Show()
+        Pump(Function() Ctl(Of Timer)(f, "timPolling").Enabled)
+        Return f
+    End Function
+
+    ''' <summary>My.Settings.ConnectionString, where frmMain_Load reads it (the settings class is Friend).</summary>
+    Friend Sub SetConnection()
+        Dim settings = GetType(frmMain).Assembly.GetType("lorveTix.My.MySettings")
+        CType(settings.GetProperty("Default").GetValue(Nothing), Configuration.ApplicationSettingsBase)("ConnectionString") = ConnectionString
+    End Sub
+
+    ''' <summary>File > Get data now (F5): one poll cycle.</summary>
+    Friend Sub Poll(ByVal f As frmMain)
+        Ctl(Of ToolStripMenuItem)(f, "tmiGetDataNow").PerformClick()
+    End Sub
+
+    Friend Function Ctl(Of T)(ByVal f As Object, ByVal name As String) As T
+        Return CType(f.GetType().GetProperty(name, BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(f), T)
+    End Function
+
+    Friend Sub Pump(ByVal done As Func(Of Boolean), Optional ByVal seconds As Integer = 60)
+        Dim datUntil As Date = Date.Now.AddSeconds(seconds)
+        Do Until done() OrElse Date.Now > datUntil
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        Loop
+    End Sub
+End Module
