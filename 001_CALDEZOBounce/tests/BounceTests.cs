@@ -178,6 +178,17 @@ namespace CALDEZO.Bounce.Tests
         }
 
         [Fact]
+        public void DatabaseStatisticsAfterImageUpdates()
+        {
+            // The statistics run after every 10000th image update; -1 makes the next one run them.
+            string s;
+            string p = ConfiguredProduct(out s);
+            typeof(Database).GetField("NumberOfDatabaseAccesses", BindingFlags.Static | BindingFlags.NonPublic).SetValue(null, -1);
+            Queued(p, "stats");
+            Assert.Equal(1, Sql("SELECT COUNT(*) FROM alert_tbl WHERE alert_type = 5 AND localisation_key = 'SYS_ALERT_DATABASE_SIZE'"));
+        }
+
+        [Fact]
         public void DownloadOnly()
         {
             string s;
