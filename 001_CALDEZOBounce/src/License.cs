@@ -57,7 +57,7 @@ namespace CALDEZO.Bounce
 
                 LicenceKey lkey = new LicenceKey();
                 // All stored rows are decoded together; the limits below are taken only when the
-                // result is ok or warning.
+                // result is DecodeSuccess or DecodePartialSuccess.
                 LicenceKey.LicenceState result = lkey.Decode(licences);
 
                 if (result == LicenceKey.LicenceState.DecodeSuccess ||
