@@ -17,12 +17,12 @@ Public Class vmLog
     End Property
 
     ''' <summary>
-    ''' Also writes to the form log. Opens a new connection on each call and has no handler, so
+    ''' Its callers write the same line to the form log themselves (frmMain.UpdateLog). Opens a new
+    ''' connection on each call and has no handler, so
     ''' a failed connection or insert throws to the caller, including from inside its Catch
     ''' blocks.
     ''' </summary>
     Public Shared Sub WriteToDBLog(ByVal LogModule As String, ByVal LogText As String)
-        frmMain.UpdateLog(LogText)
         Dim cnString As SqlConnection = New SqlConnection(mConnectString)
         Using cnString
             cnString.Open()

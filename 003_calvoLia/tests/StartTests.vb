@@ -30,7 +30,7 @@ Public Class StartTests
             Assert.Contains("Database offline", Text(f, "txtLog"))
             Tick(f)
             Assert.True(GetF(f, "bolDBStatus"))
-            Assert.Contains("Database connected", Text(f, "txtLog"))
+            Assert.Single(Text(f, "txtLog").Split(vbLf).Where(Function(l) l.Contains("Database connected")))
             Assert.Equal(0, GetF(f, "intConnectorID"))
             Assert.Equal(21, GetF(f, "intUploadTimeOut"))
             Assert.True(CType(GetF(f, "mnuConfiguration"), ToolStripMenuItem).Enabled)
