@@ -1,4 +1,5 @@
 Imports System.Data.SqlClient
+Imports System.Diagnostics
 Imports System.Globalization
 Imports System.IO
 Imports System.Reflection
@@ -44,7 +45,7 @@ Friend Module Harness
                           "AllowInfoText, ShowAllRooms, PlayerType) values ('Door 1', 0, 0, 0, 800, 600, 1, @p0, @p1, 0, 0, 0); select SCOPE_IDENTITY()", Room1, intTemplate)
         Exec("update NVTerminal set NVParentTerminalID = ID")
         Exec("update NVConfig set IFCType = @p0, IFCAddress = @p1, IFCPollingInterval = 120, IFCLogging = 1, IFCDataSchema = @p2, " &
-             "IFCSeparationChar = @p3, IFCEncoding = 65001, IFCUser = 'ifc', IFCPassword = 'secret', IFCExchangeAccount = 'svc@hotel.test', " &
+             "IFCSeparationChar = @p3, IFCEncoding = 65001, IFCUser = 'anonymous', IFCPassword = 'lorveTix', IFCExchangeAccount = 'svc@hotel.test', " &
              "IFCExchangePassword = 'secret', IFCExchangeDomain = 'HOTEL', DefaultPrivateMessage = 'Private meeting'", ifcType, address, schema, separator)
     End Sub
 
@@ -121,4 +122,42 @@ Friend Module Harness
             Threading.Thread.Sleep(20)
         Loop
     End Sub
+
+    Private FtpServer As Process
+    Private FtpPort As Integer
+    Private ReadOnly FtpRoot As String = Path.Combine(Path.GetTempPath(), "lorveTix.Tests.ftp")
+
+    ''' <summary>
+    ''' Where an import file goes: a local path, or a file on an anonymous FTP server (Debian's
+    ''' vsftpd, started once for the run) with its ftp:// address for NVConfig.IFCAddress.
+    ''' </summary>
+    Friend Function InputFile(ByVal strName As String, ByVal bolFtp As Boolean, ByRef strAddress As String) As String
+        If Not bolFtp Then
+            strAddress = Path.Combine(Work, strName)
+            Return strAddress
+        End If
+        If FtpServer Is Nothing Then
+            Directory.CreateDirectory(FtpRoot)
+            Directory.CreateDirectory("/var/run/vsftpd/empty")
+            Dim listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+            listener.Start() : FtpPort = CType(listener.LocalEndpoint, Net.IPEndPoint).Port : listener.Stop()
+            Dim strConf As String = Path.Combine(Path.GetTempPath(), "lorveTix.Tests.vsftpd.conf")
+            File.WriteAllText(strConf, String.Join(vbLf, "listen=YES", "listen_address=127.0.0.1", "listen_port=" & FtpPort, "background=NO",
+                                                   "anonymous_enable=YES", "no_anon_password=YES", "local_enable=NO", "anon_root=" & FtpRoot,
+                                                   "seccomp_sandbox=NO", "secure_chroot_dir=/var/run/vsftpd/empty") & vbLf)
+            FtpServer = Process.Start(New ProcessStartInfo("vsftpd", strConf) With {.UseShellExecute = False})
+            AddHandler AppDomain.CurrentDomain.ProcessExit, Sub() If Not FtpServer.HasExited Then FtpServer.Kill()
+            Pump(Function()
+                     Try
+                         Using client As New Net.Sockets.TcpClient("127.0.0.1", FtpPort)
+                             Return True
+                         End Using
+                     Catch ex As Net.Sockets.SocketException
+                         Return False
+                     End Try
+                 End Function, 10)
+        End If
+        strAddress = "ftp://127.0.0.1:" & FtpPort & "/" & strName
+        Return Path.Combine(FtpRoot, strName)
+    End Function
 End Module

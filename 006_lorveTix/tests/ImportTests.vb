@@ -5,8 +5,9 @@ Imports Xunit
 
 ''' <summary>
 ''' One test per interface type: NVConfig set as 004's configuration form saves it, input the test
-''' writes, poll cycles through frmMain's menu. Round 1 has booking Alpha (room 1) and Beta (room 2)
-''' for today and one booking that Validate rejects; round 2 changes Alpha and drops Beta.
+''' writes (file imports from a local path and from ftp://), poll cycles through frmMain's menu.
+''' Round 1 has booking Alpha (room 1) and Beta (room 2) for today and one booking that Validate
+''' rejects; round 2 changes Alpha and drops Beta.
 ''' </summary>
 Public Class ImportTests
     Private Shared ReadOnly Day As String = Format(Today, "yyyy-MM-dd")
@@ -68,10 +69,10 @@ Public Class ImportTests
         Assert.Equal("Interface Entry: 101", Scalar("select Description from NVInfoBoard"))
     End Sub
 
-    <Fact>
-    Public Sub OperaTabSeparatedText()
-        Dim strFile As String = Path.Combine(Work, "opera.txt")
-        NewDatabase("R1", "R2", 2, strFile)
+    <Theory, InlineData(False), InlineData(True)>
+    Public Sub OperaTabSeparatedText(ByVal bolFtp As Boolean)
+        Dim strAddress As String = Nothing, strFile As String = InputFile("opera.txt", bolFtp, strAddress)
+        NewDatabase("R1", "R2", 2, strAddress)
         Dim d As String = Format(Today, "yyyyMMdd"), y As String = Format(Today.AddDays(-1), "yyyyMMdd")
         TwoRounds(Sub(round)
                       Dim lines As New List(Of String) From {$"x{vbTab}R1{vbTab}Conference{vbTab}08:00{vbTab}23:59{vbTab}{Text(round)}{vbTab}{d}{vbTab}{d}{vbTab}101"}
@@ -81,10 +82,10 @@ Public Class ImportTests
                   End Sub)
     End Sub
 
-    <Fact>
-    Public Sub CsvTextWithSchema()
-        Dim strFile As String = Path.Combine(Work, "bookings.csv")
-        NewDatabase("R1", "R2", 5, strFile, "0:InterfaceID,1:RoomName,2:Notes1,3:DateFrom,4:TimeFrom,5:DateTo,6:TimeTo,7:TimeStamp", AscW(";"c))
+    <Theory, InlineData(False), InlineData(True)>
+    Public Sub CsvTextWithSchema(ByVal bolFtp As Boolean)
+        Dim strAddress As String = Nothing, strFile As String = InputFile("bookings.csv", bolFtp, strAddress)
+        NewDatabase("R1", "R2", 5, strAddress, "0:InterfaceID,1:RoomName,2:Notes1,3:DateFrom,4:TimeFrom,5:DateTo,6:TimeTo,7:TimeStamp", AscW(";"c))
         TwoRounds(Sub(round)
                       Dim lines As New List(Of String) From {$"A-1;R1;{Text(round)};{Day};08:00;{Day};23:59;{round}"}
                       If round = 1 Then lines.Add($"B-2;R2;Beta;{Day};08:00;{Day};23:59;1")
@@ -101,17 +102,17 @@ Public Class ImportTests
         File.WriteAllText(strFile, "<?xml version=""1.0"" encoding=""utf-8""?>" & vbNewLine & "<export>" & String.Join(vbNewLine, rows) & "</export>")
     End Sub
 
-    <Fact>
-    Public Sub ProtelXml()
-        Dim strFile As String = Path.Combine(Work, "protel.xml")
-        NewDatabase("R1", "R2", 6, strFile)
+    <Theory, InlineData(False), InlineData(True)>
+    Public Sub ProtelXml(ByVal bolFtp As Boolean)
+        Dim strAddress As String = Nothing, strFile As String = InputFile("protel.xml", bolFtp, strAddress)
+        NewDatabase("R1", "R2", 6, strAddress)
         TwoRounds(Sub(round) WriteXml(strFile, round, Function(t) t & "+01:00"))
     End Sub
 
-    <Fact>
-    Public Sub BankettProfiXml()
-        Dim strFile As String = Path.Combine(Work, "bankett.xml")
-        NewDatabase("R1", "R2", 8, strFile)
+    <Theory, InlineData(False), InlineData(True)>
+    Public Sub BankettProfiXml(ByVal bolFtp As Boolean)
+        Dim strAddress As String = Nothing, strFile As String = InputFile("bankett.xml", bolFtp, strAddress)
+        NewDatabase("R1", "R2", 8, strAddress)
         TwoRounds(Sub(round) WriteXml(strFile, round, Function(t) t & ":00"))
     End Sub
 
