@@ -19,7 +19,7 @@ Public Class ImportTests
         Using f As frmMain = Start()
             Poll(f)
             Assert.Equal(round1, Boards())
-            Assert.Equal(2, Scalar("select count(*) from NVInterface where Status = '0'"))
+            Assert.Equal(round1.Split("|"c).Length, Scalar("select count(*) from NVInterface where Status = '0'"))
             Assert.Equal(0, Scalar("select count(*) from NVRoom where Changed = 1"))
             Assert.Contains("New Screens created", Ctl(Of TextBox)(f, "txtStatus").Text)
             Assert.True(Screens() > 0)
@@ -141,7 +141,9 @@ Public Class ImportTests
     <Fact>
     Public Sub ExchangeRoomMailboxes()
         NewDatabase("room1@hotel.test", "room2@hotel.test", 9, New Uri(Work & "/").AbsoluteUri)
+        ' An all-day booking runs for the default hours, which end on a whole hour: after 23:00 it is over.
         Exec("update NVConfig set EventDefaultStartTime = '00:00:00', EventDefaultEndTime = '23:00:00'")
+        Dim bolLate As Boolean = Now.Hour >= 23
         Dim d As String = Format(Today, "yyyyMMdd")
         TwoRounds(Sub(round)
                       WriteCalendar("room1@hotel.test",
@@ -150,7 +152,7 @@ Public Class ImportTests
                       Dim room2 As New List(Of String) From {$"UID:cancel|DTSTAMP:{d}T000001|DTSTART:{d}T080000|DTEND:{d}T235900|SUMMARY:Delta|STATUS:CANCELLED"}
                       If round = 1 Then room2.Add($"UID:beta|DTSTAMP:{d}T000001|DTSTART;VALUE=DATE:{d}|DTEND;VALUE=DATE:{Format(Today.AddDays(1), "yyyyMMdd")}|SUMMARY:Board|CLASS:PRIVATE")
                       WriteCalendar("room2@hotel.test", room2.ToArray)
-                  End Sub, "Alpha|Private meeting",
-                  Sub() Assert.Equal(New Object() {Today, Today.AddHours(23)}, Rows("select DateTimeFrom, DateTimeTo from NVInterface where Notes1 = 'Private meeting'").Single()))
+                  End Sub, If(bolLate, "Alpha", "Alpha|Private meeting"),
+                  Sub() Assert.Equal(If(bolLate, Nothing, New Object() {Today, Today.AddHours(23)}), Rows("select DateTimeFrom, DateTimeTo from NVInterface where Notes1 = 'Private meeting'").SingleOrDefault()))
     End Sub
 End Class
