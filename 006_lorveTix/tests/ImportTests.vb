@@ -50,8 +50,10 @@ Public Class ImportTests
     <Fact>
     Public Sub Suite8PostsRequestXmlToTheHotelSystem()
         Dim data As String = Path.Combine(Work, "suite8.txt")
-        NewDatabase("Room A", "Room B", 1, "http://localhost:18088/ccm/")
-        Dim server As New Suite8Stub.Suite8Server("http://localhost:18088/ccm/", data)
+        Dim listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        listener.Start() : Dim strUrl As String = "http://localhost:" & CType(listener.LocalEndpoint, Net.IPEndPoint).Port & "/ccm/" : listener.Stop()
+        NewDatabase("Room A", "Room B", 1, strUrl)
+        Dim server As New Suite8Stub.Suite8Server(strUrl, data)
         server.Start()
         Try
             TwoRounds(Sub(round)
