@@ -134,7 +134,7 @@ Public Class frmClusterSetup
         Dim Connection As SqlConnection
         Dim Reader As SqlDataReader = Nothing
         Dim strSQL As String
-        Dim Item As ListItem
+        Dim Item As DisplayItem
 
         Try
             strSQL = "Select "
@@ -154,7 +154,7 @@ Public Class frmClusterSetup
 
             'Fill combo list
             While Reader.Read()
-                Item = New ListItem(Reader.Item("Name").ToString, CInt(Reader.Item("ID")))
+                Item = New DisplayItem(Reader.Item("Name").ToString, CInt(Reader.Item("ID")))
                 cboSelectTemplate.Items.Add(Item)
             End While
 
@@ -1095,7 +1095,7 @@ Public Class frmClusterSetup
         'Select the combo item with the given ID
         Dim bolFound As Boolean
         Dim intPos As Integer
-        Dim objItem As New ListItem
+        Dim objItem As New DisplayItem
 
         ' An ID of zero leaves the combo's current selection as it is. An ID not found in the list
         ' clears the selection.
@@ -1106,7 +1106,7 @@ Public Class frmClusterSetup
         cboCombo.Refresh()
 
         For intPos = 0 To cboCombo.Items.Count - 1
-            objItem = CType(cboCombo.Items(intPos), ListItem)
+            objItem = CType(cboCombo.Items(intPos), DisplayItem)
             If objItem.ID = intID Then
                 cboCombo.SelectedIndex = intPos
                 bolFound = True
@@ -1361,7 +1361,7 @@ Public Class frmClusterSetup
         ' A cleared selection keeps the last ID. A cluster whose template is not in the list
         ' therefore saves its stored template ID back.
         If (cboSelectTemplate.SelectedIndex <> -1) Then
-            intTemplateID = (CType(cboSelectTemplate.Items(cboSelectTemplate.SelectedIndex), ListItem).ID)
+            intTemplateID = (CType(cboSelectTemplate.Items(cboSelectTemplate.SelectedIndex), DisplayItem).ID)
         End If
     End Sub
 

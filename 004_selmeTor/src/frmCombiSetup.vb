@@ -107,7 +107,7 @@ Public Class frmCombiSetup
         Dim Command As SqlClient.SqlCommand = Nothing
         Dim Conn As SqlClient.SqlConnection
         Dim Reader As SqlClient.SqlDataReader = Nothing
-        Dim Room As RoomDetails
+        Dim Room As DisplayItem
 
         Dim strQuery As String
         Try
@@ -128,7 +128,7 @@ Public Class frmCombiSetup
             cboRooms.Items.Clear()
 
             While Reader.Read()
-                Room = New RoomDetails(Reader("Name").ToString, CInt(Reader("ID")))
+                Room = New DisplayItem(Reader("Name").ToString, CInt(Reader("ID")))
                 cboRooms.Items.Add(Room)
             End While
 
@@ -476,12 +476,12 @@ Public Class frmCombiSetup
 
         Dim intRow As Integer
         Dim bolFound As Boolean
-        Dim Item As ListItem = New ListItem
+        Dim Item As DisplayItem = New DisplayItem
 
         cboCombo.Refresh()
 
         While bolFound = False And intRow <= cboCombo.Items.Count - 1
-            Item = CType(cboCombo.Items(intRow), ListItem)
+            Item = CType(cboCombo.Items(intRow), DisplayItem)
             If Item.ID = intID Then
                 cboCombo.SelectedIndex = intRow
                 bolFound = True
@@ -640,10 +640,10 @@ Public Class frmCombiSetup
             NewRoom.SubItems.Add("")
             ' SubItems(0) is the item's Text, so this overwrites the combo index just written with
             ' the room ID that WriteSelectedRooms reads back.
-            NewRoom.SubItems(0).Text = CType(cboRooms.Items(cboRooms.SelectedIndex), RoomDetails).ID.ToString()
+            NewRoom.SubItems(0).Text = CType(cboRooms.Items(cboRooms.SelectedIndex), DisplayItem).ID.ToString()
 
             NewRoom.SubItems.Add("")
-            NewRoom.SubItems(1).Text = CType(cboRooms.Items(cboRooms.SelectedIndex), RoomDetails).Value.ToString()
+            NewRoom.SubItems(1).Text = CType(cboRooms.Items(cboRooms.SelectedIndex), DisplayItem).Value.ToString()
 
             lsvRooms.Items.Add(NewRoom)
         End If

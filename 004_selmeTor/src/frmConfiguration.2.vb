@@ -336,14 +336,14 @@ Partial Public Class frmConfiguration
 			myCommand = New SqlCommand(strSQL, myConnection)
 			myReader = myCommand.ExecuteReader()
 
-			Dim cbItems As ListItem
+			Dim cbItems As DisplayItem
 			' Text and items are cleared first, so calling this again does not duplicate the list.
 			cboIFCTypes.Text = ""
 			cboIFCTypes.Items.Clear()
 			Do While (myReader.Read())
 				' A null ID makes CInt throw. The loop then stops, and only the rows added so far
 				' stay in the list.
-				cbItems = New ListItem(myReader("Name").ToString, CInt(myReader("ID")))
+				cbItems = New DisplayItem(myReader("Name").ToString, CInt(myReader("ID")))
 				cboIFCTypes.Items.Add(cbItems)
 			Loop
 			' The first item is preselected so the combo is never blank. An empty table leaves it
@@ -380,12 +380,12 @@ Partial Public Class frmConfiguration
 				strSQL += "from NVInterfaceEncoding "
 				Using myCommand As New SqlCommand(strSQL, myConnection)
 					Using myReader As SqlDataReader = myCommand.ExecuteReader()
-						Dim cbItems As ListItem
+						Dim cbItems As DisplayItem
 						cboIFCEncoding.Text = ""
 						cboIFCEncoding.Items.Clear()
 						Do While (myReader.Read())
 							' A null Code makes CInt throw, which ends the fill early.
-							cbItems = New ListItem(myReader("Name").ToString, CInt(myReader("Code")))
+							cbItems = New DisplayItem(myReader("Name").ToString, CInt(myReader("Code")))
 							cboIFCEncoding.Items.Add(cbItems)
 						Loop
 						' The first encoding is preselected. LoadConfig then replaces that choice
@@ -419,12 +419,12 @@ Partial Public Class frmConfiguration
 			myCommand = New SqlCommand(strSQL, myConnection)
 			myReader = myCommand.ExecuteReader()
 
-			Dim cbItems As ListItem
+			Dim cbItems As DisplayItem
 			cboIFCExchangeVersion.Text = ""
 			cboIFCExchangeVersion.Items.Clear()
 			Do While (myReader.Read())
 				' A null ID makes CInt throw and stops the fill at this row.
-				cbItems = New ListItem(myReader("Name").ToString, CInt(myReader("ID")))
+				cbItems = New DisplayItem(myReader("Name").ToString, CInt(myReader("ID")))
 				cboIFCExchangeVersion.Items.Add(cbItems)
 			Loop
 			If cboIFCExchangeVersion.Items.Count > 0 Then cboIFCExchangeVersion.SelectedIndex = 0

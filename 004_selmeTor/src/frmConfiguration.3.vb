@@ -220,8 +220,8 @@ Partial Public Class frmConfiguration
     End Sub
 
     ''' <summary>
-    ''' Selects the first item whose ListItem.ID equals intID, or clears the selection (-1) when
-    ''' none matches, including on an empty list. Every item must be a ListItem, or the cast throws.
+    ''' Selects the first item whose DisplayItem.ID equals intID, or clears the selection (-1) when
+    ''' none matches, including on an empty list. Every item must be a DisplayItem, or the cast throws.
     ''' Setting SelectedIndex raises SelectedIndexChanged, which refreshes the matching intIFC*
     ''' field.
     ''' </summary>
@@ -229,12 +229,12 @@ Partial Public Class frmConfiguration
 
         Dim bolFound As Boolean
         Dim intCount As Integer
-        Dim TheItem As New ListItem
+        Dim TheItem As New DisplayItem
 
         cboCombo.Refresh()
         ' Stops at the first match or after the last index.
         Do Until bolFound = True Or intCount > cboCombo.Items.Count - 1
-            TheItem = CType(cboCombo.Items(intCount), ListItem)
+            TheItem = CType(cboCombo.Items(intCount), DisplayItem)
             If TheItem.ID = intID Then
                 cboCombo.SelectedIndex = intCount
                 bolFound = True
@@ -257,7 +257,7 @@ Partial Public Class frmConfiguration
 
         If cboIFCTypes.SelectedIndex <> -1 Then
             ' This ID is what SaveConfig writes to the IFCType column.
-            intIFCTypeID = CType(cboIFCTypes.Items(cboIFCTypes.SelectedIndex), ListItem).ID
+            intIFCTypeID = CType(cboIFCTypes.Items(cboIFCTypes.SelectedIndex), DisplayItem).ID
 
             ' Config interface depending on IFC type
             Select Case intIFCTypeID
@@ -539,14 +539,14 @@ Partial Public Class frmConfiguration
     Private Sub cboIFCEncoding_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboIFCEncoding.SelectedIndexChanged
         ' With no selection, the previously stored encoding ID is kept and saved.
         If Not cboIFCEncoding.SelectedIndex = -1 Then
-            intIFCEncoding = CType(cboIFCEncoding.Items(cboIFCEncoding.SelectedIndex), ListItem).ID
+            intIFCEncoding = CType(cboIFCEncoding.Items(cboIFCEncoding.SelectedIndex), DisplayItem).ID
         End If
     End Sub
 
     Private Sub cboIFCExchangeVersion_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboIFCExchangeVersion.SelectedIndexChanged
         ' With no selection, the previously stored Exchange version ID is kept and saved.
         If Not cboIFCExchangeVersion.SelectedIndex = -1 Then
-            intIFCExchangeVersion = CType(cboIFCExchangeVersion.Items(cboIFCExchangeVersion.SelectedIndex), ListItem).ID
+            intIFCExchangeVersion = CType(cboIFCExchangeVersion.Items(cboIFCExchangeVersion.SelectedIndex), DisplayItem).ID
         End If
     End Sub
 

@@ -186,8 +186,8 @@ Public Class frmConnectorSetup
         Return "-"
     End Function
     ''' <summary>
-    ''' Selects the combo entry whose ListItem.ID equals intID, or sets SelectedIndex to -1 if none
-    ''' matches. An intID of 0 leaves the selection untouched. Every item must be a ListItem or the
+    ''' Selects the combo entry whose DisplayItem.ID equals intID, or sets SelectedIndex to -1 if none
+    ''' matches. An intID of 0 leaves the selection untouched. Every item must be a DisplayItem or the
     ''' cast throws.
     ''' </summary>
     Private Sub FindItemByID(ByVal cboCombo As ComboBox, ByVal intID As Integer)
@@ -203,7 +203,7 @@ Public Class frmConnectorSetup
         'define vars
         Dim bolFound As Boolean
         Dim intCount As Integer
-        Dim item As New ListItem
+        Dim item As New DisplayItem
 
         'first refresh the listview
         cboCombo.Refresh()
@@ -211,7 +211,7 @@ Public Class frmConnectorSetup
         'iterate thru item collection of combo
         Do Until bolFound _
         Or intCount = cboCombo.Items.Count
-            item = CType(cboCombo.Items(intCount), ListItem)
+            item = CType(cboCombo.Items(intCount), DisplayItem)
             If item.ID = intID Then
                 cboCombo.SelectedIndex = intCount
                 bolFound = True
@@ -294,7 +294,7 @@ Public Class frmConnectorSetup
         '   fill combobox with available display
         '-----------------------------------------------------------------------------
         Try
-            Dim item As ListItem
+            Dim item As DisplayItem
             Dim strSQL As String
             Using dbConn As New SqlConnection(strDBConnection)
                 dbConn.Open()
@@ -307,7 +307,7 @@ Public Class frmConnectorSetup
                     Using reader As SqlDataReader = cmd.ExecuteReader()
                         cboDisplays.Items.Clear()
                         While reader.Read()
-                            item = New ListItem(reader("Name").ToString(), CInt(reader("ID")))
+                            item = New DisplayItem(reader("Name").ToString(), CInt(reader("ID")))
                             cboDisplays.Items.Add(item)
                         End While
                     End Using
@@ -894,9 +894,9 @@ Public Class frmConnectorSetup
             ' cell. The final Text is the display ID.
             lsi.Text = cboDisplays.SelectedIndex.ToString
             lsi.SubItems.Add("")
-            lsi.SubItems.Item(0).Text = CType(cboDisplays.Items.Item(cboDisplays.SelectedIndex), ListItem).ID.ToString
+            lsi.SubItems.Item(0).Text = CType(cboDisplays.Items.Item(cboDisplays.SelectedIndex), DisplayItem).ID.ToString
             lsi.SubItems.Add("")
-            lsi.SubItems.Item(1).Text = CType(cboDisplays.Items.Item(cboDisplays.SelectedIndex), ListItem).Value.ToString
+            lsi.SubItems.Item(1).Text = CType(cboDisplays.Items.Item(cboDisplays.SelectedIndex), DisplayItem).Value.ToString
         End With
         lsvDisplays.Items.Add(lsi)
         ' Sorting uses the item Text, which is the ID compared as a string, so "10" sorts before
@@ -935,10 +935,10 @@ Public Class frmConnectorSetup
 
             'check if item is already in the listview and enable / disable the add button
             For i As Integer = 0 To lsvDisplays.Items.Count - 1
-                Console.WriteLine(CStr(CType(cboDisplays.SelectedItem, ListItem).ID) & " : " & lsvDisplays.Items(i).Text)
+                Console.WriteLine(CStr(CType(cboDisplays.SelectedItem, DisplayItem).ID) & " : " & lsvDisplays.Items(i).Text)
                 ' Compares against item Text, which holds the display ID, so the same display
                 ' cannot be listed twice.
-                If CType(cboDisplays.SelectedItem, ListItem).ID = CInt(lsvDisplays.Items(i).Text) Then
+                If CType(cboDisplays.SelectedItem, DisplayItem).ID = CInt(lsvDisplays.Items(i).Text) Then
                     btnAddDisplay.Enabled = False
                     Exit For
                 End If

@@ -31,8 +31,11 @@ Partial Public Class frmDesigner
     ''' by ID and would find nothing in an empty combo. Any exception here is shown to the user,
     ''' while the fill methods only log theirs and may leave a combo empty or partly filled.
     ''' </summary>
-    Private Sub frmDesigner_Load(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub frmDesigner_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
+            doaTemplate = New DesignObjectArray(picEditor, lstObjects, tabMain, nudTop, nudLeft, nudHeight, nudWidth)
+            dpaTemplate = New DesignPictureArray(picEditor, lstPictures, tabMain, nudTop, nudLeft, nudHeight, nudWidth)
+            cseFocus = New PicBoxSelecter.ControlSelect
 
             Me.Width = 940
             Me.Height = 620
@@ -262,7 +265,7 @@ Partial Public Class frmDesigner
 
             While myReader.Read()
 
-                Dim Item As New ListItem(myReader("Name").ToString, myReader("ID"))
+                Dim Item As New DisplayItem(myReader("Name").ToString, myReader("ID"))
                 cboScreenSize.Items.Add(Item)
 
             End While
@@ -318,7 +321,7 @@ Partial Public Class frmDesigner
 
             ' "None" carries ID 0 and sits at index 0. GetTemplate selects index 0 when the stored
             ' start ID is 0 or NULL.
-            Dim Item As New ListItem("None", 0)
+            Dim Item As New DisplayItem("None", 0)
             cboStartTemplate.Items.Add(Item)
 
             While myReader.Read()
@@ -328,7 +331,7 @@ Partial Public Class frmDesigner
                 ' holds the source ID, so the source is left out too.
                 If intTemplateID <> CInt(myReader("ID")) Then
 
-                    Item = New ListItem(myReader("Name").ToString, myReader("ID"))
+                    Item = New DisplayItem(myReader("Name").ToString, myReader("ID"))
                     cboStartTemplate.Items.Add(Item)
 
                 End If
@@ -386,14 +389,14 @@ Partial Public Class frmDesigner
 
             ' Same layout as the start template combo: "None" with ID 0 at index 0, and the
             ' current template excluded below.
-            Dim Item As New ListItem("None", 0)
+            Dim Item As New DisplayItem("None", 0)
             cboLowOccupancyTemplate.Items.Add(Item)
 
             While myReader.Read()
 
                 If intTemplateID <> CInt(myReader("ID")) Then
 
-                    Item = New ListItem(myReader("Name").ToString, myReader("ID"))
+                    Item = New DisplayItem(myReader("Name").ToString, myReader("ID"))
                     cboLowOccupancyTemplate.Items.Add(Item)
 
                 End If
@@ -439,7 +442,7 @@ Partial Public Class frmDesigner
 
                 ' "None" carries -1 here, not the 0 used in the start and low-occupancy combos.
                 ' SelectedIndex 0 below is always valid because this item is added first.
-                Dim Item As New ListItem("None", -1)
+                Dim Item As New DisplayItem("None", -1)
                 cboNextEventTemplate.Items.Add(Item)
 
                 strSQL = "select "
@@ -458,7 +461,7 @@ Partial Public Class frmDesigner
                     Using myReader As SqlClient.SqlDataReader = myCommand.ExecuteReader
                         While myReader.Read()
 
-                            Item = New ListItem(myReader("Name").ToString, myReader("ID"))
+                            Item = New DisplayItem(myReader("Name").ToString, myReader("ID"))
                             cboNextEventTemplate.Items.Add(Item)
 
                         End While
@@ -499,7 +502,7 @@ Partial Public Class frmDesigner
 
             While myReader.Read()
 
-                Dim Item As New ListItem(myReader("Name").ToString, myReader("ID"))
+                Dim Item As New DisplayItem(myReader("Name").ToString, myReader("ID"))
                 cboBlendingTypes.Items.Add(Item)
 
             End While
@@ -546,21 +549,21 @@ Partial Public Class frmDesigner
     End Sub
 
     ''' <summary>
-    ''' Selects the first item whose ListItem.ID equals intID, or clears the selection when none
+    ''' Selects the first item whose DisplayItem.ID equals intID, or clears the selection when none
     ''' does. With items None(0), A(5), B(7), ID 7 selects index 2 and ID 9 gives -1. Every item
-    ''' must be a ListItem or the cast throws.
+    ''' must be a DisplayItem or the cast throws.
     ''' </summary>
     Private Sub FindItemByID(ByVal cboCombo As ComboBox, ByVal intID As Integer)
 
         Dim i As Integer
         Dim blnFound As Boolean
-        Dim Item As New ListItem
+        Dim Item As New DisplayItem
 
         cboCombo.Refresh()
 
         i = 0
         While Not blnFound And i <= cboCombo.Items.Count - 1
-            Item = CType(cboCombo.Items.Item(i), ListItem)
+            Item = CType(cboCombo.Items.Item(i), DisplayItem)
             If Item.ID = intID Then
                 cboCombo.SelectedIndex = i
                 blnFound = True

@@ -365,7 +365,7 @@ Partial Public Class frmDesigner
         picEditor.Image = Nothing
     End Sub
 
-    Private Sub frmDesigner_FormClosing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs)
+    Private Sub frmDesigner_FormClosing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         If Not DisgardChanges() Then
             e.Cancel = True
         End If
@@ -505,7 +505,7 @@ Partial Public Class frmDesigner
             If cboScreenSize.SelectedIndex <> -1 Then
                 ' Any exception in this block is shown in a message box. ScreenSizeID keeps
                 ' whatever was already assigned before the failure.
-                tepTemplate.ScreenSizeID = CType(cboScreenSize.Items.Item(cboScreenSize.SelectedIndex), ListItem).ID
+                tepTemplate.ScreenSizeID = CType(cboScreenSize.Items.Item(cboScreenSize.SelectedIndex), DisplayItem).ID
                 viewMAXDrawing.PictureSize(strModule, strDBConnection, tepTemplate.ScreenSizeID, objBitmap, Rect)
                 Dim g As Graphics = Graphics.FromImage(objBitmap)
                 ' Normal size mode together with the editor sized to Rect shows the bitmap at one
@@ -529,20 +529,20 @@ Partial Public Class frmDesigner
 
     Private Sub cboStartTemplate_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboStartTemplate.SelectedIndexChanged
         If cboStartTemplate.SelectedIndex <> -1 Then
-            ' Every item must be a ListItem, or CType throws InvalidCastException. This handler
+            ' Every item must be a DisplayItem, or CType throws InvalidCastException. This handler
             ' has no Try, so the exception leaves it.
-            tepTemplate.StartTemplateID = CType(cboStartTemplate.Items.Item(cboStartTemplate.SelectedIndex), ListItem).ID
+            tepTemplate.StartTemplateID = CType(cboStartTemplate.Items.Item(cboStartTemplate.SelectedIndex), DisplayItem).ID
         End If
     End Sub
     Private Sub cboLowOccupancyTemplate_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboLowOccupancyTemplate.SelectedIndexChanged
         If cboLowOccupancyTemplate.SelectedIndex <> -1 Then
-            tepTemplate.LowOccupancyTemplateID = CType(cboLowOccupancyTemplate.Items.Item(cboLowOccupancyTemplate.SelectedIndex), ListItem).ID
+            tepTemplate.LowOccupancyTemplateID = CType(cboLowOccupancyTemplate.Items.Item(cboLowOccupancyTemplate.SelectedIndex), DisplayItem).ID
         End If
     End Sub
 
     Private Sub cboNextEventTemplate_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboNextEventTemplate.SelectedIndexChanged
         If cboNextEventTemplate.SelectedIndex <> -1 Then
-            tepTemplate.NextEventTemplateID = CType(cboNextEventTemplate.Items.Item(cboNextEventTemplate.SelectedIndex), ListItem).ID
+            tepTemplate.NextEventTemplateID = CType(cboNextEventTemplate.Items.Item(cboNextEventTemplate.SelectedIndex), DisplayItem).ID
         End If
     End Sub
 

@@ -35,7 +35,7 @@ Partial Public Class frmDirectDisplayAccess
         Dim cmdSQL As SqlCommand = Nothing
         Dim readrSQL As SqlDataReader = Nothing
         With conSQL
-            Dim liItem As ListItem
+            Dim liItem As DisplayItem
             Dim strSQL As String
 
             Try
@@ -56,11 +56,11 @@ Partial Public Class frmDirectDisplayAccess
 
                 cboSelectDisplay.Text = ""
                 cboSelectDisplay.Items.Clear()
-                liItem = New ListItem("--- show all ---", 0)
+                liItem = New DisplayItem("--- show all ---", 0)
                 cboSelectDisplay.Items.Add(liItem)
 
                 While readrSQL.Read
-                    liItem = New ListItem(readrSQL("Name").ToString, readrSQL("ID"))
+                    liItem = New DisplayItem(readrSQL("Name").ToString, readrSQL("ID"))
                     cboSelectDisplay.Items.Add(liItem)
                 End While
                 ' Index 0 is always the "show all" entry, so this works even when the query
@@ -297,7 +297,7 @@ Partial Public Class frmDirectDisplayAccess
         Dim readrSQL As SqlDataReader = Nothing
 
         With conSQL
-            Dim liItem As ListItem
+            Dim liItem As DisplayItem
             Dim strSQL As String
 
             Try
@@ -314,7 +314,7 @@ Partial Public Class frmDirectDisplayAccess
                 cboBlendingTypes.Items.Clear()
 
                 While readrSQL.Read
-                    liItem = New ListItem(readrSQL("Name").ToString, readrSQL("ID"))
+                    liItem = New DisplayItem(readrSQL("Name").ToString, readrSQL("ID"))
                     cboBlendingTypes.Items.Add(liItem)
                 End While
                 ' If the table has no rows, index 0 does not exist. The exception that follows is
@@ -349,10 +349,10 @@ Partial Public Class frmDirectDisplayAccess
     End Sub
 
     ''' <summary>
-    ''' Selects the first entry whose ListItem ID equals intID. Every entry must be a ListItem.
+    ''' Selects the first entry whose DisplayItem ID equals intID. Every entry must be a DisplayItem.
     ''' </summary>
     Private Sub FindItemByID(ByVal cboCombo As ComboBox, ByVal intID As Integer)
-        Dim liItem As New ListItem()
+        Dim liItem As New DisplayItem()
         Dim i As Integer
         Dim blnFound As Boolean
 

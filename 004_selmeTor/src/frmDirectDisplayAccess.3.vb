@@ -300,7 +300,7 @@ Partial Public Class frmDirectDisplayAccess
             If Not frmMain.bolLicenseValid Then
                 ' Demo text is drawn before rotation, so it turns with the picture. The rectangle
                 ' uses the preview size, which is also the size of the copy.
-                graBitmap = belvaRaDrawing.WriteDemoText(strModule, strDBConnection, graBitmap, New Rectangle(0, 0, picImage.Image.Width, picImage.Image.Height))
+                graBitmap = viewMAXDrawing.WriteDemoText(strModule, strDBConnection, graBitmap, New Rectangle(0, 0, picImage.Image.Width, picImage.Image.Height))
             End If
 
             ' Manipulate image according do rotation
@@ -322,7 +322,7 @@ Partial Public Class frmDirectDisplayAccess
             If Not bmpPicture.PixelFormat = Imaging.PixelFormat.Format1bppIndexed Then
                 ' Convert 32b images to 8 grey-scale images
                 If intProtocol = 3 Or intProtocol = 5 Then
-                    bmpPicture = belvaRaDrawing.ConvertToBitmap(bmpPicture, frmMain.intBrightness)
+                    bmpPicture = viewMAXDrawing.ConvertToBitmap(bmpPicture, frmMain.intBrightness)
                 End If
                 bmpPicture.Save(Stream, Imaging.ImageFormat.Png)
                 bytContent = Stream.GetBuffer
@@ -342,10 +342,10 @@ Partial Public Class frmDirectDisplayAccess
             ' task ending run. TaskStatus comes before the list reload so the reloaded list shows
             ' the new states.
             EnableFields(False)
-            belvaRaEvent.EventDBTask.PauseAllTasks(strModule, strDBConnection, intSelectedTerminalID)
-            belvaRaEvent.EventDBTask.DeleteEndScreens(strModule, strDBConnection, intSelectedTerminalID)
-            belvaRaEvent.EventDBTask.ManualTaskEnding(strModule, strDBConnection, frmMain.bolLicenseValid, intSelectedTerminalID, frmMain.intQuality, frmMain.intBrightness, frmMain.dblDefaultStartTime, frmMain.dblDefaultEndTime)
-            belvaRaEvent.EventDBTask.TaskStatus(strModule, strDBConnection, intSelectedTerminalID) ' update Tasks
+            viewMAXEvent.EventDBTask.PauseAllTasks(strModule, strDBConnection, intSelectedTerminalID)
+            viewMAXEvent.EventDBTask.DeleteEndScreens(strModule, strDBConnection, intSelectedTerminalID)
+            viewMAXEvent.EventDBTask.ManualTaskEnding(strModule, strDBConnection, frmMain.bolLicenseValid, intSelectedTerminalID, frmMain.intQuality, frmMain.intBrightness, frmMain.dblDefaultStartTime, frmMain.dblDefaultEndTime)
+            viewMAXEvent.EventDBTask.TaskStatus(strModule, strDBConnection, intSelectedTerminalID) ' update Tasks
             FillFTPuploadListView()
             ClearForm()
             panLeft.Enabled = True
@@ -372,14 +372,14 @@ Partial Public Class frmDirectDisplayAccess
         btnDelete.Enabled = False
         mnuDelete.Enabled = False
         ' SelectedIndex -1 means nothing is selected, and the handler does nothing. The selected
-        ' entry must be a ListItem; its ID becomes both the preselected and the current terminal.
+        ' entry must be a DisplayItem; its ID becomes both the preselected and the current terminal.
         If cboSelectDisplay.SelectedIndex <> -1 Then
             If cboSelectDisplay.SelectedIndex = 0 Then
                 btnNew.Enabled = False
             Else
                 btnNew.Enabled = True
             End If
-            intPreSelectedTerminalID = CType(cboSelectDisplay.Items(cboSelectDisplay.SelectedIndex), ListItem).ID
+            intPreSelectedTerminalID = CType(cboSelectDisplay.Items(cboSelectDisplay.SelectedIndex), DisplayItem).ID
             intSelectedTerminalID = intPreSelectedTerminalID
             ClearForm()
             PopulateForm()

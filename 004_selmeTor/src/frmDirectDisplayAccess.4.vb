@@ -438,7 +438,7 @@ Partial Public Class frmDirectDisplayAccess
                         ' called for the selected terminal.
                         .Parameters.Add(New SqlParameter("@NVTerminalID", SqlDbType.Int)).Value = intSelectedTerminalID
                         .Parameters.Add(New SqlParameter("@NVInfoBoardID", SqlDbType.Int)).Value = 0
-                        .Parameters.Add(New SqlParameter("@Type", SqlDbType.Int)).Value = belvaRaDrawing.ImageType.FTPUpImage
+                        .Parameters.Add(New SqlParameter("@Type", SqlDbType.Int)).Value = viewMAXDrawing.ImageType.FTPUpImage
                         .Parameters.Add(New SqlParameter("@Name", SqlDbType.NVarChar)).Value = "ID:" & intTerminalID & " - Screen Manual Entry"
                         .Parameters.Add(New SqlParameter("@Image", SqlDbType.Image)).Value = bytImage
                     End With
@@ -488,7 +488,7 @@ Partial Public Class frmDirectDisplayAccess
                         .Parameters.Add(New SqlParameter("@NVTerminalID", SqlDbType.Int)).Value = intTerminalID
                         .Parameters.Add(New SqlParameter("@NVImageID", SqlDbType.Int)).Value = intImageID
                         .Parameters.Add(New SqlParameter("@NVTerminalScheduleID", SqlDbType.Int)).Value = intScheduleID
-                        .Parameters.Add(New SqlParameter("@Type", SqlDbType.Int)).Value = belvaRaDrawing.ImageType.FTPUpImage
+                        .Parameters.Add(New SqlParameter("@Type", SqlDbType.Int)).Value = viewMAXDrawing.ImageType.FTPUpImage
                         ' This is a two-character value written to a Char column.
                         .Parameters.Add(New SqlParameter("@Status", SqlDbType.Char)).Value = "N "
                         .Parameters.Add(New SqlParameter("@Note", SqlDbType.NVarChar)).Value = "ID:" & intTerminalID & " - Screen Manual Entry"
@@ -555,7 +555,7 @@ Partial Public Class frmDirectDisplayAccess
                 cmdCommand = New SqlCommand(strSQL, sqlConnection)
                 Try
                     With cmdCommand
-                        .Parameters.Add(New SqlParameter("@Type", SqlDbType.Int)).Value = belvaRaDrawing.ImageType.FTPUpImage
+                        .Parameters.Add(New SqlParameter("@Type", SqlDbType.Int)).Value = viewMAXDrawing.ImageType.FTPUpImage
                         .Parameters.Add(New SqlParameter("@Name", SqlDbType.NVarChar)).Value = "ID:" & intTerminalID & " - Screen Manual Entry"
                         .Parameters.Add(New SqlParameter("@Image", SqlDbType.Image)).Value = bytImage
                         .Parameters.Add(New SqlParameter("@UploadID", SqlDbType.Int)).Value = intUploadID

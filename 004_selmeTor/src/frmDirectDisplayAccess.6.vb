@@ -4,7 +4,7 @@ Imports System.Xml
 Imports System.Security.Cryptography
 
 Imports talvaTix
-Imports talvaTix.belvaRaDrawing
+Imports talvaTix.viewMAXDrawing
 
 
 Partial Public Class frmDirectDisplayAccess

@@ -1,5 +1,5 @@
 Imports selmeTor.belvaRaCollections
-Imports selmeTor.belvaRaSequence
+Imports selmeTor.viewMAXSequence
 Imports selmeTorTasks.selmeTorTasks
 Imports System.Xml.Serialization
 Imports System.IO
@@ -157,7 +157,7 @@ Partial Public Class frmDirectDisplayAccess
     Private Sub cboBlendingTypes_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboBlendingTypes.SelectedIndexChanged
         ' A cleared selection keeps the last blending type ID.
         If cboBlendingTypes.SelectedIndex = -1 Then Exit Sub
-        intBlendingTypeID = CType(cboBlendingTypes.Items(cboBlendingTypes.SelectedIndex), ListItem).ID
+        intBlendingTypeID = CType(cboBlendingTypes.Items(cboBlendingTypes.SelectedIndex), DisplayItem).ID
     End Sub
 
     Private Sub cboSelectDisplay_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cboSelectDisplay.Click
@@ -214,7 +214,7 @@ Partial Public Class frmDirectDisplayAccess
                         strSlideShowPrefix = strSlideShowPath & strSlideShowName & Counter.ToString & ".jpg"
                         If System.IO.File.Exists(strSlideShowPrefix) Then
                             Dim bitTemp As Bitmap = CType(Image.FromFile(strSlideShowPrefix), Bitmap)
-                            Dim Slide As New belvaRaSequence.SequenceItems
+                            Dim Slide As New viewMAXSequence.SequenceItems
                             Slide.Name = strSlideShowName & Counter.ToString & ".jpg"
                             Slide.Bitmap = CalculateImage(bitTemp)
                             seqSequence.Add(Slide)

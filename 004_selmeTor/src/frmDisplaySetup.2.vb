@@ -246,7 +246,7 @@ Partial Public Class frmDisplaySetup
         Dim strSQL As String
         Dim strConnectorName As String
         Dim intConnectorID As Integer
-        Dim lstConnector As ListItem
+        Dim lstConnector As DisplayItem
 
         Try
 
@@ -267,7 +267,7 @@ Partial Public Class frmDisplaySetup
                         Me.cboConnectors.Items.Clear()
 
                         ' add default entry as first entry to list
-                        lstConnector = New ListItem("default", 0)
+                        lstConnector = New DisplayItem("default", 0)
                         Me.cboConnectors.Items.Add(lstConnector)
 
                         Do While mySqlRdr.Read
@@ -275,7 +275,7 @@ Partial Public Class frmDisplaySetup
                             strConnectorName = mySqlRdr("Name").ToString
                             intConnectorID = CInt(mySqlRdr("ID"))
 
-                            lstConnector = New ListItem(strConnectorName, intConnectorID)
+                            lstConnector = New DisplayItem(strConnectorName, intConnectorID)
 
                             Me.cboConnectors.Items.Add(lstConnector)
 
@@ -384,25 +384,25 @@ Partial Public Class frmDisplaySetup
     End Sub
     Private Sub FillRotateCombo()
 
-        Dim lstItem As ListItem
+        Dim lstItem As DisplayItem
 
         Try
             ' populate Rotate combo with static entries
             Me.cboRotate.Text = ""
             Me.cboRotate.Items.Clear()
 
-            lstItem = New ListItem("none", 0)
+            lstItem = New DisplayItem("none", 0)
             Me.cboRotate.Items.Add(lstItem)
 
             ' Stored rotation values do not follow the list order: 90° clockwise is stored as 3
             ' and 270° counter-clockwise as 1. Items should be matched by value, not by index.
-            lstItem = New ListItem("90° (cw)", 3)
+            lstItem = New DisplayItem("90° (cw)", 3)
             Me.cboRotate.Items.Add(lstItem)
 
-            lstItem = New ListItem("180°", 2)
+            lstItem = New DisplayItem("180°", 2)
             Me.cboRotate.Items.Add(lstItem)
 
-            lstItem = New ListItem("270° (ccw)", 1)
+            lstItem = New DisplayItem("270° (ccw)", 1)
             Me.cboRotate.Items.Add(lstItem)
 
         Catch myerror As Exception
@@ -432,7 +432,7 @@ Partial Public Class frmDisplaySetup
         Dim mySqlRdr As SqlDataReader = Nothing
 
         Dim strSQL As String
-        Dim dummy As ListItem
+        Dim dummy As DisplayItem
 
         Try
             ' Populate room combo from data in SQL table
@@ -451,11 +451,11 @@ Partial Public Class frmDisplaySetup
             Me.cboSelectRoom.Items.Clear()
 
             ' add default entry as first entry to list
-            dummy = New ListItem("--- none ---", 0)
+            dummy = New DisplayItem("--- none ---", 0)
             Me.cboSelectRoom.Items.Add(dummy)
 
             Do While mySqlRdr.Read
-                dummy = New ListItem(mySqlRdr("Name").ToString, CType(mySqlRdr("ID"), Integer))
+                dummy = New DisplayItem(mySqlRdr("Name").ToString, CType(mySqlRdr("ID"), Integer))
                 Me.cboSelectRoom.Items.Add(dummy)
             Loop
 
@@ -489,7 +489,7 @@ Partial Public Class frmDisplaySetup
         Dim mySqlRdr As SqlDataReader = Nothing
 
         Dim strSQL As String        ' holds SQL query
-        Dim lstItem As ListItem        ' a single term in the listbox
+        Dim lstItem As DisplayItem        ' a single term in the listbox
 
         Try
             strSQL = "Select "
@@ -508,11 +508,11 @@ Partial Public Class frmDisplaySetup
             Me.cboSelectTemplate.Items.Clear()
 
             ' add default entry as first entry to list
-            lstItem = New ListItem("--- none ---", 0)
+            lstItem = New DisplayItem("--- none ---", 0)
             Me.cboSelectTemplate.Items.Add(lstItem)
 
             Do While mySqlRdr.Read
-                lstItem = New ListItem(mySqlRdr("Name").ToString, CType(mySqlRdr("ID"), Integer))
+                lstItem = New DisplayItem(mySqlRdr("Name").ToString, CType(mySqlRdr("ID"), Integer))
                 Me.cboSelectTemplate.Items.Add(lstItem)
             Loop
 
@@ -546,7 +546,7 @@ Partial Public Class frmDisplaySetup
         Dim mySqlRdr As SqlDataReader = Nothing
 
         Dim strSQL As String        ' holds SQL query
-        Dim lstItem As ListItem        ' a single term in the listbox
+        Dim lstItem As DisplayItem        ' a single term in the listbox
 
         Try
             strSQL = "Select "
@@ -566,11 +566,11 @@ Partial Public Class frmDisplaySetup
             Me.cboDefaultScreen.Items.Clear()
 
             ' add default entry as first entry to list
-            lstItem = New ListItem("--- none ---", 0)
+            lstItem = New DisplayItem("--- none ---", 0)
             Me.cboDefaultScreen.Items.Add(lstItem)
 
             Do While mySqlRdr.Read
-                lstItem = New ListItem(mySqlRdr("Name").ToString, CType(mySqlRdr("ID"), Integer))
+                lstItem = New DisplayItem(mySqlRdr("Name").ToString, CType(mySqlRdr("ID"), Integer))
                 Me.cboDefaultScreen.Items.Add(lstItem)
             Loop
 

@@ -406,7 +406,7 @@ Partial Public Class frmDisplaySetup
                 strSQL += 4 & ", "
                 ' Needs a selected rotation. If SelectedIndex is -1, Items throws and nothing is
                 ' inserted.
-                strSQL += DirectCast(cboRotate.Items(cboRotate.SelectedIndex), ListItem).ID & ", "
+                strSQL += DirectCast(cboRotate.Items(cboRotate.SelectedIndex), DisplayItem).ID & ", "
 
                 strSQL += intDefaultScreen & ", "
                 strSQL += intRoomID & ", "
@@ -535,7 +535,7 @@ Partial Public Class frmDisplaySetup
                 strSQL += "Description = " & PrepareStr(txtBText.Text) & ", "
                 strSQL += "TerminalType = " & cboTerminalType.SelectedIndex & ", "
                 strSQL += "name = " & PrepareStr(txtBName.Text) & ", "
-                strSQL += "Rotate = " & DirectCast(cboRotate.Items(cboRotate.SelectedIndex), ListItem).ID & ", "
+                strSQL += "Rotate = " & DirectCast(cboRotate.Items(cboRotate.SelectedIndex), DisplayItem).ID & ", "
                 strSQL += "SendDef = " & intDefaultScreen & ", "
 
                 strSQL += "AllowInfoText = " & CInt(blnShowInfoText) & ", "

@@ -41,14 +41,14 @@ Partial Public Class frmDisplaySetup
             strSQL = strSQL & "IP_add = " & strBIPAdd & ", "
             strSQL = strSQL & "VirtualID = " & PrepareStr(txtVirtualID.Text) & ", "
             ' Protocol is stored as the combo position, while Rotate below stores the ID of
-            ' the selected ListItem. A Rotate index of -1 makes Items() throw, which ends up
+            ' the selected DisplayItem. A Rotate index of -1 makes Items() throw, which ends up
             ' in the Catch block.
             strSQL = strSQL & "Protocol = " & cboProtocol.SelectedIndex & ", "
             strSQL = strSQL & "login = " & PrepareStr(txtBLogin.Text) & ", "
             strSQL = strSQL & "password = " & PrepareStr(txtBPass.Text) & ", "
             strSQL = strSQL & "Res_Horizontal = " & PrepareStr(txtResHorizontal.Text) & ", "
             strSQL = strSQL & "Res_Vertical = " & PrepareStr(txtResVertical.Text) & ", "
-            strSQL = strSQL & "Rotate = " & DirectCast(cboRotate.Items(cboRotate.SelectedIndex), ListItem).ID & ", "
+            strSQL = strSQL & "Rotate = " & DirectCast(cboRotate.Items(cboRotate.SelectedIndex), DisplayItem).ID & ", "
             strSQL = strSQL & "NVTemplateID = " & intTemplateID & ", "
             ' CInt(True) is -1 in VB, not 1, so the database receives -1 or 0.
             strSQL = strSQL & "UseDefaultExportPath = " & CInt(bolUseDefaultExportPath) & ", "
@@ -587,9 +587,9 @@ Partial Public Class frmDisplaySetup
     End Sub
 
     ''' <summary>
-    ''' Selects the first item of the combo whose ListItem.ID matches. An ID of -1 leaves the
+    ''' Selects the first item of the combo whose DisplayItem.ID matches. An ID of -1 leaves the
     ''' current selection unchanged, and an ID with no match clears the selection. Every item
-    ''' must be a ListItem, or the cast throws.
+    ''' must be a DisplayItem, or the cast throws.
     ''' </summary>
     Private Sub FindItemByID(ByVal cboCombo As ComboBox, ByVal intID As Integer)
 
@@ -599,13 +599,13 @@ Partial Public Class frmDisplaySetup
 
         Dim bolFound As Boolean
         Dim intCount As Integer
-        Dim clsItem As New ListItem
+        Dim clsItem As New DisplayItem
 
         cboCombo.Refresh()
 
         Do While Not bolFound And intCount <= cboCombo.Items.Count - 1
 
-            clsItem = CType(cboCombo.Items(intCount), ListItem)
+            clsItem = CType(cboCombo.Items(intCount), DisplayItem)
             If clsItem.ID = intID Then
                 cboCombo.SelectedIndex = intCount
                 bolFound = True

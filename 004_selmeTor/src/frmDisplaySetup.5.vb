@@ -110,7 +110,7 @@ Partial Public Class frmDisplaySetup
 
         bolChanged = True
         If cboConnectors.SelectedIndex <> -1 Then
-            intConnectorID = CType(cboConnectors.Items(cboConnectors.SelectedIndex), ListItem).ID
+            intConnectorID = CType(cboConnectors.Items(cboConnectors.SelectedIndex), DisplayItem).ID
         End If
 
 
@@ -120,7 +120,7 @@ Partial Public Class frmDisplaySetup
 
         bolChanged = True
         If cboSelectRoom.SelectedIndex <> -1 Then
-            intRoomID = CType(cboSelectRoom.Items(cboSelectRoom.SelectedIndex), ListItem).ID
+            intRoomID = CType(cboSelectRoom.Items(cboSelectRoom.SelectedIndex), DisplayItem).ID
         End If
 
 
@@ -130,7 +130,7 @@ Partial Public Class frmDisplaySetup
 
         bolChanged = True
         If cboSelectTemplate.SelectedIndex <> -1 Then
-            intTemplateID = CType(cboSelectTemplate.Items(cboSelectTemplate.SelectedIndex), ListItem).ID
+            intTemplateID = CType(cboSelectTemplate.Items(cboSelectTemplate.SelectedIndex), DisplayItem).ID
         End If
 
     End Sub
@@ -139,7 +139,7 @@ Partial Public Class frmDisplaySetup
 
         bolChanged = True
         If cboDefaultScreen.SelectedIndex <> -1 Then
-            intDefaultScreenID = CType(cboDefaultScreen.Items(cboDefaultScreen.SelectedIndex), ListItem).ID
+            intDefaultScreenID = CType(cboDefaultScreen.Items(cboDefaultScreen.SelectedIndex), DisplayItem).ID
         End If
 
     End Sub

@@ -340,7 +340,7 @@ Public Class frmEventDetails
 
         Try
 
-            Dim roomInfo As ListItem
+            Dim roomInfo As DisplayItem
             Dim tempate As Integer
 
             Using objDBCN As New SqlClient.SqlConnection(strDBConnection)
@@ -365,7 +365,7 @@ Public Class frmEventDetails
                             Else
                                 tempate = CType(roomReader("NVTemplateID"), Integer)
                             End If
-                            roomInfo = New ListItem(roomReader("Name").ToString, CType(roomReader("ID"), Integer), tempate)
+                            roomInfo = New DisplayItem(roomReader("Name").ToString, CType(roomReader("ID"), Integer), tempate)
                             cboRoomSelect.Items.Add(roomInfo)
                         Loop
 
@@ -392,7 +392,7 @@ Public Class frmEventDetails
 
         Try
 
-            Dim customerItem As ListItem
+            Dim customerItem As DisplayItem
 
             Using objDBCN As New SqlClient.SqlConnection(strDBConnection)
 
@@ -409,11 +409,11 @@ Public Class frmEventDetails
                     Using customerReader As SqlClient.SqlDataReader = customerCommand.ExecuteReader
 
                         cboCustomers.Items.Clear()
-                        customerItem = New ListItem("--- select ---", 0)
+                        customerItem = New DisplayItem("--- select ---", 0)
                         cboCustomers.Items.Add(customerItem)
                         Do While customerReader.Read
                             ' create the customer items
-                            customerItem = New ListItem(customerReader("Name").ToString, CType(customerReader("ID"), Integer))
+                            customerItem = New DisplayItem(customerReader("Name").ToString, CType(customerReader("ID"), Integer))
                             cboCustomers.Items.Add(customerItem)
                         Loop
                         cboCustomers.SelectedIndex = 0
@@ -442,7 +442,7 @@ Public Class frmEventDetails
 
         Try
 
-            Dim eventInfo As ListItem
+            Dim eventInfo As DisplayItem
 
             Using objDBCN As New SqlClient.SqlConnection(strDBConnection)
                 objDBCN.Open()
@@ -468,7 +468,7 @@ Public Class frmEventDetails
                         Do While dailyInfoReader.Read
 
                             ' create the event info
-                            eventInfo = New ListItem(CType(dailyInfoReader("DateTime_From"), DateTime).ToString("HH:mm") & " - " & dailyInfoReader("BigDisplayText").ToString, CType(dailyInfoReader("ID"), Integer))
+                            eventInfo = New DisplayItem(CType(dailyInfoReader("DateTime_From"), DateTime).ToString("HH:mm") & " - " & dailyInfoReader("BigDisplayText").ToString, CType(dailyInfoReader("ID"), Integer))
                             cboDailyEvents.Items.Add(eventInfo)
 
                         Loop
@@ -500,7 +500,7 @@ Public Class frmEventDetails
 
         Try
 
-            Dim templateInfo As ListItem
+            Dim templateInfo As DisplayItem
 
             Using objDBCN As New SqlClient.SqlConnection(strDBConnection)
 
@@ -521,12 +521,12 @@ Public Class frmEventDetails
                         cboTemplateSelect.Items.Clear()
 
                         ' add an empty item
-                        templateInfo = New ListItem("--- none ---", -1)
+                        templateInfo = New DisplayItem("--- none ---", -1)
                         cboTemplateSelect.Items.Add(templateInfo)
                         ' fill the template combo
                         Do While templateReader.Read
                             ' create the template items
-                            templateInfo = New ListItem(templateReader("TemplateName").ToString & " - " & templateReader("SizeName").ToString, CType(templateReader("TemplateID"), Integer))
+                            templateInfo = New DisplayItem(templateReader("TemplateName").ToString & " - " & templateReader("SizeName").ToString, CType(templateReader("TemplateID"), Integer))
                             cboTemplateSelect.Items.Add(templateInfo)
                         Loop
 
@@ -546,7 +546,7 @@ Public Class frmEventDetails
     End Sub
 
     ''' <summary>
-    ''' Selects the first item whose ListItem ID equals intID, or clears the selection when none
+    ''' Selects the first item whose DisplayItem ID equals intID, or clears the selection when none
     ''' does. An empty combo is left as it is. A changed selection fires that combo's
     ''' SelectedIndexChanged handler.
     ''' </summary>
@@ -557,7 +557,7 @@ Public Class frmEventDetails
         Try
 
             Dim i As Integer
-            Dim itmRoom As New ListItem
+            Dim itmRoom As New DisplayItem
 
             ' test if the combo box contains items
             If cbCombo.Items.Count > 0 Then
@@ -971,8 +971,8 @@ Public Class frmEventDetails
                         .Parameters.Add(New SqlClient.SqlParameter("@PublicDatetime_to", SqlDbType.DateTime, 8)).Value = CDate(dtpEventDateTo.Text & " " & cdeEventTimeTo.Text).AddMinutes(CDbl(cboPublicPostEnd.Text))
                         ' A SelectedIndex of -1 would throw here, but ValidateForm has already
                         ' refused a save with no room selected.
-                        .Parameters.Add(New SqlClient.SqlParameter("@NVRoomID", SqlDbType.Int)).Value = CType(cboRoomSelect.Items(cboRoomSelect.SelectedIndex), ListItem).ID
-                        .Parameters.Add(New SqlClient.SqlParameter("@NVTemplateID", SqlDbType.Int)).Value = CType(cboTemplateSelect.Items(cboTemplateSelect.SelectedIndex), ListItem).ID
+                        .Parameters.Add(New SqlClient.SqlParameter("@NVRoomID", SqlDbType.Int)).Value = CType(cboRoomSelect.Items(cboRoomSelect.SelectedIndex), DisplayItem).ID
+                        .Parameters.Add(New SqlClient.SqlParameter("@NVTemplateID", SqlDbType.Int)).Value = CType(cboTemplateSelect.Items(cboTemplateSelect.SelectedIndex), DisplayItem).ID
                         .Parameters.Add(New SqlClient.SqlParameter("@Status", SqlDbType.Char)).Value = "N"
                         ' On insert, FTPDateTime is the lead-in start, the same value as
                         ' Datetime_From. ModInfoBoard instead picks it based on the current clock.
@@ -1109,8 +1109,8 @@ Public Class frmEventDetails
                         .Parameters.Add(New SqlClient.SqlParameter("@PublicDatetime_From", SqlDbType.DateTime, 8)).Value = CDate(dtpEventDateFrom.Text & " " & cdeEventTimeFrom.Text).AddMinutes(-CDbl(cboPublicPreStart.Text))
                         .Parameters.Add(New SqlClient.SqlParameter("@PublicDatetime_to", SqlDbType.DateTime, 8)).Value = CDate(dtpEventDateTo.Text & " " & cdeEventTimeTo.Text).AddMinutes(CDbl(cboPublicPostEnd.Text))
                         .Parameters.Add(New SqlClient.SqlParameter("@Status", SqlDbType.Char)).Value = "N"
-                        .Parameters.Add(New SqlClient.SqlParameter("@NVRoomID", SqlDbType.Int)).Value = CType(cboRoomSelect.Items(cboRoomSelect.SelectedIndex), ListItem).ID
-                        .Parameters.Add(New SqlClient.SqlParameter("@NVTemplateID", SqlDbType.Int)).Value = CType(cboTemplateSelect.Items(cboTemplateSelect.SelectedIndex), ListItem).ID
+                        .Parameters.Add(New SqlClient.SqlParameter("@NVRoomID", SqlDbType.Int)).Value = CType(cboRoomSelect.Items(cboRoomSelect.SelectedIndex), DisplayItem).ID
+                        .Parameters.Add(New SqlClient.SqlParameter("@NVTemplateID", SqlDbType.Int)).Value = CType(cboTemplateSelect.Items(cboTemplateSelect.SelectedIndex), DisplayItem).ID
                         .Parameters.Add(New SqlClient.SqlParameter("@FTPDateTime", SqlDbType.DateTime, 8)).Value = datFTPDateTime
 
                         If picRoomLogoPreview.Image IsNot Nothing Then
@@ -1388,8 +1388,8 @@ Public Class frmEventDetails
     ''' </summary>
     Private Sub cboRoomSelect_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cboRoomSelect.SelectedIndexChanged
 
-        intRoomID = CType(cboRoomSelect.Items(cboRoomSelect.SelectedIndex), ListItem).ID
-        intTemplateID = CType(cboRoomSelect.Items(cboRoomSelect.SelectedIndex), ListItem).Parameter
+        intRoomID = CType(cboRoomSelect.Items(cboRoomSelect.SelectedIndex), DisplayItem).ID
+        intTemplateID = CType(cboRoomSelect.Items(cboRoomSelect.SelectedIndex), DisplayItem).Parameter
         intDefaultTemplateID = intTemplateID
 
         If intTemplateID = -1 Then
@@ -1411,7 +1411,7 @@ Public Class frmEventDetails
     ''' that event, because intInfoID now points to it.
     ''' </summary>
     Private Sub cboDailyEvents_SelectedIndexChanged_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboDailyEvents.SelectedIndexChanged
-        intInfoID = CType(cboDailyEvents.Items(cboDailyEvents.SelectedIndex), ListItem).ID
+        intInfoID = CType(cboDailyEvents.Items(cboDailyEvents.SelectedIndex), DisplayItem).ID
         InitForm()
         FillForm(intInfoID)
     End Sub
@@ -1423,7 +1423,7 @@ Public Class frmEventDetails
     ''' </summary>
     Private Sub cboTemplateSelect_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboTemplateSelect.SelectedIndexChanged
 
-        intTemplateID = CType(cboTemplateSelect.Items(cboTemplateSelect.SelectedIndex), ListItem).ID
+        intTemplateID = CType(cboTemplateSelect.Items(cboTemplateSelect.SelectedIndex), DisplayItem).ID
 
         If intTemplateID = intDefaultTemplateID Then
             chkDefaultTemplate.Checked = True
@@ -1525,7 +1525,7 @@ Public Class frmEventDetails
 
                 Using custCommand As SqlClient.SqlCommand = New SqlClient.SqlCommand(selectSQL, objDBCN)
 
-                    custCommand.Parameters.Add(New SqlClient.SqlParameter("@CustomerID", SqlDbType.Int)).Value = CType(cboCustomers.Items(cboCustomers.SelectedIndex), ListItem).ID
+                    custCommand.Parameters.Add(New SqlClient.SqlParameter("@CustomerID", SqlDbType.Int)).Value = CType(cboCustomers.Items(cboCustomers.SelectedIndex), DisplayItem).ID
 
                     Using custReader As SqlClient.SqlDataReader = custCommand.ExecuteReader
 

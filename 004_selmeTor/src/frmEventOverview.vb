@@ -908,7 +908,7 @@ Public Class frmEventOverview
 
             Dim frmWait As New frmPleaseWait
             frmWait.StartPosition = FormStartPosition.CenterScreen
-            Dim Displays As New talvaTix.viewMAXScreen.Displays(frmMain.bolLicenseValid, frmMain.strDoNotShow, frmMain.bolShowNextEvent, frmMain.intPreStart, frmMain.intPostEnd, frmMain.intQuality, frmMain.intBrightness, frmMain.viewMAXModule, frmMain.dblDefaultStartTime, frmMain.dblDefaultEndTime, strDBConnection)
+            Dim Displays As New talvaTix.belvaRaScreen.Displays(frmMain.bolLicenseValid, frmMain.strDoNotShow, frmMain.bolShowNextEvent, frmMain.intPreStart, frmMain.intPostEnd, frmMain.intQuality, frmMain.intBrightness, frmMain.viewMAXModule, frmMain.dblDefaultStartTime, frmMain.dblDefaultEndTime, strDBConnection)
 
             frmWait.Show("Creating Room Boards")
             Displays.UpdateRoomBoards()

@@ -95,7 +95,7 @@ Public Class frmInfoText
         Dim sqlConn As SqlConnection
         Dim sqlRead As SqlDataReader = Nothing
         Dim strSQL As String
-        Dim objItem As ListItem
+        Dim objItem As DisplayItem
 
         Try
             sqlConn = New SqlConnection(strDBConnection)
@@ -114,7 +114,7 @@ Public Class frmInfoText
             sqlRead = sqlCmd.ExecuteReader
             clbDisplays.Items.Clear()
             While sqlRead.Read
-                objItem = New ListItem(sqlRead("Name").ToString, CInt(sqlRead("ID")))
+                objItem = New DisplayItem(sqlRead("Name").ToString, CInt(sqlRead("ID")))
                 clbDisplays.Items.Add(objItem)
             End While
             ' The first display is selected, not checked.
@@ -308,7 +308,7 @@ Public Class frmInfoText
         End If
         ' After a change the screens no longer match the data. PDupdated(False) highlights the
         ' build button; UpdateConfig(1) in BuildDisplays is the counterpart after a rebuild.
-        viewMAXScreen.Displays.UpdateConfig(0)
+        belvaRaScreen.Displays.UpdateConfig(0)
         PDupdated(False)
     End Sub
 
@@ -426,7 +426,7 @@ Public Class frmInfoText
                 For iCount = 0 To clbDisplays.Items.Count - 1
                     ' Scans the whole list for each linked terminal. Terminals that are not listed
                     ' stay unchecked.
-                    If CInt(sqlReader("TerminalID")) = CType(clbDisplays.Items(iCount), ListItem).ID Then clbDisplays.SetItemChecked(iCount, True)
+                    If CInt(sqlReader("TerminalID")) = CType(clbDisplays.Items(iCount), DisplayItem).ID Then clbDisplays.SetItemChecked(iCount, True)
                 Next
             End While
 
@@ -490,7 +490,7 @@ Public Class frmInfoText
             ' One schedule row is written per checked terminal. All rows share the same interval
             ' and are published immediately.
             For Each intiCount In clbDisplays.CheckedIndices
-                intTerminalID = CType(clbDisplays.Items(intiCount), ListItem).ID
+                intTerminalID = CType(clbDisplays.Items(intiCount), DisplayItem).ID
                 sqlCmd = New SqlCommand(strSQL, sqlConn)
                 With sqlCmd
                     .Parameters.Add(New SqlParameter("@NVInfoTextID", SqlDbType.Int)).Value = intInfoTextID
@@ -503,7 +503,7 @@ Public Class frmInfoText
                 sqlCmd.Dispose()
             Next
 
-            viewMAXScreen.Displays.UpdateInfoText(1)
+            belvaRaScreen.Displays.UpdateInfoText(1)
 
         Catch ex As Exception
             System.Console.WriteLine(ex.ToString)
@@ -628,7 +628,7 @@ Public Class frmInfoText
         ClearForm()
         FillInfoTextSchedule(dtpSelectDate.Value)
         ' Same follow-up as after a save: the screens are out of date until the next build.
-        viewMAXScreen.Displays.UpdateConfig(0)
+        belvaRaScreen.Displays.UpdateConfig(0)
         PDupdated(False)
     End Sub
 
@@ -704,11 +704,11 @@ Public Class frmInfoText
     Private Sub BuildDisplays()
         ' creates public display
         Dim frmPleaseWait As frmPleaseWait
-        Dim objViewMAXDisplay As viewMAXScreen.Displays
+        Dim objViewMAXDisplay As belvaRaScreen.Displays
         Try
             frmPleaseWait = New frmPleaseWait
             frmPleaseWait.StartPosition = FormStartPosition.CenterScreen
-            objViewMAXDisplay = New viewMAXScreen.Displays( _
+            objViewMAXDisplay = New belvaRaScreen.Displays( _
                                         frmMain.bolLicenseValid, _
                                         frmMain.strDoNotShow, _
                                         frmMain.bolShowNextEvent, _
@@ -721,16 +721,16 @@ Public Class frmInfoText
                                         frmMain.dblDefaultEndTime, _
                                         strDBConnection)
             frmPleaseWait.Show("Creating Room Boards")
-            viewMAXScreen.Displays.UpdateRoomBoards()
+            belvaRaScreen.Displays.UpdateRoomBoards()
             frmPleaseWait.Show("Creating Public Display")
-            viewMAXScreen.Displays.UpdatePublicDisplays(intDaysInAdvance)
+            belvaRaScreen.Displays.UpdatePublicDisplays(intDaysInAdvance)
             frmPleaseWait.Show("Creating Group Display")
-            viewMAXScreen.Displays.UpdateGroupDisplays(intDaysInAdvance)
+            belvaRaScreen.Displays.UpdateGroupDisplays(intDaysInAdvance)
             frmPleaseWait.Show("Creating Display Cluster")
-            viewMAXScreen.Displays.UpdateClusterDisplays(intDaysInAdvance)
-            viewMAXScreen.Displays.UpdateConfig(1)
+            belvaRaScreen.Displays.UpdateClusterDisplays(intDaysInAdvance)
+            belvaRaScreen.Displays.UpdateConfig(1)
             PDupdated(True)
-            viewMAXScreen.Displays.ResetRooms()
+            belvaRaScreen.Displays.ResetRooms()
             frmPleaseWait.Close()
             Me.Show()
         Catch ex As Exception

@@ -47,7 +47,7 @@ Public Class frmPictureSelect
 
             cmd = New SqlCommand(strSQL, conn)
             rdr = cmd.ExecuteReader()
-            Dim item As ListItem
+            Dim item As DisplayItem
 
             ' Clear do I need this I dont think so 
             cbTerminal.Items.Clear()
@@ -57,7 +57,7 @@ Public Class frmPictureSelect
             While rdr.Read
 
 
-                item = New ListItem(rdr("Name").ToString(), CInt(rdr("ID")))
+                item = New DisplayItem(rdr("Name").ToString(), CInt(rdr("ID")))
                 cbTerminal.Items.Add(item)
             End While
             rdr.Close()
@@ -352,7 +352,7 @@ Public Class frmPictureSelect
         ' dropped. The value is quoted by PrepareStr.
         FTPTaskList.DateTime_From = PrepareStr(Dt_Date.Text & " " & Dt_time.Text)
         If cbTerminal.SelectedIndex >= 0 Then
-            FTPTaskList.DisplayID = CType(cbTerminal.Items(cbTerminal.SelectedIndex), ListItem).ID
+            FTPTaskList.DisplayID = CType(cbTerminal.Items(cbTerminal.SelectedIndex), DisplayItem).ID
         End If
         FTPTaskList.Note = TxtBoxPictPath.Text
     End Sub
@@ -361,12 +361,12 @@ Public Class frmPictureSelect
     Private Sub FindItemByID(ByVal cbCombo As System.Windows.Forms.ComboBox, ByVal strID As String)
         Dim bGotit As Boolean
         Dim i As Integer
-        Dim li As New ListItem
+        Dim li As New DisplayItem
 
         ' The search stops at the first item whose ID matches. strID must be numeric, or CInt
         ' throws.
         Do While Not bGotit And i <= (cbCombo.Items.Count - 1)
-            li = CType(cbCombo.Items(i), ListItem)
+            li = CType(cbCombo.Items(i), DisplayItem)
             If li.ID = CInt(strID) Then
                 cbCombo.SelectedIndex = i
                 bGotit = True
@@ -384,7 +384,7 @@ Public Class frmPictureSelect
     Private Sub cbTerminal_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbTerminal.SelectedIndexChanged
         ' A cleared selection (-1) keeps the previously chosen display ID.
         If cbTerminal.SelectedIndex >= 0 Then
-            FTPTaskList.DisplayID = CType(cbTerminal.Items(cbTerminal.SelectedIndex), ListItem).ID
+            FTPTaskList.DisplayID = CType(cbTerminal.Items(cbTerminal.SelectedIndex), DisplayItem).ID
         End If
     End Sub
 

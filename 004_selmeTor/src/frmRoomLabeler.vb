@@ -3,7 +3,7 @@ Option Explicit On
 
 Imports System.Data.SqlClient
 Imports System.IO
-Imports talvaTix.belvaRaScreen
+Imports talvaTix.viewMAXScreen
 
 ''' <summary>
 ''' Dialog for the room in intRoomID, which must be set before Load runs. It edits five static texts
@@ -31,7 +31,7 @@ Public Class frmRoomLabeler
     ''' Field initializers run when the form is constructed, so these hold frmMain's values from
     ''' that moment.
     ''' </summary>
-    Private strModule As String = frmMain.belvaRaModule
+    Private strModule As String = frmMain.viewMAXModule
     Private strDBConnection As String = frmMain.strDBConnection
 
     Public Sub New()

@@ -51,11 +51,11 @@ Public Class frmRoomSetup
 
             ' The first entry always has ID -1. AddRoom and UpdateRoom turn -1 into NULL for
             ' NVTemplateID, so index 0 means "no template".
-            Dim iItem As New ListItem("--- none ---", -1)
+            Dim iItem As New DisplayItem("--- none ---", -1)
             cboSelectTemplate.Items.Add(iItem)
 
             While drdData.Read
-                iItem = New ListItem(CType(drdData.Item("Name").ToString, String), _
+                iItem = New DisplayItem(CType(drdData.Item("Name").ToString, String), _
                                      CType(drdData.Item("ID"), Integer))
                 cboSelectTemplate.Items.Add(iItem)
             End While
@@ -584,11 +584,11 @@ Public Class frmRoomSetup
             ' An ID of 0 leaves the combo selection as it is.
             If intID = 0 Then Exit Sub
             Dim i As Integer
-            Dim iItem As New ListItem
+            Dim iItem As New DisplayItem
             cboCombo.Refresh()
             i = 0
             While Not bolFound And i <= cboCombo.Items.Count - 1
-                iItem = CType(cboCombo.Items(i), ListItem)
+                iItem = CType(cboCombo.Items(i), DisplayItem)
                 If iItem.ID = intID Then
                     cboCombo.SelectedIndex = i
                     bolFound = True
@@ -651,8 +651,8 @@ Public Class frmRoomSetup
 
     Private Sub cboSelectTemplate_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboSelectTemplate.SelectedIndexChanged
         bolChanged = True
-        ' ListItem.ID holds -1 for the none entry, otherwise the NVTemplate ID.
-        If cboSelectTemplate.SelectedIndex <> -1 Then intTemplateID = CType(cboSelectTemplate.Items(cboSelectTemplate.SelectedIndex), ListItem).ID
+        ' DisplayItem.ID holds -1 for the none entry, otherwise the NVTemplate ID.
+        If cboSelectTemplate.SelectedIndex <> -1 Then intTemplateID = CType(cboSelectTemplate.Items(cboSelectTemplate.SelectedIndex), DisplayItem).ID
     End Sub
 
     Private Function IsValidForm() As Boolean

@@ -323,7 +323,7 @@ Public Class frmUserSetup
 
         Dim Found As Boolean
         Dim i As Integer
-        Dim it As New ListItem
+        Dim it As New DisplayItem
 
         Try
             ' An Integer compared with Nothing compares with 0, so ID 0 is never searched for.

@@ -64,6 +64,16 @@ Public Class DesignObjectDataAccess
         Public ObjectDates As DesignObjectData()
 
         ''' <summary>
+        ''' Takes the data of every label of doaLabels, in list order.
+        ''' </summary>
+        Public Sub New(ByVal doaLabels As DesignObjectArray)
+            ReDim ObjectDates(doaLabels.Count - 1)
+            For i As Integer = 0 To doaLabels.Count - 1
+                ObjectDates(i) = New DesignObjectData(doaLabels(i))
+            Next i
+        End Sub
+
+        ''' <summary>
         ''' The entry at position i is applied to doaLabel(i), so this relies on doaLabel being
         ''' empty beforehand. Otherwise entries land on labels that already existed.
         ''' </summary>
