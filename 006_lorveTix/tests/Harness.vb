@@ -54,9 +54,15 @@ Friend Module Harness
     ''' <summary>One stand-in for the whole run, with 004's update.sql schema; it stops with the process.</summary>
     Private Sub StartDatabase()
         Server = SqlStub.SqlStubServer.Start()
-        AddHandler AppDomain.CurrentDomain.ProcessExit, Sub() Server.Dispose()
+        AtEnd(Sub() Server.Dispose())
         Server.RunScript(Path.Combine(AppContext.BaseDirectory, "update.sql"))
         ConnectionString = Server.ConnectionString()
+    End Sub
+
+    ''' <summary>At the end of the run: xunit unloads the tests' AppDomain, or the process ends.</summary>
+    Private Sub AtEnd(ByVal stopIt As Action)
+        AddHandler AppDomain.CurrentDomain.DomainUnload, Sub() stopIt()
+        AddHandler AppDomain.CurrentDomain.ProcessExit, Sub() stopIt()
     End Sub
 
     Friend Sub Exec(ByVal strSQL As String, ByVal ParamArray args() As Object)
@@ -146,7 +152,7 @@ Friend Module Harness
                                                    "anonymous_enable=YES", "no_anon_password=YES", "local_enable=NO", "anon_root=" & FtpRoot,
                                                    "seccomp_sandbox=NO", "secure_chroot_dir=/var/run/vsftpd/empty") & vbLf)
             FtpServer = Process.Start(New ProcessStartInfo("vsftpd", strConf) With {.UseShellExecute = False})
-            AddHandler AppDomain.CurrentDomain.ProcessExit, Sub() If Not FtpServer.HasExited Then FtpServer.Kill()
+            AtEnd(Sub() If Not FtpServer.HasExited Then FtpServer.Kill())
             Pump(Function()
                      Try
                          Using client As New Net.Sockets.TcpClient("127.0.0.1", FtpPort)
