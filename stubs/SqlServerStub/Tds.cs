@@ -278,7 +278,7 @@ namespace SqlServerStub
         {
             var se = e as SqlError;
             Error(se?.Number ?? 50000, e.Message);
-            if (se == null) Console.Error.WriteLine("SQL error: " + e.Message);
+            Console.Error.WriteLine("SQL error " + (se?.Number ?? 50000) + ": " + (se == null ? e.ToString() : e.Message));
             WriteDone(doneToken, 2, 0, 0);
         }
 
