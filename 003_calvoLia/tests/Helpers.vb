@@ -2,7 +2,12 @@ Imports System.Configuration
 Imports System.Data.SqlClient
 Imports System.IO
 Imports System.Reflection
+Imports System.Drawing
+Imports System.Windows.Forms
 Imports SqlStub
+
+' Mono's WinForms takes one window thread at a time: the test classes run one after another.
+<Assembly: Xunit.CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>One SQL Server stand-in per test class; each test gets its own viewMAX database from 004's update.sql.</summary>
 Public Class DbFixture
@@ -17,7 +22,7 @@ Public Class DbFixture
         Return Srv.ConnectionString(strName)
     End Function
 
-    Public Sub Dispose() Implements IDisposable.Dispose
+    Public Overridable Sub Dispose() Implements IDisposable.Dispose
         Srv.Dispose()
     End Sub
 End Class
@@ -67,16 +72,55 @@ Public Module H
         CallM(f, "OnUploadTimer", Nothing, Nothing)
     End Sub
 
-    Public Function Sql(ByVal cs As String, ByVal strSQL As String) As Object
+    ''' <summary>Runs one statement; values go in as @p0, @p1, ...</summary>
+    Public Function Sql(ByVal cs As String, ByVal strSQL As String, ByVal ParamArray values() As Object) As Object
         Using c As New SqlConnection(cs)
             c.Open()
             Using cmd As New SqlCommand(strSQL, c)
+                For i As Integer = 0 To values.Length - 1
+                    cmd.Parameters.AddWithValue("@p" & i, values(i))
+                Next
                 Return cmd.ExecuteScalar()
             End Using
         End Using
     End Function
 
+    ''' <summary>Pumps the window's messages (job threads log through Invoke) until the job has logged its end
+    ''' (complete or failed); returns the job's "Status,Counter", or "gone" when its row was deleted.</summary>
+    Public Function WaitJob(ByVal cs As String, ByVal intJob As Integer) As String
+        Dim datEnd As Date = Now.AddSeconds(30)
+        While Sql(cs, "select count(*) from NVLog where LogDetails like @p0 or LogDetails like @p1", "Task #C" & intJob & " %: complete", "Task #C" & intJob & " %: failed (%") = 0 AndAlso Now < datEnd
+            Application.DoEvents()
+            Threading.Thread.Sleep(50)
+        End While
+        Return If(Sql(cs, "select Status + ',' + convert(varchar, Counter) from NVFTPUpload where ID = @p0", intJob), "gone")
+    End Function
+
+    Public Function Jpeg(ByVal col As Color) As Byte()
+        Using bmp As New Bitmap(8, 8), ms As New MemoryStream
+            Using g As Graphics = Graphics.FromImage(bmp)
+                g.Clear(col)
+            End Using
+            bmp.Save(ms, Imaging.ImageFormat.Jpeg)
+            Return ms.ToArray
+        End Using
+    End Function
+
+    ''' <summary>A connected terminal (Status 2) of the given protocol and address, and a default connector.</summary>
+    Public Function AddTerminal(ByVal cs As String, ByVal intProtocol As Integer, ByVal strAddress As String) As Integer
+        Sql(cs, "update NVConfig set CurrentDate = getdate()")
+        Sql(cs, "insert into NVConnectors (Name, Description, IsDefault, TimeOut, Interval, Retries, IgnoreStatus, CheckInterval, MaxThreads, NotUseProxy, NoFTPJobs, NoFTPPassiveMode, MonitorConnector, WebServerEnabled, WebServerPort, WebServerBasePath, WebServerBaseDirectory) values ('Lobby', 'd', 1, 10, 5, 3, 0, 5, 10, 1, 0, 0, 0, 0, 8030, 'viewMAX', '/tmp')")
+        Sql(cs, "insert into NVTerminal (Name, IP_Add, Login, Password, Protocol, Status, Rotate, Res_Horizontal, Res_Vertical, HTMLReload, EnableStatusLED, NVConnectorID, VirtualID, UseDefaultExportPath) values ('Hall', @p0, 'ftp', 'x', @p1, 2, 0, 1920, 1080, 30, 0, 0, '7', 1)", strAddress, intProtocol)
+        Return Sql(cs, "select max(ID) from NVTerminal")
+    End Function
+
+    ''' <summary>A due job (NVFTPUpload row) of the given type for the terminal; returns its ID.</summary>
+    Public Function AddJob(ByVal cs As String, ByVal intType As Integer, ByVal intTerminal As Integer, Optional ByVal intImage As Integer = 0, Optional ByVal intSequence As Integer = 0, Optional ByVal intMovie As Integer = 0, Optional ByVal strXML As String = Nothing) As Integer
+        Sql(cs, "insert into NVFTPUpload (Type, NVTerminalID, NVImageID, NVSequenceID, NVMovieID, NVInfoBoardID, Status, Counter, DateTime_From, ParameterXML) values (@p0, @p1, @p2, @p3, @p4, 0, 'N', 0, dateadd(minute, -1, getdate()), @p5)", intType, intTerminal, intImage, intSequence, intMovie, If(strXML, DBNull.Value))
+        Return Sql(cs, "select max(ID) from NVFTPUpload")
+    End Function
+
     Public Function Text(ByVal f As Object, ByVal strControl As String) As String
-        Return CType(GetF(f, strControl), System.Windows.Forms.Control).Text
+        Return CType(GetF(f, strControl), Control).Text
     End Function
 End Module
