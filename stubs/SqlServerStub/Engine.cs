@@ -13,7 +13,7 @@ namespace SqlServerStub
     {
         public Dictionary<string, object> Vars = new Dictionary<string, object>(StringComparer.OrdinalIgnoreCase);
         public IResults Out;
-        public bool InProc, NoCount, Returned, Break;
+        public bool InProc, NoCount, Returned, Break, Continue;
         public int? Return;
     }
 
@@ -82,7 +82,7 @@ namespace SqlServerStub
             switch (s.Kind)
             {
                 case "BLOCK":
-                    foreach (var x in s.Body) { Run(x, c); if (c.Returned || c.Break) break; }
+                    foreach (var x in s.Body) { Run(x, c); if (c.Returned || c.Break || c.Continue) break; }
                     return;
                 case "IF":
                     if (Cond(s.T, c)) { if (s.Then != null) Run(s.Then, c); }
@@ -92,6 +92,7 @@ namespace SqlServerStub
                     for (int n = 0; n < 1000000 && !c.Returned && Cond(s.T, c); n++)
                     {
                         if (s.Then != null) Run(s.Then, c);
+                        c.Continue = false;
                         if (c.Break) { c.Break = false; break; }
                     }
                     return;
@@ -123,7 +124,8 @@ namespace SqlServerStub
                     c.Returned = true;
                     return;
                 case "BREAK": c.Break = true; return;
-                case "PRINT": case "USE": case "COMMIT": case "ROLLBACK": case "CONTINUE": case "GRANT": case "DENY": case "REVOKE": return;
+                case "CONTINUE": c.Continue = true; return;
+                case "PRINT": case "USE": case "COMMIT": case "ROLLBACK": case "GRANT": case "DENY": case "REVOKE": return;
                 case "BEGIN": return; // BEGIN TRAN
                 case "EXEC": case "EXECUTE": Execute(t, c); return;
                 case "TRUNCATE": RunSql("DELETE FROM " + t[2].S, c, 0xC4); return;
@@ -451,22 +453,20 @@ namespace SqlServerStub
             lock (ProcCache)
                 if (!ProcCache.TryGetValue(src, out proc)) ProcCache[src] = proc = ParseProc(src);
             var c = new Ctx { Out = o, InProc = true };
+            var bound = new Dictionary<RpcParam, string>();
             for (int i = 0; i < proc.ps.Count; i++)
             {
                 var decl = proc.ps[i];
                 var arg = ps.FirstOrDefault(p => p.Name != null && p.Name.Length > 0 && string.Equals(p.Name.StartsWith("@") ? p.Name : "@" + p.Name, decl.name, StringComparison.OrdinalIgnoreCase))
                           ?? (i < ps.Count && string.IsNullOrEmpty(ps[i].Name) ? ps[i] : null);
+                if (arg != null) bound[arg] = decl.name;
                 if (arg != null && !(arg.Value is DBNull && decl.def != null && arg.Name == null)) c.Vars[decl.name] = arg.Value is DBNull ? null : arg.Value;
                 else if (decl.def != null) c.Vars[decl.name] = Eval(decl.def, c);
                 else throw new SqlError(201, "Procedure or function '" + name + "' expects parameter '" + decl.name + "', which was not supplied.");
             }
             foreach (var s in proc.body) { Run(s, c); if (c.Returned) break; }
             foreach (var p in ps)
-                if (p.Output)
-                {
-                    var key = p.Name == null ? null : p.Name.StartsWith("@") ? p.Name : "@" + p.Name;
-                    if (key != null && c.Vars.TryGetValue(key, out var v)) p.Value = v;
-                }
+                if (p.Output && bound.TryGetValue(p, out var key)) p.Value = c.Vars.GetValueOrDefault(key);
             return c.Return ?? 0;
         }
 
