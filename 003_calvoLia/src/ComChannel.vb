@@ -426,10 +426,9 @@ Public Class ComChannel
                                                 bolTaskFail = Not myHTML.GenerateIndexHTML()
                                             End If
 
-                                            ' This runs even when an earlier step failed, and its
-                                            ' result replaces bolTaskFail, so the outcome of this
-                                            ' task is decided by UploadSingle alone.
-                                            bolTaskFail = Not myHTML.UploadSingle(Me.intJobID)
+                                            If bolTaskFail = False Then
+                                                bolTaskFail = Not myHTML.UploadSingle(Me.intJobID)
+                                            End If
                                             myHTML = Nothing
 
                                         Case Protocol.vmEPOP
@@ -560,7 +559,7 @@ Public Class ComChannel
                                                                         userCred, _
                                                                         intTerminalID, _
                                                                         reader("TerminalName").ToString, _
-                                                                        strDefaultExportPath, _
+                                                                        strLogFile, _
                                                                         False, _
                                                                         strDBConnection)
 

@@ -117,7 +117,10 @@ Public Class vmMedia
 
             iciByte = GetEncoderInfo("image/jpeg")
 
-            bmpImage.Save(strTarget, iciByte, eprGeneral_Parameter)
+            ' Saved through a FileStream, so the path is opened by the runtime (which maps "\" under Mono) and not by GDI+.
+            Using fsTarget As New IO.FileStream(strTarget, IO.FileMode.Create)
+                bmpImage.Save(fsTarget, iciByte, eprGeneral_Parameter)
+            End Using
             bmpImage.Dispose()
         Catch exError As Exception
             Console.WriteLine(exError.ToString)

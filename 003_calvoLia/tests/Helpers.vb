@@ -96,6 +96,16 @@ Public Module H
         Return If(Sql(cs, "select Status + ',' + convert(varchar, Counter) from NVFTPUpload where ID = @p0", intJob), "gone")
     End Function
 
+    ''' <summary>An HTTP GET on another thread while this one pumps the window's messages (the web server logs through Invoke).</summary>
+    Public Function Fetch(ByVal strUrl As String) As String
+        Dim t = Threading.Tasks.Task.Run(Function() New Net.WebClient().DownloadString(strUrl))
+        While Not t.IsCompleted
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        End While
+        Return t.Result
+    End Function
+
     Public Function Jpeg(ByVal col As Color) As Byte()
         Using bmp As New Bitmap(8, 8), ms As New MemoryStream
             Using g As Graphics = Graphics.FromImage(bmp)
