@@ -298,6 +298,31 @@ namespace SqlServerStub
                 {
                     var fromToks = t.Skip(from + 1).Take((where > 0 ? where : t.Count) - from - 1).ToList();
                     string real = ResolveTable(fromToks, target);
+                    // target first in FROM, then INNER JOIN x ON c ... or , x ...: UPDATE target AS alias SET ... FROM x ... WHERE c AND w
+                    int k = fromToks.Count > 0 && fromToks[0].Is(real ?? "") ? 1 : -1;
+                    if (k == 1 && k < fromToks.Count && fromToks[k].Is("AS")) k++;
+                    string alias = k > 0 && k < fromToks.Count && fromToks[k].K == K.Word && !NotAlias.Contains(fromToks[k].S) ? fromToks[k++].S : real;
+                    if (k > 0 && k < fromToks.Count && string.Equals(Unquote(alias), Unquote(target), StringComparison.OrdinalIgnoreCase))
+                    {
+                        string cond = null; var rest = fromToks.Skip(k).ToList();
+                        if (rest[0].K == K.Comma) rest.RemoveAt(0);
+                        else if (rest[0].Is("JOIN") || (rest[0].Is("INNER") && rest.Count > 1 && rest[1].Is("JOIN")))
+                        {
+                            rest.RemoveRange(0, rest[0].Is("JOIN") ? 1 : 2);
+                            int on = Find(rest, "ON");
+                            int end = on + 1; while (end < rest.Count && !(rest[end].Is("JOIN") || rest[end].Is("INNER") || rest[end].Is("LEFT") || rest[end].Is("RIGHT") || rest[end].Is("CROSS") || rest[end].Is("FULL"))) end++;
+                            if (on > 0) { cond = Join(rest.Skip(on + 1).Take(end - on - 1)); rest.RemoveRange(on, end - on); }
+                        }
+                        else rest = null;
+                        if (rest != null && rest.Count > 0)
+                        {
+                            var conds = new List<string>();
+                            if (cond != null) conds.Add("(" + cond + ")");
+                            if (where > 0) conds.Add("(" + Join(t.Skip(where + 1)) + ")");
+                            return "UPDATE " + real + (alias != real ? " AS " + alias : "") + " SET " + Join(t.Skip(set + 1).Take(from - set - 1)) + " FROM " + Join(rest)
+                                + (conds.Count > 0 ? " WHERE " + string.Join(" AND ", conds) : "");
+                        }
+                    }
                     if (real != null)
                     {
                         var sb = new StringBuilder("UPDATE " + real + " AS __u SET " + Join(t.Skip(set + 1).Take(from - set - 1)));

@@ -49,6 +49,7 @@ namespace SqlServerStub
         readonly MemoryStream outBuf = new MemoryStream();
         bool inRpc;
         static readonly byte[] Collation = { 0x09, 0x04, 0xD0, 0x00, 0x34 };
+        static readonly Encoding Ansi = CodePagesEncodingProvider.Instance.GetEncoding(1252);
 
         public TdsSession(Stream s, string dataDir) { net = s; this.dataDir = dataDir; }
 
@@ -403,7 +404,7 @@ namespace SqlServerStub
                         }
                         if (data == null) return null;
                         if (bin) return data;
-                        return type == 0xE7 || type == 0xEF ? Encoding.Unicode.GetString(data) : Encoding.Latin1.GetString(data);
+                        return type == 0xE7 || type == 0xEF ? Encoding.Unicode.GetString(data) : Ansi.GetString(data);
                     }
                 case 0x22: case 0x23: case 0x63:
                     {
@@ -413,7 +414,7 @@ namespace SqlServerStub
                         len = BitConverter.ToInt32(m, p); p += 4;
                         if (len == -1) return null;
                         var data = new byte[len]; Buffer.BlockCopy(m, p, data, 0, len); p += len;
-                        return type == 0x22 ? data : type == 0x63 ? Encoding.Unicode.GetString(data) : Encoding.Latin1.GetString(data);
+                        return type == 0x22 ? data : type == 0x63 ? Encoding.Unicode.GetString(data) : Ansi.GetString(data);
                     }
                 default: throw new SqlError(8016, "The stand-in does not read RPC parameters of TDS type 0x" + type.ToString("X2"));
             }
