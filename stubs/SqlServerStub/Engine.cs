@@ -125,6 +125,14 @@ namespace SqlServerStub
                     return;
                 case "BREAK": c.Break = true; return;
                 case "CONTINUE": c.Continue = true; return;
+                case "RAISERROR": case "THROW":
+                    {
+                        var args = Sql.SplitCommas(t, t.Count > 1 && t[1].K == K.LP ? 2 : 1, t.Count > 1 && t[1].K == K.LP ? Sql.Close(t, 1) : t.Count);
+                        int mi = f == "THROW" ? 1 : 0;
+                        if (args.Count <= mi || args[0].Count == 0) throw new SqlError(50000, "THROW");
+                        if (f == "RAISERROR" && args.Count > 1 && Types.ToLong(Eval(args[1], c)) < 11) return;
+                        throw new SqlError(f == "THROW" ? (int)Types.ToLong(Eval(args[0], c)) : 50000, Types.ToText(Eval(args[mi], c)));
+                    }
                 case "PRINT": case "USE": case "COMMIT": case "ROLLBACK": case "GRANT": case "DENY": case "REVOKE": return;
                 case "BEGIN": return; // BEGIN TRAN
                 case "EXEC": case "EXECUTE": Execute(t, c); return;

@@ -113,7 +113,7 @@ namespace SqlServerStub
         // ---------------- statements ----------------
         static readonly HashSet<string> Starts = new HashSet<string>(StringComparer.OrdinalIgnoreCase)
         { "SELECT", "INSERT", "UPDATE", "DELETE", "CREATE", "DROP", "ALTER", "EXEC", "EXECUTE", "DECLARE", "SET", "IF", "BEGIN",
-          "RETURN", "PRINT", "WHILE", "USE", "TRUNCATE", "COMMIT", "ROLLBACK", "BREAK", "CONTINUE", "GRANT", "DENY", "REVOKE" };
+          "RETURN", "PRINT", "WHILE", "USE", "TRUNCATE", "COMMIT", "ROLLBACK", "BREAK", "CONTINUE", "GRANT", "DENY", "REVOKE", "RAISERROR", "THROW" };
 
         public static List<Stmt> Parse(List<Tok> t)
         {
