@@ -50,6 +50,11 @@ Public Module H
         ' A fresh process: the database counts as offline until the first tick (a Shared field).
         GetType(calvoLia.frmMain).GetField("bolDBStatus", Any).SetValue(Nothing, False)
         Dim f As New calvoLia.frmMain
+        ' Closing the test's window ends its timers, as the end of the program would.
+        AddHandler f.Disposed, Sub()
+                                   CType(GetF(f, "timCheckDevices"), Timers.Timer).Dispose()
+                                   CType(GetF(f, "timUpload"), Timers.Timer).Dispose()
+                               End Sub
         f.Show()
         ' No command-line argument: the default connector row.
         f.strComLine = New String() {"calvoLia.exe"}
