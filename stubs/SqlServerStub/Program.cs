@@ -1,6 +1,6 @@
 // Stand-in for Microsoft SQL Server for this project's code: the program. Listens for TDS on a TCP port (default 1433)
 // and answers SQL Browser (SSRP) look-ups on UDP 1434 for any instance name with that port.
-// Start: dotnet SqlServerStub.dll --port 1433 --data ./sqldata
+// Start: dotnet SqlServerStub.dll --port 1433 --data ./sqldata [--parent PID: exit when that process ends]
 using System;
 using System.IO;
 using System.Net;
@@ -19,6 +19,7 @@ namespace SqlServerStub
             {
                 if (args[i] == "--port") port = int.Parse(args[++i]);
                 else if (args[i] == "--data") data = args[++i];
+                else if (args[i] == "--parent") Watch(int.Parse(args[++i]));
             }
             data = Path.GetFullPath(data);
             Directory.CreateDirectory(data);
@@ -33,6 +34,20 @@ namespace SqlServerStub
                 client.NoDelay = true;
                 new Thread(() => new TdsSession(client.GetStream(), data).Run()) { IsBackground = true }.Start();
             }
+        }
+
+        /// <summary>Ends this process when the process that started it (a test run) has gone.</summary>
+        static void Watch(int pid)
+        {
+            new Thread(() =>
+            {
+                while (true)
+                {
+                    Thread.Sleep(1000);
+                    try { using var p = System.Diagnostics.Process.GetProcessById(pid); if (p.HasExited) Environment.Exit(0); }
+                    catch (ArgumentException) { Environment.Exit(0); }
+                }
+            }) { IsBackground = true }.Start();
         }
 
         /// <summary>SSRP: answers an instance look-up (0x02, 0x03, 0x04 + name) with this server's TCP port.</summary>

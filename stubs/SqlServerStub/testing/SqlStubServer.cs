@@ -31,7 +31,7 @@ namespace SqlStub
             var l = new TcpListener(IPAddress.Loopback, 0); l.Start(); s.Port = ((IPEndPoint)l.LocalEndpoint).Port; l.Stop();
             s.DataDir = Path.Combine(Path.GetTempPath(), "sqlstub-" + Guid.NewGuid().ToString("N"));
             Directory.CreateDirectory(s.DataDir);
-            s.proc = Run("dotnet", "\"" + dll + "\" --port " + s.Port + " --data \"" + s.DataDir + "\"", false);
+            s.proc = Run("dotnet", "\"" + dll + "\" --port " + s.Port + " --data \"" + s.DataDir + "\" --parent " + Process.GetCurrentProcess().Id, false);
             for (int i = 0; i < 300; i++)
             {
                 try { using (var c = new TcpClient()) { c.Connect(IPAddress.Loopback, s.Port); return s; } }

@@ -34,7 +34,7 @@ Namespace Global.SqlStub
             l.Start() : s.Port = CType(l.LocalEndpoint, IPEndPoint).Port : l.Stop()
             s.DataDir = Path.Combine(Path.GetTempPath(), "sqlstub-" & Guid.NewGuid().ToString("N"))
             Directory.CreateDirectory(s.DataDir)
-            s.proc = Run("dotnet", """" & dll & """ --port " & s.Port & " --data """ & s.DataDir & """", False)
+            s.proc = Run("dotnet", """" & dll & """ --port " & s.Port & " --data """ & s.DataDir & """ --parent " & Process.GetCurrentProcess().Id, False)
             For i As Integer = 1 To 300
                 Try
                     Using c As New TcpClient()
