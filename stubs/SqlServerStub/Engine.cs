@@ -136,7 +136,10 @@ namespace SqlServerStub
                 case "PRINT": case "USE": case "COMMIT": case "ROLLBACK": case "GRANT": case "DENY": case "REVOKE": return;
                 case "BEGIN": return; // BEGIN TRAN
                 case "EXEC": case "EXECUTE": Execute(t, c); return;
-                case "TRUNCATE": RunSql("DELETE FROM " + t[2].S, c, 0xC4); return;
+                case "TRUNCATE":
+                    RunSql("DELETE FROM " + t[2].S, c, 0);
+                    ExecP("DELETE FROM sqlite_sequence WHERE name = @n COLLATE NOCASE", Sql.Unquote(t[2].S));
+                    return;
                 case "CREATE": case "ALTER": case "DROP":
                     if (Ddl(t, c)) return;
                     break;
