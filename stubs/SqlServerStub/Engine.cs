@@ -98,6 +98,7 @@ namespace SqlServerStub
                     return;
             }
             var t = s.T;
+            foreach (var x in t) if (x.K == K.Var) x.IsText = c.Vars.TryGetValue(x.S, out var xv) && xv is string;
             string f = s.First, second = t.Count > 1 ? t[1].U : "";
             switch (f)
             {
@@ -161,6 +162,7 @@ namespace SqlServerStub
         object Eval(List<Tok> expr, Ctx c)
         {
             var t = new List<Tok> { new Tok(K.Word, "SELECT") }; t.AddRange(expr);
+            foreach (var x in t) if (x.K == K.Var) x.IsText = c.Vars.TryGetValue(x.S, out var xv) && xv is string;
             using var cmd = Command(Sql.Translate(t), c);
             var r = cmd.ExecuteScalar();
             return r is DBNull ? null : r;
