@@ -282,8 +282,7 @@ namespace SqlServerStub
             {
                 var x = t.Where(k => !k.Is("CLUSTERED") && !k.Is("NONCLUSTERED")).ToList();
                 int lp = x.FindIndex(k => k.K == K.LP), rp = Sql.Close(x, lp);
-                var sql = Sql.Join(x.Take(rp + 1).Where(k => !k.Is("ASC") || true));
-                RunSql(sql, c, 0);
+                RunSql(Sql.Join(x.Take(rp + 1)), c, 0);
                 return true;
             }
             return false;
@@ -371,7 +370,6 @@ namespace SqlServerStub
                 if (it[0].Is("FOREIGN") || it[0].Is("CHECK")) continue;
                 cols.Add(ColumnDef(it, false, out bool id, out long s, out bool pk));
                 if (id) { identity = Sql.Unquote(it[0].S); seed = s; }
-                if (pk && id) { }
             }
             if (identity != null)
             {
@@ -444,13 +442,10 @@ namespace SqlServerStub
                     p.Value = v.Count == 1 && v[0].K == K.Word && !v[0].Is("NULL") && !v[0].Is("DEFAULT") ? v[0].S : v.Count == 1 && v[0].Is("DEFAULT") ? DBNull.Value : Eval(v, c);
                     ps.Add(p);
                 }
-            var sub = new Ctx { Out = c.Out, InProc = true };
-            int? ret = RunRpcNested(name, ps, c.Out);
+            int? ret = RunRpc(name, ps, c.Out);
             foreach (var (idx, v) in outVars) c.Vars[v] = ps[idx].Value;
             if (retVar != null) c.Vars[retVar] = (long)(ret ?? 0);
         }
-
-        int? RunRpcNested(string name, List<RpcParam> ps, IResults o) => RunRpc(name, ps, o);
 
         int? CallProc(string name, List<RpcParam> ps, IResults o)
         {

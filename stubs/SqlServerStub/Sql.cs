@@ -183,7 +183,6 @@ namespace SqlServerStub
                 }
                 st.T.Add(x); i++;
             }
-            if (st.First == "SELECT" || st.First == "INSERT") { }
             return st;
         }
 
