@@ -95,20 +95,20 @@ Public Class pushAdapi
             If exAuth.Message = "The operation has timed out" Then
 
                 frmMain.UpdateLog("Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & exAuth.ToString)
-                vmLog.WriteToDBLog("belvaRa Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & mHost & " TimeOut")
+                vmLog.WriteToDBLog("viewMAX Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & mHost & " TimeOut")
 
                 ' In debug mode the full exception reaches the screen a second time and also goes
                 ' to the database log.
                 If mDebugMode Then
                     frmMain.UpdateLog("Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & exAuth.ToString)
-                    vmLog.WriteToDBLog("belvaRa Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & exAuth.ToString)
+                    vmLog.WriteToDBLog("viewMAX Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & exAuth.ToString)
 
                 End If
 
             Else
 
                 frmMain.UpdateLog("Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & exAuth.ToString)
-                vmLog.WriteToDBLog("belvaRa Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & exAuth.ToString)
+                vmLog.WriteToDBLog("viewMAX Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & exAuth.ToString)
 
             End If
             ' Any failure, including one after some objects were already removed, returns False.
@@ -157,12 +157,12 @@ Public Class pushAdapi
             If exAuth.Message = "The operation has timed out" Then
 
                 frmMain.UpdateLog("Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & mHost & " TimeOut")
-                vmLog.WriteToDBLog("belvaRa Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & mHost & " TimeOut")
+                vmLog.WriteToDBLog("viewMAX Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & mHost & " TimeOut")
 
             Else
 
                 frmMain.UpdateLog("Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & exAuth.ToString)
-                vmLog.WriteToDBLog("belvaRa Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & exAuth.ToString)
+                vmLog.WriteToDBLog("viewMAX Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & exAuth.ToString)
 
             End If
 
@@ -199,12 +199,12 @@ Public Class pushAdapi
             If exAuth.Message = "The operation has timed out" Then
 
                 frmMain.UpdateLog("Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : TimeOut")
-                vmLog.WriteToDBLog("belvaRa Connector", mHost & " [" & mConnectorName & "] : TimeOut")
+                vmLog.WriteToDBLog("viewMAX Connector", mHost & " [" & mConnectorName & "] : TimeOut")
 
             Else
 
                 frmMain.UpdateLog("Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & exAuth.ToString)
-                vmLog.WriteToDBLog("belvaRa Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & exAuth.ToString)
+                vmLog.WriteToDBLog("viewMAX Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & exAuth.ToString)
 
             End If
 
@@ -279,7 +279,7 @@ Public Class pushAdapi
             Console.WriteLine(exDemoAuth.ToString)
 
             frmMain.UpdateLog("Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & exDemoAuth.ToString)
-            vmLog.WriteToDBLog("belvaRa Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & exDemoAuth.ToString)
+            vmLog.WriteToDBLog("viewMAX Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & exDemoAuth.ToString)
 
             Exit Function
         End Try
@@ -403,7 +403,7 @@ Public Class pushAdapi
             Console.WriteLine(exDemoAuth.ToString)
 
             frmMain.UpdateLog("Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & exDemoAuth.ToString)
-            vmLog.WriteToDBLog("belvaRa Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & exDemoAuth.ToString)
+            vmLog.WriteToDBLog("viewMAX Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & exDemoAuth.ToString)
 
             Return Nothing
 
@@ -507,12 +507,12 @@ Public Class pushAdapi
             If exDemoAuth.Message = "The operation has timed out" Then
 
                 frmMain.UpdateLog("Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : TimeOut")
-                vmLog.WriteToDBLog("belvaRa Connector", mHost & " [" & mConnectorName & "] : TimeOut")
+                vmLog.WriteToDBLog("viewMAX Connector", mHost & " [" & mConnectorName & "] : TimeOut")
 
             Else
 
                 frmMain.UpdateLog("Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & exDemoAuth.ToString)
-                vmLog.WriteToDBLog("belvaRa Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & exDemoAuth.ToString)
+                vmLog.WriteToDBLog("viewMAX Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & exDemoAuth.ToString)
 
             End If
 
@@ -582,7 +582,7 @@ Public Class pushAdapi
                             If clocal Then
                                 If System.IO.File.Exists(strMoviePath) Then
                                     frmMain.UpdateLog("Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : Movie " & strMovieName & " upload started - " & strTerminalName & ": ")
-                                    vmLog.WriteToDBLog("belvaRa Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : Movie " & strMovieName & " upload started - " & strTerminalName & ": ")
+                                    vmLog.WriteToDBLog("viewMAX Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : Movie " & strMovieName & " upload started - " & strTerminalName & ": ")
 
                                     Dim binReader As New System.IO.BinaryReader(System.IO.File.OpenRead(strMoviePath))
                                     ' The file is read whole into memory. The length is converted
@@ -641,18 +641,18 @@ Public Class pushAdapi
             If exDemoAuth.Message = "The operation has timed out" Then
 
                 frmMain.UpdateLog("Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & mHost & " Connection TimeOut")
-                vmLog.WriteToDBLog("belvaRa Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & mHost & " Connection TimeOut")
+                vmLog.WriteToDBLog("viewMAX Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & mHost & " Connection TimeOut")
 
                 If mDebugMode Then
                     frmMain.UpdateLog("Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & exDemoAuth.ToString)
-                    vmLog.WriteToDBLog("belvaRa Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & exDemoAuth.ToString)
+                    vmLog.WriteToDBLog("viewMAX Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & exDemoAuth.ToString)
 
                 End If
 
             Else
 
                 frmMain.UpdateLog("Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & exDemoAuth.ToString)
-                vmLog.WriteToDBLog("belvaRa Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & exDemoAuth.ToString)
+                vmLog.WriteToDBLog("viewMAX Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & exDemoAuth.ToString)
 
             End If
 
@@ -695,12 +695,12 @@ Public Class pushAdapi
 
                         If lrdDelReader.Read Then
                             frmMain.UpdateLog("Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : stopping movie  - " & lrdDelReader("TerminalName").ToString & ": ")
-                            vmLog.WriteToDBLog("belvaRa Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : stopping movie  - " & lrdDelReader("TerminalName").ToString & ": ")
+                            vmLog.WriteToDBLog("viewMAX Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : stopping movie  - " & lrdDelReader("TerminalName").ToString & ": ")
                             ' The Boolean result is not checked, so "movie stopped" is logged
                             ' whatever the clear did.
                             ClearRemoteDirectory()
                             frmMain.UpdateLog("Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : movie stopped - " & lrdDelReader("TerminalName").ToString)
-                            vmLog.WriteToDBLog("belvaRa Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : movie stopped - " & lrdDelReader("TerminalName").ToString)
+                            vmLog.WriteToDBLog("viewMAX Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : movie stopped - " & lrdDelReader("TerminalName").ToString)
                             ' The movie file is removed only when its path exists as seen from
                             ' this machine. The movie and task rows are deleted either way.
                             If System.IO.File.Exists(lrdDelReader("PhysicalPath").ToString) Then
@@ -743,7 +743,7 @@ Public Class pushAdapi
             Console.WriteLine(ex.ToString)
 
             frmMain.UpdateLog("Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & ex.ToString)
-            vmLog.WriteToDBLog("belvaRa Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & ex.ToString)
+            vmLog.WriteToDBLog("viewMAX Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & ex.ToString)
 
             ' A failure partway leaves whatever deletes already ran in place.
             Return False

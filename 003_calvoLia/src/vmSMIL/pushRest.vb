@@ -52,13 +52,13 @@ Namespace vmSMIL
 
                 intNoOfFiles = DeleteFilesByTag(eTag)
                 frmMain.UpdateLog("Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : Tag " & eTag & """" & ", " & intNoOfFiles.ToString & " files deleted")
-                vmLog.WriteToDBLog("belvaRa Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : Tag " & """" & eTag & """" & ", " & intNoOfFiles.ToString & " files deleted")
+                vmLog.WriteToDBLog("viewMAX Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : Tag " & """" & eTag & """" & ", " & intNoOfFiles.ToString & " files deleted")
 
             Catch ex As Exception
                 ClearRemoteDirectory = False
                 Console.WriteLine(ex.ToString)
                 frmMain.UpdateLog("Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & ex.ToString)
-                vmLog.WriteToDBLog("belvaRa Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : Tag " & """" & eTag & """" & " : " & ex.ToString)
+                vmLog.WriteToDBLog("viewMAX Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : Tag " & """" & eTag & """" & " : " & ex.ToString)
 
             End Try
 
@@ -103,14 +103,14 @@ Namespace vmSMIL
 
                 If ex.Message = "The operation has timed out" Then
                     frmMain.UpdateLog("Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & mHost & " Connection TimeOut")
-                    vmLog.WriteToDBLog("belvaRa Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & mHost & " Connection TimeOut")
+                    vmLog.WriteToDBLog("viewMAX Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & mHost & " Connection TimeOut")
                     If mDebugMode Then
                         frmMain.UpdateLog("Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & ex.ToString)
-                        vmLog.WriteToDBLog("belvaRa Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & ex.ToString)
+                        vmLog.WriteToDBLog("viewMAX Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & ex.ToString)
                     End If
                 Else
                     frmMain.UpdateLog("Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & ex.ToString)
-                    vmLog.WriteToDBLog("belvaRa Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & ex.ToString)
+                    vmLog.WriteToDBLog("viewMAX Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & ex.ToString)
                 End If
 
             End Try
@@ -122,11 +122,11 @@ Namespace vmSMIL
             Dim blnResult As Boolean = True
 
             Try
-                UploadFile("index.smil", "belvaRa Index", System.Text.Encoding.UTF8.GetBytes(strSMIL), 1)
+                UploadFile("index.smil", "viewMAX Index", System.Text.Encoding.UTF8.GetBytes(strSMIL), 1)
             Catch ex As Exception
                 blnResult = False
                 frmMain.UpdateLog("Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & ex.ToString)
-                vmLog.WriteToDBLog("belvaRa Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & ex.ToString)
+                vmLog.WriteToDBLog("viewMAX Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & ex.ToString)
             End Try
 
             UploadIndex = blnResult
@@ -195,7 +195,7 @@ Namespace vmSMIL
 
                     blnResult = True
                     frmMain.UpdateLog("Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : File: " & """" & strFileName & """" & " / ID:" & """" & " ..." & Left(GetJSONValue("id", strPostResponse), 5) & """" & " transfer successfull")
-                    vmLog.WriteToDBLog("belvaRa Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : File: " & """" & strFileName & """" & " / ID:" & """" & " ..." & Left(GetJSONValue("id", strPostResponse), 5) & """" & " transfer successfull")
+                    vmLog.WriteToDBLog("viewMAX Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : File: " & """" & strFileName & """" & " / ID:" & """" & " ..." & Left(GetJSONValue("id", strPostResponse), 5) & """" & " transfer successfull")
 
                 End Using
 
@@ -205,14 +205,14 @@ Namespace vmSMIL
 
                 If ex.Message = "The operation has timed out" Then
                     frmMain.UpdateLog("Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & mHost & " Connection TimeOut")
-                    vmLog.WriteToDBLog("belvaRa Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & mHost & " Connection TimeOut")
+                    vmLog.WriteToDBLog("viewMAX Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & mHost & " Connection TimeOut")
                     If mDebugMode Then
                         frmMain.UpdateLog("Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & ex.ToString)
-                        vmLog.WriteToDBLog("belvaRa Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & ex.ToString)
+                        vmLog.WriteToDBLog("viewMAX Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & ex.ToString)
                     End If
                 Else
                     frmMain.UpdateLog("Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & ex.ToString)
-                    vmLog.WriteToDBLog("belvaRa Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & ex.ToString)
+                    vmLog.WriteToDBLog("viewMAX Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & ex.ToString)
                 End If
 
             End Try
@@ -282,7 +282,7 @@ Namespace vmSMIL
                                     strImageName = "picture" & intImageCounter.ToString("D2") & ".jpg"
 
                                     bytImage = dt2.Item("Image")
-                                    blnResult = UploadFile(strImageName, "belvaRa", bytImage, 1)
+                                    blnResult = UploadFile(strImageName, "viewMAX", bytImage, 1)
 
                                     blnError = Not blnResult
                                     strFileList = strFileList & strImageName & ","
@@ -301,7 +301,7 @@ Namespace vmSMIL
             Catch ex As Exception
                 Console.WriteLine(ex.ToString)
                 frmMain.UpdateLog("Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & ex.ToString)
-                vmLog.WriteToDBLog("belvaRa Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & ex.ToString)
+                vmLog.WriteToDBLog("viewMAX Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & ex.ToString)
                 UploadSequence = Nothing
             End Try
 
@@ -369,15 +369,15 @@ Namespace vmSMIL
                                 strPhysicalPath = dt1.Item("PhysicalPath").ToString
 
                                 If blnLocal Then
-                                    ClearRemoteDirectory("belvaRa Movie")
+                                    ClearRemoteDirectory("viewMAX Movie")
                                     If File.Exists(strPhysicalPath) Then
                                         frmMain.UpdateLog("Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : Movie " & strMovieName & " upload started - " & strTerminalName & ": ")
-                                        vmLog.WriteToDBLog("belvaRa Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : Movie " & strMovieName & " upload started - " & strTerminalName & ": ")
+                                        vmLog.WriteToDBLog("viewMAX Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : Movie " & strMovieName & " upload started - " & strTerminalName & ": ")
                                         Dim bytMovie2() As Byte
                                         Using BR As New BinaryReader(File.OpenRead(strPhysicalPath))
                                             bytMovie2 = BR.ReadBytes(BR.BaseStream.Length)
                                         End Using
-                                        blnError = Not UploadFile(strMovieName, "belvaRa Movie", bytMovie2, 3)
+                                        blnError = Not UploadFile(strMovieName, "viewMAX Movie", bytMovie2, 3)
                                     Else
                                         blnError = True
                                     End If
@@ -416,14 +416,14 @@ Namespace vmSMIL
                 Console.WriteLine(ex.ToString)
                 If ex.Message = "The operation has timed out" Then
                     frmMain.UpdateLog("Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & mHost & " Connection TimeOut")
-                    vmLog.WriteToDBLog("belvaRa Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & mHost & " Connection TimeOut")
+                    vmLog.WriteToDBLog("viewMAX Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & mHost & " Connection TimeOut")
                     If mDebugMode Then
                         frmMain.UpdateLog("Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & ex.ToString)
-                        vmLog.WriteToDBLog("belvaRa Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & ex.ToString)
+                        vmLog.WriteToDBLog("viewMAX Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & ex.ToString)
                     End If
                 Else
                     frmMain.UpdateLog("Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & ex.ToString)
-                    vmLog.WriteToDBLog("belvaRa Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & ex.ToString)
+                    vmLog.WriteToDBLog("viewMAX Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & ex.ToString)
                 End If
             End Try
 
@@ -476,14 +476,14 @@ Namespace vmSMIL
                 Console.WriteLine(ex.ToString)
                 If ex.Message = "The operation has timed out" Then
                     frmMain.UpdateLog("Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & mHost & " Connection TimeOut")
-                    vmLog.WriteToDBLog("belvaRa Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & mHost & " Connection TimeOut")
+                    vmLog.WriteToDBLog("viewMAX Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & mHost & " Connection TimeOut")
                     If mDebugMode Then
                         frmMain.UpdateLog("Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & ex.ToString)
-                        vmLog.WriteToDBLog("belvaRa Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & ex.ToString)
+                        vmLog.WriteToDBLog("viewMAX Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & ex.ToString)
                     End If
                 Else
                     frmMain.UpdateLog("Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & ex.ToString)
-                    vmLog.WriteToDBLog("belvaRa Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & ex.ToString)
+                    vmLog.WriteToDBLog("viewMAX Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & ex.ToString)
                 End If
 
             End Try
@@ -532,7 +532,7 @@ Namespace vmSMIL
             Catch ex As Exception
                 SetStartupApp = False
                 Console.WriteLine(ex.ToString)
-                vmLog.WriteToDBLog("belvaRa Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & ex.ToString)
+                vmLog.WriteToDBLog("viewMAX Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & ex.ToString)
             End Try
 
         End Function
@@ -559,11 +559,11 @@ Namespace vmSMIL
                             If dt1.Read Then
 
                                 frmMain.UpdateLog("Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : stopping movie  - " & dt1.Item("TerminalName").ToString & ": ")
-                                vmLog.WriteToDBLog("belvaRa Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : stopping movie  - " & dt1.Item("TerminalName").ToString & ": ")
-                                ClearRemoteDirectory("belvaRa Movie")
+                                vmLog.WriteToDBLog("viewMAX Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : stopping movie  - " & dt1.Item("TerminalName").ToString & ": ")
+                                ClearRemoteDirectory("viewMAX Movie")
 
                                 frmMain.UpdateLog("Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : movie stopped - " & dt1.Item("TerminalName").ToString)
-                                vmLog.WriteToDBLog("belvaRa Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : movie stopped - " & dt1.Item("TerminalName").ToString)
+                                vmLog.WriteToDBLog("viewMAX Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : movie stopped - " & dt1.Item("TerminalName").ToString)
 
                                 If File.Exists(dt1.Item("PhysicalPath").ToString) Then
                                     vmMedia.RemoveMovieFile(dt1.Item("MovieLocal"), dt1.Item("MovieID"), dt1.Item("FileHash").ToString, dt1.Item("PhysicalPath").ToString, mDBConnectString)
@@ -595,7 +595,7 @@ Namespace vmSMIL
                 StopMovie = False
                 Console.WriteLine(ex.ToString)
                 frmMain.UpdateLog("Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & ex.ToString)
-                vmLog.WriteToDBLog("belvaRa Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & ex.ToString)
+                vmLog.WriteToDBLog("viewMAX Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & ex.ToString)
 
             End Try
 
@@ -629,7 +629,7 @@ Namespace vmSMIL
                 GetJSONValue = ""
                 Console.WriteLine(ex.ToString)
                 frmMain.UpdateLog("Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & ex.ToString)
-                vmLog.WriteToDBLog("belvaRa Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & ex.ToString)
+                vmLog.WriteToDBLog("viewMAX Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & ex.ToString)
             End Try
 
         End Function
@@ -738,7 +738,7 @@ Namespace vmSMIL
                 IntResult = -1
                 Console.WriteLine(ex.ToString)
                 frmMain.UpdateLog("Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & ex.ToString)
-                vmLog.WriteToDBLog("belvaRa Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & ex.ToString)
+                vmLog.WriteToDBLog("viewMAX Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & ex.ToString)
             End Try
 
             Return IntResult
@@ -786,14 +786,14 @@ Namespace vmSMIL
                 Console.WriteLine(ex.ToString)
                 If ex.Message = "The operation has timed out" Then
                     frmMain.UpdateLog("Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & mHost & " Connection TimeOut")
-                    vmLog.WriteToDBLog("belvaRa Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & mHost & " Connection TimeOut")
+                    vmLog.WriteToDBLog("viewMAX Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & mHost & " Connection TimeOut")
                     If mDebugMode Then
                         frmMain.UpdateLog("Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & ex.ToString)
-                        vmLog.WriteToDBLog("belvaRa Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & ex.ToString)
+                        vmLog.WriteToDBLog("viewMAX Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & ex.ToString)
                     End If
                 Else
                     frmMain.UpdateLog("Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & ex.ToString)
-                    vmLog.WriteToDBLog("belvaRa Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & ex.ToString)
+                    vmLog.WriteToDBLog("viewMAX Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & ex.ToString)
                 End If
 
             End Try
