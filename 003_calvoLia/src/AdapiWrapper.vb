@@ -79,6 +79,8 @@ Public Class AdapiWrapper
             reader = New StreamReader(response.GetResponseStream())
             chrResponse = New Char(3) {}
             intRead = reader.Read(chrResponse, 0, 3)
+            ' Frees the connection: two per host are open at a time, so a response left open blocks later calls.
+            response.Close()
             If New String(chrResponse) = "200" And intRead = 3 Then
                 bSuccess = True
             End If

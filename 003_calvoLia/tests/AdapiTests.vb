@@ -1,0 +1,67 @@
+Imports System.Drawing
+Imports System.IO
+Imports System.Net
+Imports System.Net.Sockets
+Imports Xunit
+
+''' <summary>Issue 12, SMIL players with ADAPI SOAP (protocol 1) through the player stand-in on 127.0.0.3 and a free port.</summary>
+Public Class AdapiTests
+    Implements IClassFixture(Of DbFixture), IDisposable
+    Private ReadOnly cs As String
+    Private ReadOnly intTerminal As Integer
+    Private ReadOnly strFolder As String = Path.Combine(Path.GetTempPath(), "calvoLia-adapi-" & Guid.NewGuid.ToString("N"))
+    Private ReadOnly player As SmilPlayer.AdapiPlayer
+
+    Public Sub New(ByVal fixture As DbFixture)
+        Dim l As New TcpListener(IPAddress.Loopback, 0)
+        l.Start() : Dim intPort As Integer = CType(l.LocalEndpoint, IPEndPoint).Port : l.Stop()
+        cs = fixture.NewDatabase()
+        intTerminal = AddTerminal(cs, 1, "127.0.0.3:" & intPort)
+        player = New SmilPlayer.AdapiPlayer("127.0.0.3", intPort, strFolder)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        player.Dispose()
+        Directory.Delete(strFolder, True)
+    End Sub
+
+    Private Function Run(ByVal intJob As Integer) As String
+        Using f = StartForm(cs)
+            Tick(f)
+            Return WaitJob(cs, intJob)
+        End Using
+    End Function
+
+    Private Function OnPlayer(ByVal strFile As String) As String
+        Return Path.Combine(strFolder, "user-data", strFile)
+    End Function
+
+    <Fact>
+    Public Sub PictureThenSequenceArePushedAndPlayed()
+        File.WriteAllText(OnPlayer("stale.jpg"), "x")
+        Sql(cs, "insert into NVImages (Name, Image) values ('p', @p0)", Jpeg(Color.Red))
+        Assert.Equal("S,0", Run(AddJob(cs, 0, intTerminal, intImage:=1)))
+        Assert.False(File.Exists(OnPlayer("stale.jpg")))
+        Assert.True(New Bitmap(OnPlayer("picture.jpg")).GetPixel(4, 4).R > 200)
+        Assert.Contains("picture.jpg", File.ReadAllText(OnPlayer("index.smil")))
+        Assert.Equal("display:0 file:///user-data/index.smil", File.ReadAllText(Path.Combine(strFolder, "play.txt")))
+
+        Sql(cs, "insert into NVSequences (ImageCount, Interval, NVTerminalID) values (2, 8, @p0)", intTerminal)
+        Sql(cs, "insert into NVImages (Name, Image, NVSequenceID, SequenceOrder) values ('a', @p0, 1, 1)", Jpeg(Color.Blue))
+        Sql(cs, "insert into NVImages (Name, Image, NVSequenceID, SequenceOrder) values ('b', @p0, 1, 2)", Jpeg(Color.Lime))
+        Assert.Equal("S,0", Run(AddJob(cs, 5, intTerminal, intSequence:=1)))
+        Assert.False(File.Exists(OnPlayer("picture.jpg")))
+        Dim strIndex As String = File.ReadAllText(OnPlayer("index.smil"))
+        Assert.Contains("picture01.jpg", strIndex)
+        Assert.Contains("picture02.jpg", strIndex)
+        Assert.True(File.Exists(OnPlayer("picture02.jpg")))
+    End Sub
+
+    <Fact>
+    Public Sub UnreachablePlayerFailsTheJob()
+        Sql(cs, "update NVTerminal set IP_Add = '127.0.0.4:1'")
+        Sql(cs, "insert into NVImages (Name, Image) values ('p', @p0)", Jpeg(Color.Red))
+        Assert.Equal("N,1", Run(AddJob(cs, 0, intTerminal, intImage:=1)))
+        Assert.Equal(3, Sql(cs, "select Status from NVTerminal where ID = @p0", intTerminal))
+    End Sub
+End Class
