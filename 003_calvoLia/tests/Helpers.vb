@@ -111,8 +111,8 @@ Public Module H
         Return t.Result
     End Function
 
-    Public Function Jpeg(ByVal col As Color) As Byte()
-        Using bmp As New Bitmap(8, 8), ms As New MemoryStream
+    Public Function Jpeg(ByVal col As Color, Optional ByVal intWidth As Integer = 8, Optional ByVal intHeight As Integer = 8) As Byte()
+        Using bmp As New Bitmap(intWidth, intHeight), ms As New MemoryStream
             Using g As Graphics = Graphics.FromImage(bmp)
                 g.Clear(col)
             End Using
