@@ -58,6 +58,24 @@ Public Class AdapiTests
     End Sub
 
     <Fact>
+    Public Sub MovieThenStopMovie()
+        Sql(cs, "insert into NVImages (Name, Image) values ('p', @p0)", Jpeg(Color.Red))
+        Assert.Equal("S,0", Run(AddJob(cs, 0, intTerminal, intImage:=1)))
+        Dim strMovie As String = Path.Combine(strFolder, "clip.mp4")
+        File.WriteAllBytes(strMovie, {5, 6, 7})
+        Sql(cs, "insert into NVMovies (Name, Local, PhysicalPath, X, Y, Width, Height, FileHash) values ('clip.mp4', 1, @p0, 10, 20, 320, 240, 'h')", strMovie)
+        Assert.Equal("S,0", Run(AddJob(cs, 9, intTerminal, intMovie:=1)))
+        Assert.Equal(New Byte() {5, 6, 7}, File.ReadAllBytes(OnPlayer("clip.mp4")))
+        Assert.True(File.Exists(OnPlayer("picture.jpg")))
+        Assert.Contains("clip.mp4", File.ReadAllText(OnPlayer("index.smil")))
+
+        Assert.Equal("gone", Run(AddJob(cs, 11, intTerminal, intMovie:=1)))
+        Assert.Empty(Directory.GetFiles(Path.Combine(strFolder, "user-data")))
+        Assert.False(File.Exists(strMovie))
+        Assert.Equal(0, Sql(cs, "select count(*) from NVMovies"))
+    End Sub
+
+    <Fact>
     Public Sub UnreachablePlayerFailsTheJob()
         Sql(cs, "update NVTerminal set IP_Add = '127.0.0.4:1'")
         Sql(cs, "insert into NVImages (Name, Image) values ('p', @p0)", Jpeg(Color.Red))
