@@ -20,13 +20,14 @@ Public Class EpopTests
         Settings()("BounceConnectionString") = csBounce
     End Sub
 
-    ''' <summary>Runs the upload tick, answers the EPOP's configuration once it is registered, and waits until NVTerminal.MoDiConfiguration is intEnd.</summary>
-    Private Sub Configure(ByVal intEnd As Integer)
+    ''' <summary>Runs the upload tick, answers the EPOP's configuration once it is registered, and waits until NVTerminal.MoDiConfiguration
+    ''' is intEnd and the Bounce database holds no display strGone.</summary>
+    Private Sub Configure(ByVal intEnd As Integer, Optional ByVal strGone As String = "")
         Using f = StartForm(cs)
             Tick(f)
             Dim datEnd As Date = Now.AddSeconds(60)
-            While Sql(cs, "select MoDiConfiguration from NVTerminal where ID = 1") <> intEnd AndAlso Now < datEnd
-                Sql(csBounce, "update display_tbl set configured = 2 where serialNumber = @p0", Serial)
+            While (Sql(cs, "select MoDiConfiguration from NVTerminal where ID = 1") <> intEnd OrElse Sql(csBounce, "select count(*) from display_tbl where serialNumber = @p0", strGone) > 0) AndAlso Now < datEnd
+                Sql(csBounce, "update display_tbl set configured = 2")
                 Application.DoEvents()
                 Threading.Thread.Sleep(100)
             End While
@@ -34,7 +35,7 @@ Public Class EpopTests
     End Sub
 
     <Fact>
-    Public Sub RegisterSendAndUnregisterALabel()
+    Public Sub RegisterSendReplaceAndUnregisterALabel()
         Dim intTerminal As Integer = AddTerminal(cs, 3, Serial)
         Sql(cs, "update NVTerminal set MoDiConfiguration = 2, OldAddress = @p0", Serial)
         Configure(1)
@@ -54,8 +55,15 @@ Public Class EpopTests
         End Using
         Assert.Equal(1, Sql(csBounce, "select count(*) from api_queue_tbl"))
 
-        Sql(cs, "update NVTerminal set MoDiConfiguration = 3")
+        ' Replace: the new label takes over, the old one is removed and the label's latest job is sent again.
+        Sql(cs, "update NVTerminal set MoDiConfiguration = 4, IP_Add = 'AB00000043B'")
+        Configure(1, Serial)
+        Assert.Equal("AB00000043B", Sql(csBounce, "select P.externalIdentifier from assigned_display_tbl A inner join product_tbl P on P.product_id = A.product_id"))
+        Assert.Equal(0, Sql(csBounce, "select count(*) from display_tbl where serialNumber = @p0", Serial))
+        Assert.Equal("N", Sql(cs, "select Status from NVFTPUpload"))
+
+        Sql(cs, "update NVTerminal set MoDiConfiguration = 3, OldAddress = 'AB00000043B'")
         Configure(0)
-        Assert.Equal(0, Sql(csBounce, "select count(*) from product_tbl where externalIdentifier = @p0", Serial))
+        Assert.Equal(0, Sql(csBounce, "select count(*) from product_tbl"))
     End Sub
 End Class
