@@ -255,14 +255,10 @@ Public Class frmEmployees
 
             sqlstr = "insert "
             sqlstr &= "NVCustomers("
-            sqlstr &= "Name, PublicDisplay, Image_large, Image_small, "
-            sqlstr &= "Address, City, ZIP, State, Country, URL,  "
-            sqlstr &= "Contact, Department, Phone, Fax, Email "
+            sqlstr &= "Name, PublicDisplay, Image_large, Image_small "
             sqlstr &= ") "
             sqlstr &= "values("
-            sqlstr &= "@Name, @PublicDisplay, @Image_large, @Image_small, "
-            sqlstr &= "@Address, @City, @ZIP, @State, @Country, @URL,  "
-            sqlstr &= "@Contact, @Department, @Phone, @Fax, @Email "
+            sqlstr &= "@Name, @PublicDisplay, @Image_large, @Image_small "
             sqlstr &= "); "
             ' Returns the identity value just generated, so ExecuteScalar yields the new row's ID.
             sqlstr &= "select ID from NVCustomers where ID = @@IDENTITY"
@@ -338,11 +334,10 @@ Public Class frmEmployees
             End If
 
             sqlstr = "update "
-            sqlstr &= "NVEmployees set "
-            sqlstr &= "First = @First, "
-            sqlstr &= "Last = @Last,"
-            sqlstr &= "Image = @Image, "
-            sqlstr &= "Address = @Address, "
+            sqlstr &= "NVCustomers set "
+            sqlstr &= "Name = @Name, "
+            sqlstr &= "PublicDisplay = @PublicDisplay, "
+            sqlstr &= "Image_large = @Image_large "
             ' CInt makes sure only a number is placed into the SQL text. An empty txtID throws
             ' here and ends up in the Catch.
             sqlstr &= "where ID = " & CInt(Me.txtID.Text)

@@ -604,7 +604,7 @@ Public Class frmRoomSetup
 
     Private Sub btnNew_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnNew.Click
         ' SaveDataFirst returns False only on Cancel.
-        If bolChanged And (Not SaveDataFirst()) Then Return
+        If bolChanged AndAlso (Not SaveDataFirst()) Then Return
         ClearForm()
         EnableFields(True)
 
@@ -619,7 +619,7 @@ Public Class frmRoomSetup
     End Sub
 
     Private Sub btnRefresh_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRefresh.Click
-        If bolChanged And (Not SaveDataFirst()) Then Return
+        If bolChanged AndAlso (Not SaveDataFirst()) Then Return
         FillRoomListview()
     End Sub
 
@@ -643,7 +643,7 @@ Public Class frmRoomSetup
         If lsvRooms.SelectedItems.Count > 0 Then
             ' ListView raises this event for the deselect as well as the select. The Count check
             ' skips the deselect, so the save prompt appears once per change.
-            If bolChanged And (Not SaveDataFirst()) Then Exit Sub
+            If bolChanged AndAlso (Not SaveDataFirst()) Then Exit Sub
             ClearForm()
             PopulateForm()
         End If
