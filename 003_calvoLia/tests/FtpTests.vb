@@ -123,5 +123,13 @@ Public Class FtpTests
         Dim intJob As Integer = AddJob(cs, 0, intTerminal, intImage:=1)
         Assert.Equal("N,1", Run(intJob))
         Assert.Equal(3, Sql(cs, "select Status from NVTerminal where ID = @p0", intTerminal))
+
+        ' With the connector's Retries at 2 the second failure is final (SF), and the job thread's log line reaches the window.
+        Sql(cs, "update NVConnectors set Retries = 2 update NVTerminal set Status = 2 delete from NVLog")
+        Using f = StartForm(cs)
+            Tick(f)
+            Assert.Equal("SF,2", WaitJob(cs, intJob))
+            Assert.Contains("Task #C" & intJob & " [Lobby] : failed (2)", Text(f, "txtLog"))
+        End Using
     End Sub
 End Class
