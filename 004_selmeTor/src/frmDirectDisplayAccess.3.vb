@@ -121,7 +121,9 @@ Partial Public Class frmDirectDisplayAccess
     End Sub
 
     Private Sub btnStopMovie_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnStopMovie.Click, mnuStopMovie.Click
-
+        StopMovie(intSelectedUploadID)
+        FillFTPuploadListView()
+        ClearForm()
     End Sub
 
     Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click

@@ -78,14 +78,14 @@ Partial Public Class frmDirectDisplayAccess
                 If strFileExists <> "" Then
                     txtMovieFileName.Text = IO.Path.GetFileName(strFileExists)
                 Else
-                    Do While (IO.File.Exists(frmMain.strHTTPPhysicalPath & "\" & Replace(txtMovieFileName.Text, " ", "_")))
+                    Do While (IO.File.Exists(IO.Path.Combine(frmMain.strHTTPPhysicalPath, Replace(txtMovieFileName.Text, " ", "_"))))
                         txtMovieFileName.Text = strTextFileNameWithoutPath & "(" & intFileCounter.ToString & ")" & strTextFileExtension
                         intFileCounter = intFileCounter + 1
                     Loop
                 End If
 
                 ' This must use the same space-to-underscore form the existence loop checked.
-                strMoviePhysicalPath = frmMain.strHTTPPhysicalPath & "\" & Replace(txtMovieFileName.Text, " ", "_")
+                strMoviePhysicalPath = IO.Path.Combine(frmMain.strHTTPPhysicalPath, Replace(txtMovieFileName.Text, " ", "_"))
                 chkStreaming.Checked = False
                 chkMovieLoop.Checked = True
                 btnSelectMovie.Enabled = True   ' used by Modify

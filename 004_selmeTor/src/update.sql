@@ -218,7 +218,7 @@ CREATE TABLE NVFTPUpload (
 	Type int NULL,
 	Status char(2) NULL,
 	Counter int NULL,
-	StatusLEDColor int NULL,
+	StatusLEDColor int NULL DEFAULT 0,
 	StatusLEDLevel int NULL,
 	Note nvarchar(255) NULL,
 	ParameterXML varchar(max) NULL,
