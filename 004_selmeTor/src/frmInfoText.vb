@@ -37,6 +37,8 @@ Public Class frmInfoText
 
     Private Sub frmInfoText_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ReadConfig()
+        ' Save and Delete flag the rebuild through talvaTix's shared settings, so they are set here.
+        Dim objDisplays As New belvaRaScreen.Displays(frmMain.bolLicenseValid, frmMain.strDoNotShow, frmMain.bolShowNextEvent, frmMain.intPreStart, frmMain.intPostEnd, frmMain.intQuality, frmMain.intBrightness, frmMain.viewMAXModule, frmMain.dblDefaultStartTime, frmMain.dblDefaultEndTime, strDBConnection)
         FillDisplayList()
         FillInfoTextSchedule(dtpSelectDate.Value)
         btnSave.Enabled = False
