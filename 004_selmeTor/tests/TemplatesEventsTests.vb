@@ -1,0 +1,506 @@
+Imports System.Data.SqlClient
+Imports System.Drawing
+Imports System.IO
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' Issue 10: templates and the designer, events, room labels, info texts, direct display access, picture upload and
+''' imports, each through the forms as frmMain opens them, on a viewMAX database of update.sql. Tests begin behind the
+''' licence check: frmMain's flags are set as a valid licence would set them.
+''' </summary>
+Public Class TemplatesEventsTests
+    Implements IClassFixture(Of DbFixture), IDisposable
+
+    Private Shared strDatabase As String
+    Private ReadOnly cs As String
+    Private ReadOnly lstForms As New List(Of Form)
+    Private ReadOnly lstDialogs As New List(Of String)
+    Private ReadOnly lstFiles As New List(Of String)
+    Private ReadOnly queAnswers As New Queue(Of DialogResult)
+    Private ReadOnly queForms As New Queue(Of Action(Of Form))
+    Private exDialog As Exception
+    Private ReadOnly timDialogs As New Timer With {.Interval = 50}
+
+    Public Sub New(ByVal db As DbFixture)
+        If strDatabase Is Nothing OrElse Not strDatabase.Contains("," & db.Srv.Port & ";") Then strDatabase = db.NewDatabase()
+        cs = strDatabase
+        ' As frmMain holds it after the start; the forms that keep a Shared copy get it too.
+        frmMain.strDBConnection = cs
+        For Each t As Type In {GetType(frmDesigner), GetType(frmPictureSelect)}
+            t.GetField("strDBConnection", BindingFlags.Static Or BindingFlags.NonPublic).SetValue(Nothing, cs)
+        Next
+        For Each strTable As String In {"NVLog", "NVImages", "NVFTPUpload", "NVSequences", "NVMovies", "NVInfoBoard", "NVRoom", "NVTerminal",
+                                        "NVTemplate", "NVTempText", "NVTempPic", "NVTermiRoom", "NVInfoText", "NVInfoTextSchedule",
+                                        "NVTerminalSchedule", "NVInterface", "NVCustomers"}
+            Exec("delete from " & strTable)
+        Next
+        frmMain.bolLicenseValid = True
+        frmMain.bolLicenseInterface = True
+        frmMain.bolLicenseCustomer = True
+        frmMain.intUserRights = 7
+        AddHandler timDialogs.Tick, AddressOf AnswerDialogs
+        timDialogs.Start()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        timDialogs.Dispose()
+        For Each frm As Form In lstForms
+            frm.Dispose()
+        Next
+    End Sub
+
+#Region " Helpers "
+
+    ''' <summary>Shows the form as frmMain's menu does (New ... .Show()).</summary>
+    Private Function Open(Of T As {Form, New})() As T
+        Dim frm As New T
+        lstForms.Add(frm)
+        frm.Show()
+        Application.DoEvents()
+        Return frm
+    End Function
+
+    ''' <summary>A private field of an object (or of its base classes), by its name.</summary>
+    Private Shared Function F(ByVal obj As Object, ByVal strName As String) As Object
+        Dim t As Type = obj.GetType()
+        While t.GetField(strName, BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic) Is Nothing
+            t = t.BaseType
+        End While
+        Return t.GetField(strName, BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic).GetValue(obj)
+    End Function
+
+    ''' <summary>Calls a private method of a form (a handler or a step) by its name.</summary>
+    Private Shared Function Run(ByVal obj As Object, ByVal strName As String, ByVal ParamArray args() As Object) As Object
+        Return obj.GetType().GetMethod(strName, BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic).Invoke(obj, args)
+    End Function
+
+    ''' <summary>
+    ''' Answers the modal dialogs the forms open, as a user would: a file dialog with the next of lstFiles typed in and
+    ''' Open (Cancel when none is left), a message box with the next of queAnswers (else OK), any other modal form with
+    ''' the next action of queForms. Each dialog's title (and message) is noted in lstDialogs.
+    ''' </summary>
+    Private Sub AnswerDialogs(ByVal sender As Object, ByVal e As EventArgs)
+        For Each frm As Form In Application.OpenForms.Cast(Of Form).ToList()
+            If Not frm.Modal OrElse Not frm.Visible OrElse lstForms.Contains(frm) Then Continue For
+            Dim strText As String = frm.Text
+            If frm.GetType().Name = "MessageBoxForm" Then strText &= ": " & CStr(F(frm, "msgbox_text"))
+            lstDialogs.Add(strText)
+            Dim dlg As FileDialog = lstForms.SelectMany(Function(x) x.GetType().GetFields(BindingFlags.Instance Or BindingFlags.NonPublic).
+                                                         Where(Function(fi) GetType(FileDialog).IsAssignableFrom(fi.FieldType)).
+                                                         Select(Function(fi) CType(fi.GetValue(x), FileDialog))).
+                                           FirstOrDefault(Function(d) d IsNot Nothing AndAlso frm Is F(d, "form"))
+            If dlg IsNot Nothing Then
+                If lstFiles.Count = 0 Then
+                    frm.DialogResult = DialogResult.Cancel
+                Else
+                    ' Mono's file dialog: the name typed into its box, then Open.
+                    CType(F(dlg, "fileNameComboBox"), ComboBox).Text = lstFiles(0)
+                    lstFiles.RemoveAt(0)
+                    CType(F(dlg, "openSaveButton"), Button).PerformClick()
+                End If
+            ElseIf frm.GetType().Name = "MessageBoxForm" OrElse queForms.Count = 0 Then
+                frm.DialogResult = If(queAnswers.Count > 0, queAnswers.Dequeue(), DialogResult.OK)
+            Else
+                ' Posted, not run in the tick: Mono's timer does not tick again until its handler returns.
+                lstForms.Add(frm)
+                Dim act As Action(Of Form) = queForms.Dequeue()
+                frm.BeginInvoke(Sub()
+                                    Try
+                                        act(frm)
+                                    Catch ex As Exception
+                                        exDialog = ex
+                                        frm.Dispose()
+                                    End Try
+                                End Sub)
+            End If
+        Next
+    End Sub
+
+    ''' <summary>Brings the button's tab pages to the front, as a user would, and clicks it.</summary>
+    Private Sub Press(ByVal btn As Button)
+        Dim ctl As Control = btn
+        While ctl IsNot Nothing
+            If TypeOf ctl Is TabPage Then CType(ctl.Parent, TabControl).SelectedTab = CType(ctl, TabPage)
+            ctl = ctl.Parent
+        End While
+        Assert.True(btn.Enabled, btn.Name & " is disabled")
+        btn.PerformClick()
+        Application.DoEvents()
+        If exDialog IsNot Nothing Then Throw New Exception("in a dialog", exDialog)
+    End Sub
+
+    Private Sub Exec(ByVal strSQL As String, ByVal ParamArray args() As Object)
+        Using cn As New SqlConnection(cs), cmd As New SqlCommand(strSQL, cn)
+            cn.Open()
+            For i As Integer = 0 To args.Length - 1
+                cmd.Parameters.AddWithValue("@p" & i, args(i))
+            Next
+            cmd.ExecuteNonQuery()
+        End Using
+    End Sub
+
+    Private Function Rows(ByVal strSQL As String, ByVal ParamArray args() As Object) As List(Of Object())
+        Dim result As New List(Of Object())
+        Using cn As New SqlConnection(cs), cmd As New SqlCommand(strSQL, cn)
+            cn.Open()
+            For i As Integer = 0 To args.Length - 1
+                cmd.Parameters.AddWithValue("@p" & i, args(i))
+            Next
+            Using dr As SqlDataReader = cmd.ExecuteReader()
+                While dr.Read()
+                    Dim row(dr.FieldCount - 1) As Object
+                    dr.GetValues(row)
+                    result.Add(row)
+                End While
+            End Using
+        End Using
+        Return result
+    End Function
+
+    Private Function Scalar(ByVal strSQL As String, ByVal ParamArray args() As Object) As Object
+        Dim result As List(Of Object()) = Rows(strSQL, args)
+        Return If(result.Count = 0, Nothing, result(0)(0))
+    End Function
+
+    Private Function Insert(ByVal strSQL As String, ByVal ParamArray args() As Object) As Integer
+        Return CInt(Scalar(strSQL & "; select SCOPE_IDENTITY()", args))
+    End Function
+
+    ''' <summary>A room and its display (its own parent) with the given protocol and resolution.</summary>
+    Private Function Display(ByVal strName As String, Optional ByVal intProtocol As Integer = 0, Optional ByVal intWidth As Integer = 400,
+                             Optional ByVal intHeight As Integer = 300, Optional ByRef intRoom As Integer = 0) As Integer
+        intRoom = Insert("insert into NVRoom (Name, Description, Symbol, DispOrder, NVTemplateID, Changed, Hide) values (@p0, 'Floor 1', 'A', 1, 0, 0, 0)", strName)
+        Dim intID As Integer = Insert("insert into NVTerminal (Name, TerminalType, Protocol, Rotate, Res_Horizontal, Res_Vertical, SendDef, NVRoomID, " &
+                                      "NVDefaultScreenID, AllowInfoText, ShowAllRooms, PlayerType, SubDisplay) values (@p0, 0, @p1, 0, @p2, @p3, 0, @p4, 0, 1, 0, 0, 0)",
+                                      "Door " & strName, intProtocol, intWidth, intHeight, intRoom)
+        Exec("update NVTerminal set NVParentTerminalID = ID where ID = @p0", intID)
+        Return intID
+    End Function
+
+    Private Function Picture(ByVal objImageID As Object) As Bitmap
+        Return New Bitmap(New MemoryStream(CType(Scalar("select Image from NVImages where ID = @p0", objImageID), Byte())))
+    End Function
+
+    ''' <summary>A picture file of the given size and colour, with a dim grey square in its middle.</summary>
+    Private Shared Function Photo(ByVal intWidth As Integer, ByVal intHeight As Integer, ByVal colBack As Color, Optional ByVal bolSquare As Boolean = True) As String
+        Dim strFile As String = Path.Combine(Path.GetTempPath(), String.Format("vmx{0}x{1}{2}{3}.png", intWidth, intHeight, colBack.Name, bolSquare))
+        Using bmp As New Bitmap(intWidth, intHeight), g As Graphics = Graphics.FromImage(bmp)
+            g.Clear(colBack)
+            If bolSquare Then g.FillRectangle(Brushes.DimGray, intWidth \ 4, intHeight \ 4, intWidth \ 2, intHeight \ 2)
+            bmp.Save(strFile)
+        End Using
+        Return strFile
+    End Function
+
+    ''' <summary>Pixels that are not white (every second pixel).</summary>
+    Private Shared Function Ink(ByVal bmp As Bitmap) As Integer
+        Dim n As Integer = 0
+        For x As Integer = 0 To bmp.Width - 1 Step 2
+            For y As Integer = 0 To bmp.Height - 1 Step 2
+                If bmp.GetPixel(x, y).GetBrightness() < 0.9 Then n += 1
+            Next
+        Next
+        Return n
+    End Function
+
+#End Region
+
+#Region " Templates "
+
+    <Fact>
+    Public Sub TemplateNewEditCopyAndDeleteFromTheTemplateList()
+        Dim frm As frmTemplateSelect = Open(Of frmTemplateSelect)()
+        queForms.Enqueue(Sub(d)
+                             Dim des As frmDesigner = CType(d, frmDesigner)
+                             des.txtName.Text = "Lobby"
+                             des.cboScreenSize.SelectedIndex = 1
+                             Press(des.btnAddObject)
+                             des.lstObjects.SelectedIndex = 0
+                             des.txtTexEdit.Text = "#RoomName"
+                             Press(des.btnSave)
+                             Press(des.btnExit)
+                         End Sub)
+        Press(frm.btnAdd)
+        Dim row As Object() = Rows("select ID, Name, PicSize, TextDetails, XMLCode from NVTemplate").Single()
+        Assert.Equal({"Lobby", "1"}, {row(1).ToString(), row(2).ToString()})
+        Assert.False(IsDBNull(row(3)) OrElse IsDBNull(row(4)))
+        Assert.Equal("#RoomName", Scalar("select DefValue from NVTempText where NVTemplateID = @p0", row(0)))
+        Assert.Equal({"Lobby"}, frm.lsvTemplates.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(1).Text))
+
+        ' Edit: closing with a changed name asks first; No keeps the designer open, then Save and close.
+        Dim bolStaysOpen As Boolean
+        frm.lsvTemplates.Items(0).Selected = True
+        queForms.Enqueue(Sub(d)
+                             Dim des As frmDesigner = CType(d, frmDesigner)
+                             des.txtName.Text = "Lobby 2"
+                             queAnswers.Enqueue(DialogResult.No)
+                             Press(des.btnExit)
+                             bolStaysOpen = des.Visible
+                             Press(des.btnSave)
+                             Press(des.btnExit)
+                         End Sub)
+        Press(frm.btnUpdate)
+        Assert.True(bolStaysOpen)
+        Assert.Contains("Discard changes?: Do you really want to discard your changes?", lstDialogs)
+        Assert.Equal("Lobby 2", Scalar("select Name from NVTemplate where ID = @p0", row(0)))
+
+        ' Copy, then delete the copy.
+        frm.lsvTemplates.Items(0).Selected = True
+        queForms.Enqueue(Sub(d)
+                             Press(CType(d, frmDesigner).btnSave)
+                             Press(CType(d, frmDesigner).btnExit)
+                         End Sub)
+        Press(frm.btnCopy)
+        Dim intCopy As Integer = CInt(Scalar("select ID from NVTemplate where Name = 'Copy of Lobby 2'"))
+        Assert.Equal("#RoomName", Scalar("select DefValue from NVTempText where NVTemplateID = @p0", intCopy))
+        frm.lsvTemplates.Items.Cast(Of ListViewItem).Single(Function(i) i.Text = CStr(intCopy)).Selected = True
+        Press(frm.btnDelete)
+        Assert.Equal({CInt(row(0))}, Rows("select ID from NVTemplate").Select(Function(r) CInt(r(0))))
+        Assert.Equal(0, CInt(Scalar("select count(*) from NVTempText where NVTemplateID = @p0", intCopy)))
+    End Sub
+
+#End Region
+
+#Region " Events "
+
+    ''' <summary>A white 400 x 300 template (NVScreenSizes 0 is 800 x 600) with one black text field holding strText.</summary>
+    Private Function Template(ByVal strText As String) As Integer
+        Dim intID As Integer = Insert("insert into NVTemplate (Name, Version, PicSize, BackGroundType, GradientType, color1, color2, StatusLEDColor, StatusLEDLevel, " &
+                                      "HideText_1, NVNextEventTemplateID, RowsHeight, MaxRowsPerScreen, SortOrder, BlendingType, BlendingTime) " &
+                                      "values (@p0, 3, 0, 0, 0, -1, -1, 0, 0, 0, 0, 50, 10, 1, 1, 5)", "T " & strText)
+        Exec("insert into NVTempText (NVTemplateID, Name, DefValue, XVal, YVal, Width, Height, bcolor, fcolor, fontsize, fontname, fontstyle, TextAlign) " &
+             "values (@p0, 'Text', @p1, 20, 20, 760, 100, -1, -16777216, 28, 'DejaVu Sans', 1, 1)", intID, strText)
+        Return intID
+    End Function
+
+    ''' <summary>The event overview's cell of the room at hh:mm, double-clicked, with act run on the form it opens.</summary>
+    Private Sub DoubleClickCell(ByVal frm As frmEventOverview, ByVal strRoom As String, ByVal dblHour As Double, ByVal act As Action(Of Form))
+        Dim g As C1.Win.C1FlexGrid.C1FlexGrid = frm.GridActivity
+        g.Row = Enumerable.Range(0, g.Rows.Count).First(Function(r) g.Rows(r).Caption = strRoom)
+        g.Col = If(dblHour < 0, 1, CInt(dblHour * 2) + 1)
+        queForms.Enqueue(act)
+        g.GetType().GetMethod("OnDoubleClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(g, {EventArgs.Empty})
+        Application.DoEvents()
+        If exDialog IsNot Nothing Then Throw New Exception("in a dialog", exDialog)
+    End Sub
+
+    <Fact>
+    Public Sub EventAddedInTheDayGridIsCommittedToTheDoorDisplayAndDeleted()
+        Dim intRoom As Integer
+        Dim intTerminal As Integer = Display("Salon", 0, 800, 600, intRoom)
+        Exec("update NVRoom set NVTemplateID = @p0", Template("#RoomDisplayText1"))
+        Dim frm As frmEventOverview = Open(Of frmEventOverview)()
+        DoubleClickCell(frm, "Salon", 10, Sub(d)
+                                                 Dim det As frmEventDetails = CType(d, frmEventDetails)
+                                                 det.txtRDText1.Text = "Board meeting"
+                                                 Press(det.btnSaveClose)
+                                             End Sub)
+        Dim ev As Object() = Rows("select ID, NVRoomID, EventDtTime_From, EventDtTime_To, RoomDisplayText from NVInfoBoard").Single()
+        Assert.Equal({intRoom.ToString(), Today.AddHours(10).ToString(), Today.AddHours(10.5).ToString(), "Board meeting"}, ev.Skip(1).Select(Function(o) o.ToString()))
+        Assert.Equal(1, CInt(Scalar("select Changed from NVRoom")))
+
+        Press(frm.btnCommit)
+        Dim upload As Object() = Rows("select NVImageID, Status from NVFTPUpload where NVTerminalID = @p0 and NVInfoBoardID = @p1", intTerminal, ev(0)).First()
+        Using bmp As Bitmap = Picture(upload(0))
+            Assert.Equal(New Size(800, 600), bmp.Size)
+            Assert.True(Ink(bmp) > 50, "no text drawn")
+        End Using
+        Assert.Equal(0, CInt(Scalar("select Changed from NVRoom")))
+
+        ' Selected in the grid and deleted.
+        frm.GridActivity.Col = 20
+        frm.GridActivity.Col = 21
+        Press(frm.btnDelete)
+        Assert.Empty(Rows("select ID from NVInfoBoard"))
+    End Sub
+
+    <Fact>
+    Public Sub OverlappingEventIsRefusedUnlessTheRoomTakesSeveral()
+        Dim intRoom As Integer
+        Display("Studio", 0, 800, 600, intRoom)
+        Exec("insert into NVInfoBoard (NVRoomID, NVTemplateID, Datetime_From, Datetime_To, EventDtTime_From, EventDtTime_To, PublicDatetime_From, " &
+             "PublicDatetime_To, RoomDisplayText) values (@p0, 0, @p1, @p2, @p1, @p2, @p1, @p2, 'First')", intRoom, Today.AddHours(9), Today.AddHours(11))
+        Dim frm As frmEventOverview = Open(Of frmEventOverview)()
+        Dim act As Action(Of Form) = Sub(d)
+                                         CType(d, frmEventDetails).txtRDText1.Text = "Second"
+                                         CType(d, frmEventDetails).cdeEventTimeFrom.Value = Today.AddHours(10.5)
+                                         Press(CType(d, frmEventDetails).btnSave)
+                                         CType(d, frmEventDetails).Close()
+                                     End Sub
+        DoubleClickCell(frm, "Studio", 12, act)
+        Assert.Contains("Overlapping events", lstDialogs.Last())
+        Assert.Equal(1, Rows("select ID from NVInfoBoard").Count)
+        Exec("update NVRoom set MultiOccupancy = 1")
+        DoubleClickCell(frm, "Studio", 12, act)
+        Assert.Equal(2, Rows("select ID from NVInfoBoard").Count)
+    End Sub
+
+#End Region
+
+#Region " Info text "
+
+    <Fact>
+    Public Sub InfoTextIsScheduledOnTheDisplayAndCommitted()
+        Dim intTerminal As Integer = Display("Foyer", 0, 800, 600)
+        Dim frm As frmInfoText = Open(Of frmInfoText)()
+        Press(frm.btnNew)
+        frm.txtInfoText1.Text = "Lunch in the garden"
+        frm.radToday.Checked = True
+        frm.clbDisplays.SetItemChecked(0, True)
+        Press(frm.btnSave)
+        Dim text As Object() = Rows("select NVInfoText.ID, InfoText1, NVTerminalID, Published from NVInfoText, NVInfoTextSchedule where NVInfoTextID = NVInfoText.ID").Single()
+        Assert.Equal({"Lunch in the garden", intTerminal.ToString(), "True"}, text.Skip(1).Select(Function(o) o.ToString()))
+        Assert.Single(frm.lsvInfoTextTasks.Items)
+        Assert.Equal({"1", "0"}, Rows("select InfoTextUpdated, BigDisplayUpdated from NVConfig").Single().Select(Function(o) o.ToString()))
+
+        Press(frm.btnCommit)
+        Assert.Equal({"0", "1"}, Rows("select InfoTextUpdated, BigDisplayUpdated from NVConfig").Single().Select(Function(o) o.ToString()))
+    End Sub
+
+#End Region
+
+#Region " Display overview "
+
+    <Fact>
+    Public Sub DisplayOverviewDisablesAndDeletesAPeriodThroughTheScheduler()
+        Dim intTerminal As Integer = Display("Hall")
+        Dim frm As frmDisplayOverview = Open(Of frmDisplayOverview)()
+        Dim g As C1.Win.C1FlexGrid.C1FlexGrid = frm.GridActivity
+        Dim intRow As Integer = Enumerable.Range(0, g.Rows.Count).First(Function(r) g.Rows(r).Caption = "Door Hall")
+        ' The 10:00 cell of the display, then Disable: the scheduler saves 10:00 to 10:30.
+        g.Row = intRow
+        g.Col = 21
+        queForms.Enqueue(Sub(d) Press(CType(d, frmDisplayScheduler).btnSave))
+        Press(frm.btnDisable)
+        Dim row As Object() = Rows("select NVTerminalID, DateTime_From, DateTime_To, ID from NVTerminalSchedule").Single()
+        Assert.Equal({intTerminal.ToString(), Today.AddHours(10).ToString(), Today.AddHours(10.5).ToString()}, {row(0).ToString(), row(1).ToString(), row(2).ToString()})
+        Assert.Equal(row(3).ToString(), g.GetCellRange(intRow, 21).UserData)
+
+        ' The marked cell opens the period again: Delete removes it.
+        g.Row = intRow
+        g.Col = 21
+        queForms.Enqueue(Sub(d)
+                             Dim s As frmDisplayScheduler = CType(d, frmDisplayScheduler)
+                             Assert.Equal(Today.AddHours(10.5), s.dtpEventDateTo.Value.Date.Add(CDate(s.cdeEventTimeTo.Value).TimeOfDay))
+                             Press(s.btnDelete)
+                         End Sub)
+        Press(frm.btnDisable)
+        Assert.Empty(Rows("select ID from NVTerminalSchedule"))
+        Assert.Null(g.GetCellRange(intRow, 21).UserData)
+    End Sub
+
+#End Region
+
+#Region " Direct display access "
+
+    ''' <summary>Direct display access on the display, then New.</summary>
+    Private Function NewTask(ByVal intTerminal As Integer) As frmDirectDisplayAccess
+        Dim frm As frmDirectDisplayAccess = Open(Of frmDirectDisplayAccess)()
+        frm.cboSelectDisplay.SelectedIndex = frm.cboSelectDisplay.Items.Cast(Of DisplayItem).ToList().FindIndex(Function(d) CInt(d.ID) = intTerminal)
+        Press(frm.btnNew)
+        Return frm
+    End Function
+
+    ''' <summary>An image task with the picture file: select image, save. Gives the image ID.</summary>
+    Private Function ImageTask(ByVal intTerminal As Integer, ByVal strFile As String) As Integer
+        Dim frm As frmDirectDisplayAccess = NewTask(intTerminal)
+        lstFiles.Add(strFile)
+        Press(frm.btnSelectImage)
+        Press(frm.btnSaveImage)
+        Return CInt(Scalar("select NVImageID from NVFTPUpload where NVTerminalID = @p0 and Type = 3", intTerminal))
+    End Function
+
+    <Fact>
+    Public Sub ImageTaskIsScaledToTheDisplayAndQueued()
+        Dim intTerminal As Integer = Display("Image", 0, 400, 300)
+        Dim intImage As Integer = ImageTask(intTerminal, Photo(800, 400, Color.White))
+
+        Dim row As Object() = Rows("select Status, Counter, NVTerminalScheduleID from NVFTPUpload where NVTerminalID = @p0", intTerminal).Single()
+        Assert.Equal({"N", "0", "-1"}, {row(0).ToString().Trim(), row(1).ToString(), row(2).ToString()})
+        Using bmp As Bitmap = Picture(intImage)
+            ' 800 x 400 scaled to 400 x 200 and centred: dark bands above and below, the grey square in the middle.
+            Assert.Equal(New Size(400, 300), bmp.Size)
+            Assert.True(bmp.GetPixel(10, 60).GetBrightness() > 0.9)
+            Assert.True(bmp.GetPixel(10, 20).GetBrightness() < 0.2)
+            Assert.True(bmp.GetPixel(200, 150).GetBrightness() < 0.5)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ImageTaskHasTheDemoTextWhenUnlicensedAndOneBitForLabelDisplays()
+        frmMain.bolLicenseValid = False
+        Using bmp As Bitmap = Picture(ImageTask(Display("Demo", 0, 400, 300), Photo(400, 300, Color.White, False)))
+            Assert.True(Ink(bmp) > 20, "no demo text")
+        End Using
+        frmMain.bolLicenseValid = True
+        Using bmp As Bitmap = Picture(ImageTask(Display("Plain", 0, 400, 300), Photo(400, 300, Color.White, False)))
+            Assert.Equal(0, Ink(bmp))
+        End Using
+        ' LC/tag (5) like MoDi (3): e-paper gets black and white only.
+        Using bmp As Bitmap = Picture(ImageTask(Display("Tag", 5, 200, 100), Photo(200, 100, Color.LightGray)))
+            Dim colors As New HashSet(Of Integer)
+            For x As Integer = 0 To 199 Step 3
+                For y As Integer = 0 To 99 Step 3
+                    colors.Add(bmp.GetPixel(x, y).ToArgb())
+                Next
+            Next
+            Assert.Equal({Color.Black.ToArgb(), Color.White.ToArgb()}.OrderBy(Function(c) c), colors.OrderBy(Function(c) c))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SlideshowTaskSavesItsSequence()
+        Dim intTerminal As Integer = Display("Slides", 0, 400, 300)
+        Dim frm As frmDirectDisplayAccess = NewTask(intTerminal)
+        frm.tabMedia.SelectedIndex = 1
+        For Each col As Color In {Color.Red, Color.Blue}
+            lstFiles.Add(Photo(200, 100, col))
+            Press(frm.btnAddSequence)
+        Next
+        Press(frm.btnSaveSequence)
+
+        Dim upload As Object() = Rows("select Type, Status, NVSequenceID from NVFTPUpload where NVTerminalID = @p0", intTerminal).Single()
+        Assert.Equal(12, CInt(upload(0)))
+        Assert.Equal(2, CInt(Scalar("select ImageCount from NVSequences where ID = @p0", upload(2))))
+        Dim images As List(Of Object()) = Rows("select ID, SequenceOrder from NVImages where NVSequenceID = @p0 order by SequenceOrder", upload(2))
+        Assert.Equal({0L, 1L}, images.Select(Function(r) CLng(r(1))))
+        Using bmp As Bitmap = Picture(images(1)(0))
+            Assert.Equal(New Size(400, 300), bmp.Size)
+            Assert.True(bmp.GetPixel(200, 110).B > 200 AndAlso bmp.GetPixel(200, 110).R < 50, "the second slide is the blue one")
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub MovieTaskCopiesTheFileAndStopMovieQueuesTheStop()
+        frmMain.strHTTPPhysicalPath = Path.Combine(Path.GetTempPath(), "vmxhttp" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(frmMain.strHTTPPhysicalPath)
+        Dim strMovie As String = Path.Combine(Path.GetTempPath(), "clip.mp4")
+        File.WriteAllBytes(strMovie, {1, 2, 3, 4, 5})
+        Dim intTerminal As Integer = Display("Movie", 0, 400, 300)
+        Dim frm As frmDirectDisplayAccess = NewTask(intTerminal)
+        frm.tabMedia.SelectedIndex = 2
+        lstFiles.Add(strMovie)
+        Press(frm.btnSelectMovie)
+        Press(frm.btnSaveMovie)
+
+        Dim movie As Object() = Rows("select ID, Name, PhysicalPath from NVMovies").Single()
+        Assert.Equal("clip.mp4", movie(1))
+        Assert.Equal({1, 2, 3, 4, 5}, File.ReadAllBytes(Path.Combine(frmMain.strHTTPPhysicalPath, "clip.mp4")).Select(Function(b) CInt(b)))
+        Dim upload As Object() = Rows("select ID, Type, Status, ParameterXML from NVFTPUpload where NVMovieID = @p0", movie(0)).Single()
+        Assert.Equal(9, CInt(upload(1)))
+        Assert.Contains("../movie/movie" & CStr(movie(0)) & ".mp4", upload(3).ToString())
+
+        ' The task selected in the list, then Stop movie.
+        frm.lsvTasks.Items(0).Selected = True
+        Application.DoEvents()
+        Press(frm.btnStopMovie)
+        Dim stopped As Object() = Rows("select Type, Status, ParameterXML from NVFTPUpload where ID = @p0", upload(0)).Single()
+        Assert.Equal({"11", "ST"}, {stopped(0).ToString(), stopped(1).ToString().Trim()})
+        Assert.Contains("../movie/stop", stopped(2).ToString())
+    End Sub
+
+#End Region
+
+End Class
