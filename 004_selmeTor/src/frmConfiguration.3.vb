@@ -333,7 +333,6 @@ Partial Public Class frmConfiguration
         ' whether or not the database write went through.
         If IsValidForm() Then
             SaveConfig()
-            frmMain.strPIN = txtPIN1.Text
             frmMain.strDoNotShow = txtIFCDoNotShow.Text
             frmMain.strHTTPPhysicalPath = txtHTTPPhysicalPath.Text
             frmMain.strHTTPDefaultURL = txtHTTPdefaultURL.Text
