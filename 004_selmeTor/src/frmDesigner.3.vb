@@ -36,6 +36,10 @@ Partial Public Class frmDesigner
             doaTemplate = New DesignObjectArray(picEditor, lstObjects, tabMain, nudTop, nudLeft, nudHeight, nudWidth)
             dpaTemplate = New DesignPictureArray(picEditor, lstPictures, tabMain, nudTop, nudLeft, nudHeight, nudWidth)
             cseFocus = New PicBoxSelecter.ControlSelect
+            strModule = frmMain.viewMAXModule
+            ZoomIt = 1
+            GridSize = 50
+            GridColor = Color.LightGray
 
             Me.Width = 940
             Me.Height = 620

@@ -186,7 +186,7 @@ Public Class frmGroupSetup
             sqlCmd.Dispose()
             sqlConn.Dispose()
 
-            If cboSelectRoom.Items.Count > 0 Then
+            If cboSelectRoom.Items.Count > 1 Then
                 ' Index 0 is the none entry, so 1 preselects the first visible room.
                 cboSelectRoom.SelectedIndex = 1
                 btnAdd.Enabled = True

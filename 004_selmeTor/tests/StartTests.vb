@@ -1,0 +1,140 @@
+Imports System.IO
+Imports System.Windows.Forms
+Imports Xunit
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>Issue 8: the start through frmStart, frmMain's licence check and every form opening from frmMain.</summary>
+Public Class StartTests
+    Implements IClassFixture(Of DbFixture)
+    Private ReadOnly db As DbFixture
+
+    Public Sub New(ByVal fixture As DbFixture)
+        db = fixture
+        ' frmStart reads update.sql from the current directory, as the program does in its own folder.
+        Environment.CurrentDirectory = Path.Combine(H.Root, "004_selmeTor", "src")
+    End Sub
+
+    Private Shared Function RunStart() As frmStart
+        Dim f As New frmStart
+        f.Show()
+        Return f
+    End Function
+
+    <Fact>
+    Public Sub StartUpdatesAnEmptyDatabaseAndOpensMainAsDemo()
+        Dim cs As String = db.EmptyDatabase()
+        SetConnectString(cs)
+        Dim f As frmStart = RunStart()
+        Assert.True(WaitFor(Function() f.IsDisposed))
+        Assert.Contains("> current database version: " & vbCrLf, f.txtUpdate.Text)
+        Assert.Contains("> database version is now: 2.05", f.txtUpdate.Text)
+        Assert.Equal("2.05", Sql(cs, "select Version from NVConfig"))
+        Assert.Equal(cs, GetConnectString())
+        Dim m As frmMain = Global.selmeTor.My.MyProject.Forms.frmMain
+        Assert.True(m.Visible)
+        Assert.Equal(cs, frmMain.strDBConnection)
+        Assert.Equal("Demo Version", m.labLicense.Text)
+        Assert.False(frmMain.bolLicenseValid)
+        Assert.Equal(7, frmMain.intUserRights)
+        m.Close()
+        ' A second start finds the version current and leaves the schema alone.
+        f = RunStart()
+        Assert.True(WaitFor(Function() f.IsDisposed))
+        Assert.Contains("> database version OK", f.txtUpdate.Text)
+        Global.selmeTor.My.MyProject.Forms.frmMain.Close()
+    End Sub
+
+    <Fact>
+    Public Sub WrongServerShowsThePanelAndCheckRetries()
+        Dim cs As String = db.EmptyDatabase()
+        SetConnectString("Server=127.0.0.1,1;Database=viewMAX;User ID=sa;Password=x;")
+        Dim f As frmStart = RunStart()
+        Assert.True(WaitFor(Function() f.panInput.Visible))
+        Assert.Contains("> no viewMAX database", f.txtUpdate.Text)
+        Assert.Equal("127.0.0.1,1", f.txtServer.Text)
+        f.txtServer.Text = "127.0.0.1," & db.Srv.Port
+        f.txtDatabase.Text = cs.Split(";"c)(1).Substring(9)
+        f.btnCheckDB.PerformClick()
+        Assert.True(WaitFor(Function() f.IsDisposed))
+        Assert.Equal(cs, GetConnectString())
+        Assert.Equal("2.05", Sql(cs, "select Version from NVConfig"))
+        Global.selmeTor.My.MyProject.Forms.frmMain.Close()
+    End Sub
+
+    <Fact>
+    Public Sub LicenceCheckRunsAsDemoWithoutKeyAndWithMalformedKey()
+        frmMain.strDBConnection = db.NewDatabase()
+        Assert.Equal("Demo Version", frmMain.LicenseCheck())
+        Assert.False(frmMain.bolLicenseValid)
+        Assert.Equal(frmMain.intDemoDisplays, frmMain.intMaxDisplays)
+        Sql(frmMain.strDBConnection, "update NVConfig set HotelName = 'Hotel', LicenseKey = @p0", "0123-4567-89AB-CDEF-0123-4567-89AB-CDEF-0123-4567")
+        frmMain.bolLicenseInterface = True
+        Assert.Equal("Demo Version", frmMain.LicenseCheck())
+        Assert.False(frmMain.bolLicenseValid Or frmMain.bolLicenseInterface Or frmMain.bolLicenseEnterprise Or frmMain.bolLicenseCustomer)
+    End Sub
+
+    <Fact>
+    Public Sub EveryFormOpensFromTheMenu()
+        Dim m As frmMain = ShowMain(db.NewDatabase())
+        frmMain.strMessage = ""
+        Dim keep As New List(Of Form) From {m}
+        Dim lstErrors As New List(Of String)
+        For Each mnu As ToolStripMenuItem In m.mnuMain.Items.Cast(Of ToolStripMenuItem).SelectMany(Function(t) t.DropDownItems.Cast(Of ToolStripMenuItem)).ToList
+            If mnu Is m.mnuExit Then Continue For
+            Dim t As New Timer With {.Interval = 300}
+            AddHandler t.Tick, Sub() lstErrors.AddRange(CloseDialogs().Where(Function(x) Not x.StartsWith("frmAbout")).Select(Function(x) mnu.Text & " > " & x))
+            t.Start()
+            Try
+                mnu.PerformClick()
+                Application.DoEvents()
+            Catch ex As Exception
+                lstErrors.Add(mnu.Text & ": " & ex.ToString)
+            End Try
+            Dim opened = OpenForms().Where(Function(f) Not keep.Contains(f)).ToList
+            t.Stop()
+            If opened.Count <> 1 AndAlso mnu IsNot m.mnuAbout Then lstErrors.Add(mnu.Text & " opened " & String.Join(",", opened.Select(Function(f) f.Name)))
+            For Each f As Form In opened
+                f.Close()
+            Next
+        Next
+        m.Close()
+        If frmMain.strMessage.Contains("ERROR") Then lstErrors.Add(frmMain.strMessage)
+        Assert.True(lstErrors.Count = 0, String.Join(vbLf, lstErrors))
+    End Sub
+
+    <Fact>
+    Public Sub FormsOpenedByOtherFormsOpen()
+        Dim cs As String = db.NewDatabase()
+        Dim m As frmMain = ShowMain(cs)
+        Sql(cs, "insert NVRoom (Name, DispOrder, Hide) values ('Hall', 1, 0)")
+        frmMain.strMessage = ""
+        Dim lstErrors As New List(Of String)
+        Dim forms As New List(Of Form) From {
+            New frmDesigner With {.Mode = "Add", .intTemplateID = 0},
+            New frmEventDetails With {.Mode = "add", .intRoomID = 1},
+            New frmRoomLabeler With {.intRoomID = 1},
+            New frmDataImport, New frmDisplayScheduler, New Preview, New frmTemplateFormula}
+        For Each f As Form In forms
+            Dim t As New Timer With {.Interval = 300}
+            ' Closing the new template asks whether to discard it.
+            AddHandler t.Tick, Sub() lstErrors.AddRange(CloseDialogs().Where(Function(x) Not x.Contains("Discard changes?")).Select(Function(x) f.Name & " > " & x))
+            t.Start()
+            Try
+                f.Show()
+                Application.DoEvents()
+            Catch ex As Exception
+                lstErrors.Add(f.Name & ": " & ex.ToString)
+            End Try
+            f.Close()
+            t.Stop()
+        Next
+        Dim w As New frmPleaseWait
+        w.Show("Deleting")
+        Assert.Equal("Deleting", w.LabMessage.Text)
+        w.Close()
+        m.Close()
+        If frmMain.strMessage.Contains("ERROR") Then lstErrors.Add(frmMain.strMessage)
+        Assert.True(lstErrors.Count = 0, String.Join(vbLf, lstErrors))
+    End Sub
+End Class
