@@ -349,8 +349,8 @@ Public Class frmPictureSelect
 
     Private Sub Filldetails()
         ' Date and time text are joined with a space. The time picker shows HH:mm, so seconds are
-        ' dropped. The value is quoted by PrepareStr.
-        FTPTaskList.DateTime_From = PrepareStr(Dt_Date.Text & " " & Dt_time.Text)
+        ' dropped.
+        FTPTaskList.DateTime_From = CDate(Dt_Date.Text & " " & Dt_time.Text)
         If cbTerminal.SelectedIndex >= 0 Then
             FTPTaskList.DisplayID = CType(cbTerminal.Items(cbTerminal.SelectedIndex), DisplayItem).ID
         End If
