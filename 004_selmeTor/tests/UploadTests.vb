@@ -2,7 +2,7 @@ Imports System.Drawing
 Imports System.Windows.Forms
 Imports Xunit
 
-''' <summary>Issue 10: the picture upload (frmPictureSelect) as frmMain's menu opens it.</summary>
+''' <summary>Issue 10: the picture upload and the manual import, as frmMain's menu opens them.</summary>
 Public Class UploadTests
     Implements IClassFixture(Of DbFixture)
     Private ReadOnly db As DbFixture
@@ -36,4 +36,68 @@ Public Class UploadTests
         Dim bytPhoto As Byte() = Sql(cs, "select Photo from NVBigDPhoto where ID = (select NVBigDPhotoID from NVFTPUpload)")
         Assert.Equal(New Size(40, 30), Image.FromStream(New IO.MemoryStream(bytPhoto)).Size)
     End Sub
+
+    ''' <summary>The user picks a .csv file in frmDataImport's file dialog, then presses Import.</summary>
+    <Fact>
+    Public Sub CsvImportWritesTheValidEventsOfTheFile()
+        Dim cs As String = db.NewDatabase()
+        Sql(cs, "insert NVRoom (Name, InterfaceID, Hide, DispOrder) values ('Hall', 'H1', 0, 1)")
+        Sql(cs, "update NVConfig set IFCType = 5, IFCSeparationChar = 59, IFCDataSchema = '0:InterfaceID,1:RoomName,2:DateTimeFrom,3:DateTimeTo,4:Notes1'")
+        Dim strFile As String = IO.Path.Combine(IO.Path.GetTempPath(), "import-" & Guid.NewGuid.ToString("N") & ".csv")
+        Dim d As Date = Now.Date.AddDays(1)
+        IO.File.WriteAllLines(strFile, {"7;H1;" & d.ToString("yyyy-MM-dd") & " 10:00;" & d.ToString("yyyy-MM-dd") & " 11:00;Board meeting",
+                                        "8;X9;" & d.ToString("yyyy-MM-dd") & " 12:00;" & d.ToString("yyyy-MM-dd") & " 13:00;no such room"})
+        Dim m As frmMain = ShowMain(cs)
+        ' Behind the licence check: the interface licence enables Import.
+        frmMain.bolLicenseInterface = True
+        m.mnuEventOverview.PerformClick()
+        Dim ov As frmEventOverview = OpenForms().OfType(Of frmEventOverview).Single
+        Dim strResult As String = Nothing
+        Dim lstDialogs As New List(Of String)
+        Dim bolDone As Boolean
+        Dim t As New Timer With {.Interval = 200}
+        ' Each button is pressed by a posted call, so that this tick ends before a dialog runs its own loop.
+        AddHandler t.Tick, Sub()
+                               Dim imp As frmDataImport = OpenForms().OfType(Of frmDataImport).SingleOrDefault
+                               Dim dlg As Form = OpenForms().FirstOrDefault(Function(f) f.Modal AndAlso Not TypeOf f Is frmDataImport)
+                               If dlg IsNot Nothing AndAlso dlg.GetType.Name = "MessageBoxForm" Then
+                                   lstDialogs.AddRange(CloseDialogs())
+                               ElseIf dlg IsNot Nothing Then
+                                   Dim all = Descendants(dlg)
+                                   all.OfType(Of ComboBox).First(Function(c) c.GetType Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = strFile
+                                   all.OfType(Of Button).First(Function(b) b.Text.Replace("&", "") = "Open").PerformClick()
+                               ElseIf imp IsNot Nothing AndAlso imp.Visible Then
+                                   If imp.lsvEvents.Items.Count = 0 Then
+                                       imp.BeginInvoke(New Action(AddressOf imp.btnOpenFile.PerformClick))
+                                   ElseIf strResult Is Nothing Then
+                                       strResult = imp.labValidEvents.Text & " of " & imp.labTotalRows.Text
+                                       imp.BeginInvoke(New Action(Sub()
+                                                                      imp.btnImport.PerformClick()
+                                                                      bolDone = True
+                                                                  End Sub))
+                                   ElseIf bolDone Then
+                                       imp.Close()
+                                       t.Stop()
+                                   End If
+                               End If
+                           End Sub
+        t.Start()
+        ov.btnImport.PerformClick()
+        ov.Close()
+        m.Close()
+        IO.File.Delete(strFile)
+        Assert.Equal("1 of 2", strResult)
+        Assert.Contains("Event import successful", String.Join(" ", lstDialogs))
+        Assert.Equal(1, Sql(cs, "select count(1) from NVInfoBoard"))
+        Assert.Equal(d.AddHours(10), Sql(cs, "select EventDtTime_From from NVInfoBoard where NVRoomID = 1"))
+    End Sub
+
+    Private Shared Function Descendants(ByVal c As Control) As List(Of Control)
+        Dim lst As New List(Of Control)
+        For Each k As Control In c.Controls
+            lst.Add(k)
+            lst.AddRange(Descendants(k))
+        Next
+        Return lst
+    End Function
 End Class
