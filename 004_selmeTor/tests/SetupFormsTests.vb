@@ -38,9 +38,11 @@ Public Class SetupFormsTests
 
     Private Function Open(Of T As {Form, New})() As T
         Dim f As New T
-        f.Show()
-        Application.DoEvents()
         lstOpen.Add(f)
+        Assert.Equal("", String.Join(" / ", Answer(Sub()
+                                                       f.Show()
+                                                       Application.DoEvents()
+                                                   End Sub)))
         Return f
     End Function
 
@@ -572,9 +574,9 @@ Public Class SetupFormsTests
         ' More displays than the licence allows: closing the setup takes the licence back.
         frmMain.intMaxDisplays = 0
         Dim h = Open(Of frmDisplaySetup)()
-        g.Close()
+        Assert.Empty(Answer(Sub() g.Close()))
         Assert.True(frmMain.bolLicenseValid)
-        h.Close()
+        Assert.Empty(Answer(Sub() h.Close()))
         Assert.False(frmMain.bolLicenseValid)
         ' Without Enterprise there is no connector choice and no display assignment.
         frmMain.bolLicenseEnterprise = False
