@@ -77,6 +77,10 @@ Public Class StartTests
     <Fact>
     Public Sub EveryFormOpensFromTheMenu()
         Dim m As frmMain = ShowMain(db.NewDatabase())
+        ' The forms that keep a Shared copy of the connection string may have taken another test class's.
+        For Each t As Type In {GetType(frmGroupSetup), GetType(frmClusterSetup), GetType(frmDesigner), GetType(frmPictureSelect)}
+            t.GetField("strDBConnection", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).SetValue(Nothing, frmMain.strDBConnection)
+        Next
         frmMain.strMessage = ""
         Dim keep As New List(Of Form) From {m}
         Dim lstErrors As New List(Of String)
