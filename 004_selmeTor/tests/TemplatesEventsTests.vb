@@ -26,11 +26,9 @@ Public Class TemplatesEventsTests
     Public Sub New(ByVal db As DbFixture)
         If strDatabase Is Nothing OrElse Not strDatabase.Contains("," & db.Srv.Port & ";") Then strDatabase = db.NewDatabase()
         cs = strDatabase
-        ' As frmMain holds it after the start; the forms that keep a Shared copy get it too.
+        ' As frmMain holds it after the start; frmDesigner (opened only here) keeps a Shared copy.
         frmMain.strDBConnection = cs
-        For Each t As Type In {GetType(frmDesigner), GetType(frmPictureSelect)}
-            t.GetField("strDBConnection", BindingFlags.Static Or BindingFlags.NonPublic).SetValue(Nothing, cs)
-        Next
+        GetType(frmDesigner).GetField("strDBConnection", BindingFlags.Static Or BindingFlags.NonPublic).SetValue(Nothing, cs)
         For Each strTable As String In {"NVLog", "NVImages", "NVFTPUpload", "NVSequences", "NVMovies", "NVInfoBoard", "NVRoom", "NVTerminal",
                                         "NVTemplate", "NVTempText", "NVTempPic", "NVTermiRoom", "NVInfoText", "NVInfoTextSchedule",
                                         "NVTerminalSchedule", "NVInterface", "NVCustomers"}
@@ -87,11 +85,9 @@ Public Class TemplatesEventsTests
             Dim strText As String = frm.Text
             If frm.GetType().Name = "MessageBoxForm" Then strText &= ": " & CStr(F(frm, "msgbox_text"))
             lstDialogs.Add(strText)
-            Dim dlg As FileDialog = lstForms.SelectMany(Function(x) x.GetType().GetFields(BindingFlags.Instance Or BindingFlags.NonPublic).
-                                                         Where(Function(fi) GetType(FileDialog).IsAssignableFrom(fi.FieldType)).
-                                                         Select(Function(fi) CType(fi.GetValue(x), FileDialog))).
-                                           FirstOrDefault(Function(d) d IsNot Nothing AndAlso frm Is F(d, "form"))
-            If dlg IsNot Nothing Then
+            Dim dlg As FileDialog = frm.GetType().GetFields(BindingFlags.Instance Or BindingFlags.NonPublic).
+                                    Select(Function(fi) TryCast(fi.GetValue(frm), FileDialog)).FirstOrDefault(Function(d) d IsNot Nothing)
+            If frm.GetType().Name = "DialogForm" AndAlso dlg IsNot Nothing Then
                 If lstFiles.Count = 0 Then
                     frm.DialogResult = DialogResult.Cancel
                 Else
@@ -335,6 +331,55 @@ Public Class TemplatesEventsTests
         Exec("update NVRoom set MultiOccupancy = 1")
         DoubleClickCell(frm, "Studio", 12, act)
         Assert.Equal(2, Rows("select ID from NVInfoBoard").Count)
+    End Sub
+
+    <Fact>
+    Public Sub CsvImportFromTheEventOverviewNeedsTheInterfaceLicence()
+        Dim intRoom As Integer
+        Display("Salon", 0, 800, 600, intRoom)
+        Exec("update NVRoom set InterfaceID = 'SAL'")
+        Exec("update NVConfig set IFCType = 5, IFCSeparationChar = 59, IFCDataSchema = '0:InterfaceID,1:RoomName,2:DateTimeFrom,3:DateTimeTo,4:Notes1'")
+        Dim strFile As String = Path.Combine(Path.GetTempPath(), "vmximport.csv")
+        File.WriteAllLines(strFile, {String.Join(";", "E1", "SAL", Today.AddHours(14).ToString(), Today.AddHours(15).ToString(), "Wedding"),
+                                     String.Join(";", "E2", "Nowhere", Today.AddHours(14).ToString(), Today.AddHours(15).ToString(), "Lost")})
+        frmMain.bolLicenseInterface = False
+        Assert.False(Open(Of frmEventOverview)().btnImport.Enabled)
+        frmMain.bolLicenseInterface = True
+        Dim frm As frmEventOverview = Open(Of frmEventOverview)()
+        lstFiles.Add(strFile)
+        queForms.Enqueue(Sub(d)
+                             Dim imp As frmDataImport = CType(d, frmDataImport)
+                             Press(imp.btnOpenFile)
+                             Press(imp.btnImport)
+                             imp.Close()
+                         End Sub)
+        Press(frm.btnImport)
+        ' The row of an unknown room is left out.
+        Dim ev As Object() = Rows("select NVRoomID, EventDtTime_From, EventDtTime_To, RoomDisplayText from NVInfoBoard").Single()
+        Assert.Equal({intRoom.ToString(), Today.AddHours(14).ToString(), Today.AddHours(15).ToString(), "Wedding"}, ev.Select(Function(o) o.ToString()))
+        Assert.Equal(1, CInt(Scalar("select Changed from NVRoom")))
+    End Sub
+
+    <Fact>
+    Public Sub RoomLabelerSavesStaticFieldsAndBuildsTheDefaultScreen()
+        Dim intRoom As Integer
+        Dim intTerminal As Integer = Display("Library", 0, 800, 600, intRoom)
+        Exec("update NVTerminal set SendDef = 1, NVDefaultScreenID = @p0", Template("#{StaticRoomText1}"))
+        Dim frm As frmEventOverview = Open(Of frmEventOverview)()
+        DoubleClickCell(frm, "Library", -1, Sub(d)
+                                                  Dim lab As frmRoomLabeler = CType(d, frmRoomLabeler)
+                                                  lab.txtStaticField1.Text = "Reading room"
+                                                  Press(lab.btnSave)
+                                                  Press(lab.btnBuild)
+                                                  lab.Close()
+                                              End Sub)
+        Assert.Equal("Reading room", Scalar("select StaticField1 from NVRoom where ID = @p0", intRoom))
+        Dim upload As Object() = Rows("select NVImageID, Type from NVFTPUpload where NVTerminalID = @p0", intTerminal).Single()
+        Assert.Equal(4, CInt(upload(1)))
+        Using bmp As Bitmap = Picture(upload(0))
+            Assert.Equal(New Size(800, 600), bmp.Size)
+            Assert.True(Ink(bmp) > 50, "no static text drawn")
+        End Using
     End Sub
 
 #End Region
