@@ -546,6 +546,53 @@ Public Class TemplatesEventsTests
         Assert.Contains("../movie/stop", stopped(2).ToString())
     End Sub
 
+    ''' <summary>A task row of the display for now, with an image, or a sequence of two images for types 5, 6 and 12.</summary>
+    Private Function Task(ByVal intTerminal As Integer, ByVal intType As Integer, Optional ByVal strStatus As String = "N") As Integer
+        Dim intSequence As Integer = 0
+        If intType = 5 Then
+            intSequence = Insert("insert into NVSequences (NVTerminalID, Type, Name, ImageCount, BlendingType, Interval) values (@p0, 5, 'S', 2, 1, 5)", intTerminal)
+            Exec("insert into NVImages (NVTerminalID, NVSequenceID, Type, Name, SequenceOrder) values (@p0, @p1, 5, 'a', 0), (@p0, @p1, 5, 'b', 1)", intTerminal, intSequence)
+        End If
+        Dim intImage As Integer = Insert("insert into NVImages (NVTerminalID, Type, Name) values (@p0, @p1, 'x')", intTerminal, intType)
+        Return Insert("insert into NVFTPUpload (NVTerminalID, NVImageID, NVSequenceID, Type, Status, Counter, DateTime_From, Note, RecurrentDay) " &
+                      "values (@p0, @p1, @p2, @p3, @p4, 2, @p5, 'task', '')", intTerminal, intImage, intSequence, intType, strStatus, Now)
+    End Function
+
+    <Fact>
+    Public Sub TaskListResendDeleteForceDeleteAndMovieDelete()
+        Dim intTerminal As Integer = Display("Tasks")
+        Dim intImageTask As Integer = Task(intTerminal, 3, "S")
+        Dim intSequenceTask As Integer = Task(intTerminal, 5, "S")
+        Dim intMovieTask As Integer = Task(intTerminal, 9)
+        Dim frm As frmDirectDisplayAccess = Open(Of frmDirectDisplayAccess)()
+        Dim selectTask As Action(Of Integer) = Sub(intID)
+                                                   frm.lsvTasks.SelectedItems.Clear()
+                                                   frm.lsvTasks.Items.Cast(Of ListViewItem).Single(Function(i) i.Text = CStr(intID)).Selected = True
+                                                   Application.DoEvents()
+                                               End Sub
+        selectTask(intImageTask)
+        Press(frm.btnResend)
+        Assert.Equal({"N", "0"}, Rows("select Status, Counter from NVFTPUpload where ID = @p0", intImageTask).Single().Select(Function(o) o.ToString().Trim()))
+        selectTask(intImageTask)
+        Press(frm.btnDelete)
+        Assert.Empty(Rows("select ID from NVFTPUpload where ID = @p0", intImageTask))
+        Assert.Equal(4, Rows("select ID from NVImages").Count)
+
+        ' A sent slideshow is read-only: only Force delete (confirmed) removes it with its sequence.
+        selectTask(intSequenceTask)
+        Assert.False(frm.btnDelete.Enabled)
+        frm.mnuForceDelete.PerformClick()
+        Assert.Contains("Direct Display Access: Do really want to delete this task?", lstDialogs)
+        Assert.Empty(Rows("select ID from NVFTPUpload where ID = @p0", intSequenceTask))
+        Assert.Empty(Rows("select ID from NVSequences"))
+        Assert.Equal(1, Rows("select ID from NVImages").Count)
+
+        ' Deleting a movie queues the stop instead.
+        selectTask(intMovieTask)
+        Press(frm.btnDelete)
+        Assert.Equal({"11", "N"}, Rows("select Type, Status from NVFTPUpload where ID = @p0", intMovieTask).Single().Select(Function(o) o.ToString().Trim()))
+    End Sub
+
 #End Region
 
 End Class
