@@ -333,31 +333,13 @@ Public Class TemplatesEventsTests
         Assert.Equal(2, Rows("select ID from NVInfoBoard").Count)
     End Sub
 
+    ''' <summary>The import itself is tested in UploadTests; here its licence rule.</summary>
     <Fact>
-    Public Sub CsvImportFromTheEventOverviewNeedsTheInterfaceLicence()
-        Dim intRoom As Integer
-        Display("Salon", 0, 800, 600, intRoom)
-        Exec("update NVRoom set InterfaceID = 'SAL'")
-        Exec("update NVConfig set IFCType = 5, IFCSeparationChar = 59, IFCDataSchema = '0:InterfaceID,1:RoomName,2:DateTimeFrom,3:DateTimeTo,4:Notes1'")
-        Dim strFile As String = Path.Combine(Path.GetTempPath(), "vmximport.csv")
-        File.WriteAllLines(strFile, {String.Join(";", "E1", "SAL", Today.AddHours(14).ToString(), Today.AddHours(15).ToString(), "Wedding"),
-                                     String.Join(";", "E2", "Nowhere", Today.AddHours(14).ToString(), Today.AddHours(15).ToString(), "Lost")})
+    Public Sub ImportIsEnabledOnlyByTheInterfaceLicence()
         frmMain.bolLicenseInterface = False
         Assert.False(Open(Of frmEventOverview)().btnImport.Enabled)
         frmMain.bolLicenseInterface = True
-        Dim frm As frmEventOverview = Open(Of frmEventOverview)()
-        lstFiles.Add(strFile)
-        queForms.Enqueue(Sub(d)
-                             Dim imp As frmDataImport = CType(d, frmDataImport)
-                             Press(imp.btnOpenFile)
-                             Press(imp.btnImport)
-                             imp.Close()
-                         End Sub)
-        Press(frm.btnImport)
-        ' The row of an unknown room is left out.
-        Dim ev As Object() = Rows("select NVRoomID, EventDtTime_From, EventDtTime_To, RoomDisplayText from NVInfoBoard").Single()
-        Assert.Equal({intRoom.ToString(), Today.AddHours(14).ToString(), Today.AddHours(15).ToString(), "Wedding"}, ev.Select(Function(o) o.ToString()))
-        Assert.Equal(1, CInt(Scalar("select Changed from NVRoom")))
+        Assert.True(Open(Of frmEventOverview)().btnImport.Enabled)
     End Sub
 
     <Fact>
