@@ -257,6 +257,41 @@ Public Class TemplatesEventsTests
         Assert.Equal(0, CInt(Scalar("select count(*) from NVTempText where NVTemplateID = @p0", intCopy)))
     End Sub
 
+    <Fact>
+    Public Sub DesignerTextObjectFormulaCopyDeleteAlignmentAndGradient()
+        Dim frm As frmTemplateSelect = Open(Of frmTemplateSelect)()
+        queForms.Enqueue(Sub(d)
+                             Dim des As frmDesigner = CType(d, frmDesigner)
+                             des.txtName.Text = "Formula"
+                             Press(des.btnAddObject)
+                             des.lstObjects.SelectedIndex = 0
+                             des.txtTexEdit.Text = "#"
+                             Press(des.btnTextFormula)
+                             Press(des.btnCopyObject)
+                             Assert.Equal(2, des.lstObjects.Items.Count)
+                             des.lstObjects.SelectedIndex = 1
+                             Press(des.btnDeleteObject)
+                             des.lstObjects.SelectedIndex = 0
+                             des.cboTextAlign.SelectedIndex = 2
+                             des.radScreenGradient.Checked = True
+                             des.cboGradient.SelectedIndex = 1
+                             Press(des.btnSave)
+                             Press(des.btnExit)
+                         End Sub)
+        ' The formula editor: a click at the end of the formula, then a variable picked, OK.
+        queForms.Enqueue(Sub(d)
+                             Dim fml As frmTemplateFormula = CType(d, frmTemplateFormula)
+                             fml.txtFormula.Select(fml.txtFormula.TextLength, 0)
+                             fml.cboVariables.SelectedItem = "RoomName"
+                             Press(fml.btnOK)
+                         End Sub)
+        Press(frm.btnAdd)
+        Assert.Contains("Object delete: Do you want to delete the selected object?", lstDialogs)
+        Dim text As Object() = Rows("select DefValue, TextAlign from NVTempText").Single()
+        Assert.Equal({"#RoomName", CInt(ContentAlignment.MiddleRight).ToString()}, text.Select(Function(o) o.ToString()))
+        Assert.Equal({"0", "1"}, Rows("select BackGroundType, GradientType from NVTemplate").Single().Select(Function(o) o.ToString()))
+    End Sub
+
 #End Region
 
 #Region " Events "
