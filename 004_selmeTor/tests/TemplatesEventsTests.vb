@@ -368,6 +368,48 @@ Public Class TemplatesEventsTests
         Assert.Equal(2, Rows("select ID from NVInfoBoard").Count)
     End Sub
 
+    <Fact>
+    Public Sub EventEditedAndCopiedInTheDayGrid()
+        Dim intRoom As Integer
+        Display("Forum", 0, 800, 600, intRoom)
+        Dim intTemplate As Integer = Template("#RoomDisplayText1")
+        Exec("update NVRoom set NVTemplateID = @p0", intTemplate)
+        Dim intID As Integer = Insert("insert into NVInfoBoard (NVRoomID, NVTemplateID, Datetime_From, Datetime_To, EventDtTime_From, EventDtTime_To, " &
+                                      "PublicDatetime_From, PublicDatetime_To, RoomDisplayText) values (@p0, @p3, @p1, @p2, @p1, @p2, @p1, @p2, 'Draft')",
+                                      intRoom, Today.AddHours(10), Today.AddHours(11), intTemplate)
+        Dim frm As frmEventOverview = Open(Of frmEventOverview)()
+        ' Double-clicked booking: its text and start edited, saved.
+        DoubleClickCell(frm, "Forum", 10, Sub(d)
+                                                Dim det As frmEventDetails = CType(d, frmEventDetails)
+                                                Assert.Equal("Draft", det.txtRDText1.Text)
+                                                det.txtRDText1.Text = "Budget review"
+                                                det.cdeEventTimeFrom.Value = Today.AddHours(9)
+                                                Press(det.btnSave)
+                                                det.Close()
+                                            End Sub)
+        Dim sel As Func(Of Object(), String()) = Function(r) r.Select(Function(o) o.ToString()).ToArray()
+        Assert.Equal({intRoom.ToString(), Today.AddHours(9).ToString(), Today.AddHours(11).ToString(), "Budget review"},
+                     sel(Rows("select NVRoomID, EventDtTime_From, EventDtTime_To, RoomDisplayText from NVInfoBoard where ID = @p0", intID).Single()))
+
+        ' The booking selected, then Copy: moved to 14:00 - 15:00 and saved as a new row.
+        Dim g As C1.Win.C1FlexGrid.C1FlexGrid = frm.GridActivity
+        g.Row = Enumerable.Range(0, g.Rows.Count).First(Function(r) g.Rows(r).Caption = "Forum")
+        g.Col = 20
+        g.Col = 19
+        queForms.Enqueue(Sub(d)
+                             Dim det As frmEventDetails = CType(d, frmEventDetails)
+                             det.cdeEventTimeFrom.Value = Today.AddHours(14)
+                             det.cdeEventTimeTo.Value = Today.AddHours(15)
+                             Press(det.btnSave)
+                             det.Close()
+                         End Sub)
+        Press(frm.btnCopy)
+        Assert.Equal({intRoom.ToString(), Today.AddHours(14).ToString(), Today.AddHours(15).ToString(), "Budget review"},
+                     sel(Rows("select NVRoomID, EventDtTime_From, EventDtTime_To, RoomDisplayText from NVInfoBoard where ID <> @p0", intID).Single()))
+        Assert.Equal(Today.AddHours(9), CDate(Scalar("select EventDtTime_From from NVInfoBoard where ID = @p0", intID)))
+        Assert.Equal({"Event Details", "Event Details"}, lstDialogs)
+    End Sub
+
     ''' <summary>The import itself is tested in UploadTests; here its licence rule.</summary>
     <Fact>
     Public Sub ImportIsEnabledOnlyByTheInterfaceLicence()
