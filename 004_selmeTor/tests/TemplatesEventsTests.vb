@@ -128,31 +128,11 @@ Public Class TemplatesEventsTests
     End Sub
 
     Private Sub Exec(ByVal strSQL As String, ByVal ParamArray args() As Object)
-        Using cn As New SqlConnection(cs), cmd As New SqlCommand(strSQL, cn)
-            cn.Open()
-            For i As Integer = 0 To args.Length - 1
-                cmd.Parameters.AddWithValue("@p" & i, args(i))
-            Next
-            cmd.ExecuteNonQuery()
-        End Using
+        SqlStub.SqlStubServer.Exec(cs, strSQL, args)
     End Sub
 
     Private Function Rows(ByVal strSQL As String, ByVal ParamArray args() As Object) As List(Of Object())
-        Dim result As New List(Of Object())
-        Using cn As New SqlConnection(cs), cmd As New SqlCommand(strSQL, cn)
-            cn.Open()
-            For i As Integer = 0 To args.Length - 1
-                cmd.Parameters.AddWithValue("@p" & i, args(i))
-            Next
-            Using dr As SqlDataReader = cmd.ExecuteReader()
-                While dr.Read()
-                    Dim row(dr.FieldCount - 1) As Object
-                    dr.GetValues(row)
-                    result.Add(row)
-                End While
-            End Using
-        End Using
-        Return result
+        Return SqlStub.SqlStubServer.Rows(cs, strSQL, args)
     End Function
 
     Private Function Scalar(ByVal strSQL As String, ByVal ParamArray args() As Object) As Object

@@ -66,13 +66,7 @@ Friend Module Harness
     End Sub
 
     Friend Sub Exec(ByVal strSQL As String, ByVal ParamArray args() As Object)
-        Using cn As New SqlConnection(ConnectionString), cmd As New SqlCommand(strSQL, cn)
-            cn.Open()
-            For i As Integer = 0 To args.Length - 1
-                cmd.Parameters.AddWithValue("@p" & i, args(i))
-            Next
-            cmd.ExecuteNonQuery()
-        End Using
+        SqlStub.SqlStubServer.Exec(ConnectionString, strSQL, args)
     End Sub
 
     Friend Function Scalar(ByVal strSQL As String, ByVal ParamArray args() As Object) As Object
@@ -80,21 +74,7 @@ Friend Module Harness
     End Function
 
     Friend Function Rows(ByVal strSQL As String, ByVal ParamArray args() As Object) As List(Of Object())
-        Dim result As New List(Of Object())
-        Using cn As New SqlConnection(ConnectionString), cmd As New SqlCommand(strSQL, cn)
-            cn.Open()
-            For i As Integer = 0 To args.Length - 1
-                cmd.Parameters.AddWithValue("@p" & i, args(i))
-            Next
-            Using dr As SqlDataReader = cmd.ExecuteReader()
-                While dr.Read()
-                    Dim values(dr.FieldCount - 1) As Object
-                    dr.GetValues(values)
-                    result.Add(values)
-                End While
-            End Using
-        End Using
-        Return result
+        Return SqlStub.SqlStubServer.Rows(ConnectionString, strSQL, args)
     End Function
 
     ''' <summary>Starts frmMain with the connection string in My.Settings and waits until it polls.</summary>

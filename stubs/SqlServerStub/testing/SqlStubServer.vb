@@ -98,6 +98,36 @@ Namespace Global.SqlStub
             End Using
         End Function
 
+        ''' <summary>Runs one statement on a connection string; values go in as @p0, @p1, ...</summary>
+        Public Shared Sub Exec(cs As String, sql As String, ParamArray args() As Object)
+            Using con As New SqlConnection(cs), cmd As New SqlCommand(sql, con)
+                con.Open()
+                For i As Integer = 0 To args.Length - 1
+                    cmd.Parameters.AddWithValue("@p" & i, args(i))
+                Next
+                cmd.ExecuteNonQuery()
+            End Using
+        End Sub
+
+        ''' <summary>The rows of one statement; values go in as @p0, @p1, ...</summary>
+        Public Shared Function Rows(cs As String, sql As String, ParamArray args() As Object) As List(Of Object())
+            Dim result As New List(Of Object())
+            Using con As New SqlConnection(cs), cmd As New SqlCommand(sql, con)
+                con.Open()
+                For i As Integer = 0 To args.Length - 1
+                    cmd.Parameters.AddWithValue("@p" & i, args(i))
+                Next
+                Using dr As SqlDataReader = cmd.ExecuteReader()
+                    While dr.Read()
+                        Dim row(dr.FieldCount - 1) As Object
+                        dr.GetValues(row)
+                        result.Add(row)
+                    End While
+                End Using
+            End Using
+            Return result
+        End Function
+
         Public Sub Dispose() Implements IDisposable.Dispose
             Try
                 If proc IsNot Nothing AndAlso Not proc.HasExited Then proc.Kill() : proc.WaitForExit(5000)
