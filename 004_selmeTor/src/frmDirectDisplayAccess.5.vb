@@ -164,7 +164,7 @@ Partial Public Class frmDirectDisplayAccess
                 strSQL &= "Type = " & 11 & ", "
                 strSQL &= "Note = 'ID:" & intPreSelectedTerminalID & " - Movie stop', "
                 strSQL &= "DateTime_From = GetDate(), "
-                strSQL &= "Status = 'ST', "
+                strSQL &= "Status = 'N', "
                 strSQL &= "Counter = 0, "
                 ' strParam sits inside a single-quoted SQL literal. Its text uses only double
                 ' quotes, and it has to stay free of single quotes or the statement will not

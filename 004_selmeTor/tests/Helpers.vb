@@ -88,6 +88,15 @@ Public Module H
         Return lst
     End Function
 
+    Public Function Descendants(ByVal c As Control) As List(Of Control)
+        Dim lst As New List(Of Control)
+        For Each k As Control In c.Controls
+            lst.Add(k)
+            lst.AddRange(Descendants(k))
+        Next
+        Return lst
+    End Function
+
     Public Function OpenForms() As List(Of Form)
         Dim lst As New List(Of Form)
         Dim c As FormCollection = Application.OpenForms

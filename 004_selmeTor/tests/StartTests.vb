@@ -86,8 +86,18 @@ Public Class StartTests
         Dim lstErrors As New List(Of String)
         For Each mnu As ToolStripMenuItem In m.mnuMain.Items.Cast(Of ToolStripMenuItem).SelectMany(Function(t) t.DropDownItems.Cast(Of ToolStripMenuItem)).ToList
             If mnu Is m.mnuExit Then Continue For
+            Dim lstPressed As New List(Of Form)
             Dim t As New Timer With {.Interval = 300}
-            AddHandler t.Tick, Sub() lstErrors.AddRange(CloseDialogs().Where(Function(x) Not x.StartsWith("frmAbout")).Select(Function(x) mnu.Text & " > " & x))
+            ' A dialog closes with its own Close/Cancel button; one still open a tick later counts as an error.
+            AddHandler t.Tick, Sub()
+                                   Dim dlg As Form = OpenForms().FirstOrDefault(Function(f) f.Modal AndAlso f.GetType.Name <> "MessageBoxForm" AndAlso Not lstPressed.Contains(f))
+                                   If dlg IsNot Nothing Then
+                                       lstPressed.Add(dlg)
+                                       CloseButton(dlg).PerformClick()
+                                   Else
+                                       lstErrors.AddRange(CloseDialogs().Select(Function(x) mnu.Text & " > " & x))
+                                   End If
+                               End Sub
             t.Start()
             Try
                 mnu.PerformClick()
@@ -97,7 +107,12 @@ Public Class StartTests
             End Try
             Dim opened = OpenForms().Where(Function(f) Not keep.Contains(f)).ToList
             t.Stop()
-            If opened.Count <> 1 AndAlso mnu IsNot m.mnuAbout Then lstErrors.Add(mnu.Text & " opened " & String.Join(",", opened.Select(Function(f) f.Name)))
+            If opened.Count + lstPressed.Count <> 1 Then lstErrors.Add(mnu.Text & " opened " & String.Join(",", opened.Concat(lstPressed).Select(Function(f) f.Name)))
+            For Each f As Form In opened.Where(Function(x) CloseButton(x) IsNot Nothing)
+                CloseButton(f).PerformClick()
+                Application.DoEvents()
+                If f.Visible Then lstErrors.Add(mnu.Text & ": its Close button leaves " & f.Name & " open")
+            Next
             For Each f As Form In opened
                 f.Close()
             Next
@@ -106,6 +121,11 @@ Public Class StartTests
         If frmMain.strMessage.Contains("ERROR") Then lstErrors.Add(frmMain.strMessage)
         Assert.True(lstErrors.Count = 0, String.Join(vbLf, lstErrors))
     End Sub
+
+    ''' <summary>The form's Close/Cancel button: its CancelButton, else the button whose DialogResult is Cancel.</summary>
+    Private Shared Function CloseButton(ByVal f As Form) As Button
+        Return If(CType(f.CancelButton, Button), Descendants(f).OfType(Of Button).FirstOrDefault(Function(b) b.DialogResult = DialogResult.Cancel))
+    End Function
 
     <Fact>
     Public Sub FormsOpenedByOtherFormsOpen()

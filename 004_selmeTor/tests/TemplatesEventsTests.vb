@@ -581,7 +581,8 @@ Public Class TemplatesEventsTests
         Application.DoEvents()
         Press(frm.btnStopMovie)
         Dim stopped As Object() = Rows("select Type, Status, ParameterXML from NVFTPUpload where ID = @p0", upload(0)).Single()
-        Assert.Equal({"11", "ST"}, {stopped(0).ToString(), stopped(1).ToString().Trim()})
+        ' A new job ('N'), the status that the connector (003 ReadContentJobsFromDB) takes.
+        Assert.Equal({"11", "N"}, {stopped(0).ToString(), stopped(1).ToString().Trim()})
         Assert.Contains("../movie/stop", stopped(2).ToString())
     End Sub
 

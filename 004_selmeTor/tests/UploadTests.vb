@@ -16,20 +16,28 @@ Public Class UploadTests
         Dim cs As String = db.NewDatabase()
         Sql(cs, "insert NVTerminal (Name, SubDisplay) values ('Hall', 0)")
         Dim m As frmMain = ShowMain(cs)
-        m.mnuPictureSelect.PerformClick()
-        Dim f As frmPictureSelect = OpenForms().OfType(Of frmPictureSelect).Single
+        Dim f As frmPictureSelect = Nothing
         Dim lstDialogs As New List(Of String)
         Dim t As New Timer With {.Interval = 200}
-        AddHandler t.Tick, Sub() lstDialogs.AddRange(CloseDialogs())
+        ' The menu shows the upload as a dialog: the user fills it in and presses Save (a posted call, so that this
+        ' tick ends first), which closes it and ends the menu's ShowDialog.
+        AddHandler t.Tick, Sub()
+                               If OpenForms().Any(Function(x) x.GetType.Name = "MessageBoxForm") Then
+                                   lstDialogs.AddRange(CloseDialogs())
+                               ElseIf f Is Nothing Then
+                                   f = OpenForms().OfType(Of frmPictureSelect).Single
+                                   f.cbTerminal.SelectedIndex = 0
+                                   f.Dt_Date.Value = New Date(2027, 3, 4)
+                                   f.Dt_time.Value = New Date(2027, 3, 4, 9, 30, 0)
+                                   f.TxtBoxPictPath.Text = "lobby.jpg"
+                                   f.PictBPrev.Image = New Bitmap(40, 30)
+                                   f.BeginInvoke(New Action(AddressOf f.ButSave.PerformClick))
+                               End If
+                           End Sub
         t.Start()
-        f.cbTerminal.SelectedIndex = 0
-        f.Dt_Date.Value = New Date(2027, 3, 4)
-        f.Dt_time.Value = New Date(2027, 3, 4, 9, 30, 0)
-        f.TxtBoxPictPath.Text = "lobby.jpg"
-        f.PictBPrev.Image = New Bitmap(40, 30)
-        f.ButSave.PerformClick()
+        m.mnuPictureSelect.PerformClick()
         t.Stop()
-        f.Close()
+        Assert.False(f.Visible)
         m.Close()
         Assert.Empty(lstDialogs)
         Assert.Equal(New Date(2027, 3, 4, 9, 30, 0), Sql(cs, "select DateTime_From from NVFTPUpload where NVTerminalID = 1 and Note = 'lobby.jpg' and Status = 'N'"))
@@ -91,13 +99,4 @@ Public Class UploadTests
         Assert.Equal(1, Sql(cs, "select count(1) from NVInfoBoard"))
         Assert.Equal(d.AddHours(10), Sql(cs, "select EventDtTime_From from NVInfoBoard where NVRoomID = 1"))
     End Sub
-
-    Private Shared Function Descendants(ByVal c As Control) As List(Of Control)
-        Dim lst As New List(Of Control)
-        For Each k As Control In c.Controls
-            lst.Add(k)
-            lst.AddRange(Descendants(k))
-        Next
-        Return lst
-    End Function
 End Class
