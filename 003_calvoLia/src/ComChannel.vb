@@ -256,7 +256,7 @@ Public Class ComChannel
                         ' it. A skipped job still reaches the Finally block with bolTaskFail
                         ' False, so it is recorded as complete and the terminal status is set back
                         ' to connected, which lets its next job through.
-                        If My.Settings.IgnoreStatus = False Then
+                        If frmMain.bolIgnoreStatus = False Then
                             If Not IsDBNull(reader("TerminalStatus")) Then
                                 If CType(reader("TerminalStatus"), Integer) <> TerminalStatus.vmConnected Then
                                     bolDisabledTerminal = True

@@ -83,7 +83,10 @@ Public Class frmMain
     Private intDBReorgHistory As Integer = 30 'How many days of history to be checked during DB reorganisation
     Private strDefaultExportPath As String = "" 'Default import folder for html5 packages
     Public bolIsDefault As Boolean = False
-    Public bolIgnoreStatus As Boolean = False
+    ''' <summary>
+    ''' Shared, so the job threads (ComChannel.ContentJob) read the value ReadConfig loaded.
+    ''' </summary>
+    Public Shared bolIgnoreStatus As Boolean = False
     Public bolNotUseProxy As Boolean = False
     Public bolNoFTPJobs As Boolean = False
     Public bolNoFTPassiveMode As Boolean = False

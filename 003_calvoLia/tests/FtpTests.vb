@@ -87,6 +87,16 @@ Public Class FtpTests
     End Sub
 
     <Fact>
+    Public Sub ConnectorRowsIgnoreStatusSendsToADisconnectedTerminal()
+        Sql(cs, "update NVConnectors set IgnoreStatus = 1 update NVTerminal set Status = 3")
+        Dim bytImage As Byte() = Jpeg(Color.Red)
+        Sql(cs, "insert into NVImages (Name, Image) values ('p', @p0)", bytImage)
+        Dim intJob As Integer = AddJob(cs, 0, intTerminal, intImage:=1)
+        Assert.Equal("S,0", Run(intJob))
+        Assert.Equal(bytImage, File.ReadAllBytes(Path.Combine(ftp.Root, "picture.jpg")))
+    End Sub
+
+    <Fact>
     Public Sub SequenceSendsParameterFileAndNumberedPictures()
         Sql(cs, "insert into NVSequences (ImageCount, Interval, NVTerminalID) values (2, 8, @p0)", intTerminal)
         Sql(cs, "insert into NVImages (Name, Image, NVSequenceID, SequenceOrder) values ('b', @p0, 1, 2)", Jpeg(Color.Blue))
