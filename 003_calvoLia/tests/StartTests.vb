@@ -127,6 +127,31 @@ Public Class StartTests
         End Using
     End Sub
 
+    ''' <summary>Issue 18: calvoLia.exe as the README starts it, ended by File > Exit > Yes and started again. Both starts
+    ''' read the same settings, the ones its .exe.config holds: the viewMAX database at localhost\NETMAX (here the stand-in in
+    ''' the run's own network, on this class's database files) and the heartbeat address, which takes an IP address.</summary>
+    <Fact>
+    Public Sub SecondStartAfterANormalExitReadsTheSameSettings()
+        db.Srv.RunScript(IO.Path.Combine(H.Root, "004_selmeTor", "src", "update.sql"), "viewMAX")
+        Dim cs As String = db.Srv.ConnectionString("viewMAX")
+        Sql(cs, "update NVConfig set CurrentDate = getdate()")
+        AddConnector(cs)
+        Using run As New DesktopRun(AppContext.BaseDirectory)
+            run.Run("dotnet", IO.Path.Combine(H.Root, "stubs", "SqlServerStub", "bin", "Debug", "net10.0", "SqlServerStub.dll") & " --port 1433 --data " & db.Srv.DataDir)
+            For intStart As Integer = 1 To 2
+                Dim p As Diagnostics.Process = run.Run("mono", "calvoLia.exe", "MONO_IOMAP=all")
+                Dim datEnd As Date = Now.AddSeconds(60)
+                While Sql(cs, "select count(*) from NVLog where LogDetails like '%Database connected'") < intStart AndAlso Now < datEnd
+                    Threading.Thread.Sleep(200)
+                End While
+                Assert.True(run.ExitByMenu(p, "^viewMAX Connector v", New Drawing.Point(29, 12), New Drawing.Point(60, 65)), run.Output.ToString)
+                Assert.Equal(intStart, Sql(cs, "select count(*) from NVLog where LogDetails like '%Database connected'"))
+                Assert.Equal(intStart, Sql(cs, "select count(*) from NVLog where LogDetails like '%shutting down'"))
+            Next
+            Assert.DoesNotContain("FormatException", run.Output.ToString)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub EndOfDayExpiresActivatesReschedulesReorganisesAndClears()
         Dim cs As String = db.NewDatabase()

@@ -49,7 +49,7 @@ Friend Module Harness
              "IFCExchangePassword = 'secret', IFCExchangeDomain = 'HOTEL', DefaultPrivateMessage = 'Private meeting'", ifcType, address, schema, separator)
     End Sub
 
-    Private Server As SqlStub.SqlStubServer
+    Friend Server As SqlStub.SqlStubServer
 
     ''' <summary>One stand-in for the whole run, with 004's update.sql schema; it stops with the process.</summary>
     Private Sub StartDatabase()

@@ -75,4 +75,26 @@ Public Class StartTests
             Assert.Contains("Starting Interface", strShown)
         End Using
     End Sub
+
+    ''' <summary>Issue 18: lorveTix.exe as the README starts it, ended by File > Exit > Yes and started again: both starts
+    ''' read the connection string that its .exe.config holds (localhost\NETMAX, database viewMAX: here the stand-in in the
+    ''' run's own network, on this run's database files).</summary>
+    <Fact>
+    Public Sub SecondStartAfterANormalExitReadsTheSameConnectionString()
+        NewDatabase("R1", "R2", 7, "")
+        Dim strRoot As String = AppContext.BaseDirectory
+        While Not IO.File.Exists(IO.Path.Combine(strRoot, "Signage.slnx"))
+            strRoot = IO.Path.GetDirectoryName(strRoot.TrimEnd(IO.Path.DirectorySeparatorChar))
+        End While
+        Using run As New DesktopRun(AppContext.BaseDirectory)
+            run.Run("dotnet", IO.Path.Combine(strRoot, "stubs", "SqlServerStub", "bin", "Debug", "net10.0", "SqlServerStub.dll") & " --port 1433 --data " & Server.DataDir)
+            For intStart As Integer = 1 To 2
+                Dim p As Diagnostics.Process = run.Run("mono", "lorveTix.exe")
+                Pump(Function() Scalar("select count(*) from NVLog where LogDetails like '%Starting Interface%'") >= intStart)
+                Assert.True(run.ExitByMenu(p, "^viewMAX Interface$", New Drawing.Point(27, 11), New Drawing.Point(63, 86)), run.Output.ToString)
+                Assert.Equal(intStart, Scalar("select count(*) from NVLog where LogDetails like '%Starting Interface%'"))
+                Assert.Equal(intStart, Scalar("select count(*) from NVLog where LogDetails like '%Shutting down Interface%'"))
+            Next
+        End Using
+    End Sub
 End Class
