@@ -89,8 +89,9 @@ Public Class StartTests
         Using run As New DesktopRun(AppContext.BaseDirectory)
             run.Run("dotnet", IO.Path.Combine(strRoot, "stubs", "SqlServerStub", "bin", "Debug", "net10.0", "SqlServerStub.dll") & " --port 1433 --data " & Server.DataDir)
             For intStart As Integer = 1 To 2
+                Dim intStarts As Integer = intStart
                 Dim p As Diagnostics.Process = run.Run("mono", "lorveTix.exe")
-                Pump(Function() Scalar("select count(*) from NVLog where LogDetails like '%Starting Interface%'") >= intStart)
+                Pump(Function() Scalar("select count(*) from NVLog where LogDetails like '%Starting Interface%'") >= intStarts)
                 Assert.True(run.ExitByMenu(p, "^viewMAX Interface$", New Drawing.Point(27, 11), New Drawing.Point(63, 86)), run.Output.ToString)
                 Assert.Equal(intStart, Scalar("select count(*) from NVLog where LogDetails like '%Starting Interface%'"))
                 Assert.Equal(intStart, Scalar("select count(*) from NVLog where LogDetails like '%Shutting down Interface%'"))
