@@ -1,5 +1,4 @@
 Imports System.Configuration
-Imports System.Data.SqlClient
 Imports System.IO
 Imports System.Reflection
 Imports System.Drawing
@@ -79,15 +78,7 @@ Public Module H
 
     ''' <summary>Runs one statement; values go in as @p0, @p1, ...</summary>
     Public Function Sql(ByVal cs As String, ByVal strSQL As String, ByVal ParamArray values() As Object) As Object
-        Using c As New SqlConnection(cs)
-            c.Open()
-            Using cmd As New SqlCommand(strSQL, c)
-                For i As Integer = 0 To values.Length - 1
-                    cmd.Parameters.AddWithValue("@p" & i, values(i))
-                Next
-                Return cmd.ExecuteScalar()
-            End Using
-        End Using
+        Return SqlStubServer.Scalar(cs, strSQL, values)
     End Function
 
     ''' <summary>Pumps the window's messages (job threads log through Invoke) until the job has logged its end

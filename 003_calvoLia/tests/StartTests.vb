@@ -137,7 +137,7 @@ Public Class StartTests
         Sql(cs, "update NVConfig set CurrentDate = getdate()")
         AddConnector(cs)
         Using run As New DesktopRun(AppContext.BaseDirectory)
-            run.Run("dotnet", IO.Path.Combine(H.Root, "stubs", "SqlServerStub", "bin", "Debug", "net10.0", "SqlServerStub.dll") & " --port 1433 --data " & db.Srv.DataDir)
+            run.Run("dotnet", SqlStub.SqlStubServer.Dll() & " --port 1433 --data " & db.Srv.DataDir)
             For intStart As Integer = 1 To 2
                 Dim p As Diagnostics.Process = run.Run("mono", "calvoLia.exe", "MONO_IOMAP=all")
                 Dim datEnd As Date = Now.AddSeconds(60)

@@ -1,4 +1,3 @@
-Imports System.Data.SqlClient
 Imports System.IO
 Imports System.Windows.Forms
 Imports Microsoft.Win32
@@ -107,14 +106,6 @@ Public Module H
     End Function
 
     Public Function Sql(ByVal cs As String, ByVal strSQL As String, ByVal ParamArray values() As Object) As Object
-        Using c As New SqlConnection(cs)
-            c.Open()
-            Using cmd As New SqlCommand(strSQL, c)
-                For i As Integer = 0 To values.Length - 1
-                    cmd.Parameters.AddWithValue("@p" & i, values(i))
-                Next
-                Return cmd.ExecuteScalar()
-            End Using
-        End Using
+        Return SqlStubServer.Scalar(cs, strSQL, values)
     End Function
 End Module

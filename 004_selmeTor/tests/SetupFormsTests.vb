@@ -74,16 +74,9 @@ Public Class SetupFormsTests
 
     ''' <summary>The first row of a query, its values joined by "|" (NULL as "").</summary>
     Private Function Row(ByVal strSQL As String, ByVal ParamArray values() As Object) As String
-        Using c As New SqlClient.SqlConnection(cs), cmd As New SqlClient.SqlCommand(strSQL, c)
-            c.Open()
-            For i As Integer = 0 To values.Length - 1
-                cmd.Parameters.AddWithValue("@p" & i, values(i))
-            Next
-            Using r = cmd.ExecuteReader
-                If Not r.Read Then Return Nothing
-                Return String.Join("|", Enumerable.Range(0, r.FieldCount).Select(Function(i) Convert.ToString(r(i))))
-            End Using
-        End Using
+        Dim r As Object() = SqlStub.SqlStubServer.Rows(cs, strSQL, values).FirstOrDefault()
+        If r Is Nothing Then Return Nothing
+        Return String.Join("|", r.Select(Function(v) Convert.ToString(v)))
     End Function
 
     Private Function Id(ByVal strSQL As String, ByVal ParamArray values() As Object) As Integer

@@ -136,8 +136,7 @@ Public Class TemplatesEventsTests
     End Function
 
     Private Function Scalar(ByVal strSQL As String, ByVal ParamArray args() As Object) As Object
-        Dim result As List(Of Object()) = Rows(strSQL, args)
-        Return If(result.Count = 0, Nothing, result(0)(0))
+        Return SqlStub.SqlStubServer.Scalar(cs, strSQL, args)
     End Function
 
     Private Function Insert(ByVal strSQL As String, ByVal ParamArray args() As Object) As Integer

@@ -69,8 +69,7 @@ Public MustInherit Class Harness
     End Function
 
     Protected Function Scalar(ByVal strSQL As String, ByVal ParamArray args() As Object) As Object
-        Dim result As List(Of Object()) = Rows(strSQL, args)
-        Return If(result.Count = 0, Nothing, result(0)(0))
+        Return SqlStub.SqlStubServer.Scalar(cs, strSQL, args)
     End Function
 
     ''' <summary>Inserts a row and gives its identity.</summary>

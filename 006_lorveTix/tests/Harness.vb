@@ -70,7 +70,7 @@ Friend Module Harness
     End Sub
 
     Friend Function Scalar(ByVal strSQL As String, ByVal ParamArray args() As Object) As Object
-        Return Rows(strSQL, args).Select(Function(r) r(0)).FirstOrDefault()
+        Return SqlStub.SqlStubServer.Scalar(ConnectionString, strSQL, args)
     End Function
 
     Friend Function Rows(ByVal strSQL As String, ByVal ParamArray args() As Object) As List(Of Object())

@@ -82,12 +82,8 @@ Public Class StartTests
     <Fact>
     Public Sub SecondStartAfterANormalExitReadsTheSameConnectionString()
         NewDatabase("R1", "R2", 7, "")
-        Dim strRoot As String = AppContext.BaseDirectory
-        While Not IO.File.Exists(IO.Path.Combine(strRoot, "Signage.slnx"))
-            strRoot = IO.Path.GetDirectoryName(strRoot.TrimEnd(IO.Path.DirectorySeparatorChar))
-        End While
         Using run As New DesktopRun(AppContext.BaseDirectory)
-            run.Run("dotnet", IO.Path.Combine(strRoot, "stubs", "SqlServerStub", "bin", "Debug", "net10.0", "SqlServerStub.dll") & " --port 1433 --data " & Server.DataDir)
+            run.Run("dotnet", SqlStub.SqlStubServer.Dll() & " --port 1433 --data " & Server.DataDir)
             For intStart As Integer = 1 To 2
                 Dim intStarts As Integer = intStart
                 Dim p As Diagnostics.Process = run.Run("mono", "lorveTix.exe")

@@ -18,16 +18,21 @@ Namespace Global.SqlStub
         Public Property Port As Integer
         Public Property DataDir As String
 
-        ''' <summary>Starts the stand-in (building it first if its dll is missing) and waits until its port accepts.</summary>
-        Public Shared Function Start() As SqlStubServer
+        ''' <summary>The stand-in's program (stubs/SqlServerStub/bin/Debug/net10.0/SqlServerStub.dll above the tests' folder).</summary>
+        Public Shared Function Dll() As String
             Dim root As String = AppDomain.CurrentDomain.BaseDirectory
             While root IsNot Nothing AndAlso Not File.Exists(Path.Combine(root, "Signage.slnx"))
                 root = Path.GetDirectoryName(root.TrimEnd(Path.DirectorySeparatorChar))
             End While
             If root Is Nothing Then Throw New InvalidOperationException("Signage.slnx not found above " & AppDomain.CurrentDomain.BaseDirectory)
-            Dim dll As String = Path.Combine(root, "stubs", "SqlServerStub", "bin", "Debug", "net10.0", "SqlServerStub.dll")
+            Return Path.Combine(root, "stubs", "SqlServerStub", "bin", "Debug", "net10.0", "SqlServerStub.dll")
+        End Function
+
+        ''' <summary>Starts the stand-in (building it first if its dll is missing) and waits until its port accepts.</summary>
+        Public Shared Function Start() As SqlStubServer
+            Dim dll As String = SqlStubServer.Dll()
             If Not File.Exists(dll) Then
-                Run("dotnet", "build """ & Path.Combine(root, "stubs", "SqlServerStub", "SqlServerStub.csproj") & """ -c Debug", True)
+                Run("dotnet", "build """ & Path.Combine(Path.GetDirectoryName(dll), "..", "..", "..", "SqlServerStub.csproj") & """ -c Debug", True)
             End If
             Dim s As New SqlStubServer()
             Dim l As New TcpListener(IPAddress.Loopback, 0)
@@ -108,6 +113,12 @@ Namespace Global.SqlStub
                 cmd.ExecuteNonQuery()
             End Using
         End Sub
+
+        ''' <summary>The first value of the first row of one statement (Nothing without a row); values go in as @p0, @p1, ...</summary>
+        Public Shared Function Scalar(cs As String, sql As String, ParamArray args() As Object) As Object
+            Dim result As List(Of Object()) = Rows(cs, sql, args)
+            Return If(result.Count = 0, Nothing, result(0)(0))
+        End Function
 
         ''' <summary>The rows of one statement; values go in as @p0, @p1, ...</summary>
         Public Shared Function Rows(cs As String, sql As String, ParamArray args() As Object) As List(Of Object())
