@@ -44,23 +44,32 @@ Public Class DesktopRun
     ''' <summary>Clicks File, then Exit, in the window whose title matches strTitle, presses Enter on the question and
     ''' waits for the program to end; False if it did not.</summary>
     Public Function ExitByMenu(ByVal p As Process, ByVal strTitle As String, ByVal pntFile As Drawing.Point, ByVal pntExit As Drawing.Point) As Boolean
+        Click(Window(strTitle), pntFile, pntExit)
+        Xdo("key Return")
+        Return p.WaitForExit(30000)
+    End Function
+
+    ''' <summary>The first visible window whose title matches strTitle, waited for up to 30 seconds.</summary>
+    Public Function Window(ByVal strTitle As String) As String
         Dim strWindow As String = Nothing
         Dim datEnd As Date = Now.AddSeconds(30)
         While strWindow Is Nothing AndAlso Now < datEnd
             strWindow = Xdo("search --onlyvisible --name """ & strTitle & """")
             Threading.Thread.Sleep(200)
         End While
-        strWindow = strWindow.Split(ChrW(10))(0)
-        For Each pnt As Drawing.Point In {pntFile, pntExit}
+        Return strWindow.Split(ChrW(10))(0)
+    End Function
+
+    ''' <summary>Clicks each point of the window in turn, a second apart.</summary>
+    Public Sub Click(ByVal strWindow As String, ByVal ParamArray points() As Drawing.Point)
+        For Each pnt As Drawing.Point In points
             Xdo("mousemove --window " & strWindow & " " & pnt.X & " " & pnt.Y & " click 1")
             Threading.Thread.Sleep(1000)
         Next
-        Xdo("key Return")
-        Return p.WaitForExit(30000)
-    End Function
+    End Sub
 
     ''' <summary>Runs xdotool on the display; its output, or Nothing when it failed.</summary>
-    Private Function Xdo(ByVal strArgs As String) As String
+    Public Function Xdo(ByVal strArgs As String) As String
         Dim p As Process = Process.Start(Info("xdotool", strArgs))
         Dim strOut As String = p.StandardOutput.ReadToEnd()
         p.WaitForExit()

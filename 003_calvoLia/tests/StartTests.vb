@@ -127,27 +127,40 @@ Public Class StartTests
         End Using
     End Sub
 
-    ''' <summary>Issue 18: calvoLia.exe as the README starts it, ended by File > Exit > Yes and started again. Both starts
-    ''' read the same settings, the ones its .exe.config holds: the viewMAX database at localhost\NETMAX (here the stand-in in
-    ''' the run's own network, on this class's database files) and the heartbeat address, which takes an IP address.</summary>
+    ''' <summary>Issues 18 and 21: calvoLia.exe as the README starts it, ended by File > Exit > Yes and started again. The first
+    ''' start reads the built-in settings: the viewMAX database at localhost\NETMAX (here the stand-in in the run's own network,
+    ''' on this class's database files) and the heartbeat address, which takes an IP address. With no connector row, File >
+    ''' Configuration points it at the viewMAXSaved database, and the second start connects there.</summary>
     <Fact>
-    Public Sub SecondStartAfterANormalExitReadsTheSameSettings()
-        db.Srv.RunScript(IO.Path.Combine(H.Root, "004_selmeTor", "src", "update.sql"), "viewMAX")
+    Public Sub SecondStartAfterANormalExitReadsTheSavedSettings()
         Dim cs As String = db.Srv.ConnectionString("viewMAX")
-        Sql(cs, "update NVConfig set CurrentDate = getdate()")
-        AddConnector(cs)
+        Dim cs2 As String = db.Srv.ConnectionString("viewMAXSaved")
+        For Each strDb As String In {"viewMAX", "viewMAXSaved"}
+            db.Srv.RunScript(IO.Path.Combine(H.Root, "004_selmeTor", "src", "update.sql"), strDb)
+            Sql(db.Srv.ConnectionString(strDb), "update NVConfig set CurrentDate = getdate()")
+        Next
+        Dim strConnected As String = "select count(*) from NVLog where LogDetails like '%Database connected'"
         Using run As New DesktopRun(AppContext.BaseDirectory)
             run.Run("dotnet", SqlStub.SqlStubServer.Dll() & " --port 1433 --data " & db.Srv.DataDir)
             For intStart As Integer = 1 To 2
                 Dim p As Diagnostics.Process = run.Run("mono", "calvoLia.exe", "MONO_IOMAP=all")
                 Dim datEnd As Date = Now.AddSeconds(60)
-                While Sql(cs, "select count(*) from NVLog where LogDetails like '%Database connected'") < intStart AndAlso Now < datEnd
+                While Sql(cs, strConnected) + Sql(cs2, strConnected) < intStart AndAlso Now < datEnd
                     Threading.Thread.Sleep(200)
                 End While
+                If intStart = 1 Then
+                    ' File > Configuration, a new connect string in its box, Save.
+                    run.Click(run.Window("^viewMAX Connector v"), New Drawing.Point(29, 12), New Drawing.Point(60, 35))
+                    run.Click(run.Window("Connector Configuration$"), New Drawing.Point(200, 16))
+                    run.Xdo("key ctrl+a")
+                    run.Xdo("type ""Server=localhost\NETMAX;DataBase=viewMAXSaved;User ID=netMAX;Password=YOUR_PASSWORD;""")
+                    run.Xdo("key alt+s")
+                End If
                 Assert.True(run.ExitByMenu(p, "^viewMAX Connector v", New Drawing.Point(29, 12), New Drawing.Point(60, 65)), run.Output.ToString)
-                Assert.Equal(intStart, Sql(cs, "select count(*) from NVLog where LogDetails like '%Database connected'"))
-                Assert.Equal(intStart, Sql(cs, "select count(*) from NVLog where LogDetails like '%shutting down'"))
+                Assert.Equal(intStart, Sql(cs, "select count(*) from NVLog where LogDetails like '%shutting down'") + Sql(cs2, "select count(*) from NVLog where LogDetails like '%shutting down'"))
             Next
+            Assert.Equal(1, Sql(cs, strConnected))
+            Assert.Equal(1, Sql(cs2, strConnected))
             Assert.DoesNotContain("FormatException", run.Output.ToString)
         End Using
     End Sub

@@ -76,11 +76,12 @@ Public Class StartTests
         End Using
     End Sub
 
-    ''' <summary>Issue 18: lorveTix.exe as the README starts it, ended by File > Exit > Yes and started again: both starts
-    ''' read the connection string that its .exe.config holds (localhost\NETMAX, database viewMAX: here the stand-in in the
-    ''' run's own network, on this run's database files).</summary>
+    ''' <summary>Issues 18 and 21: lorveTix.exe as the README starts it, ended by File > Exit > Yes and started again: both
+    ''' starts read the same connection string, the built-in one (localhost\NETMAX, database viewMAX: here the stand-in in the
+    ''' run's own network, on this run's database files), and the second start opens the window at the size the first one
+    ''' was given.</summary>
     <Fact>
-    Public Sub SecondStartAfterANormalExitReadsTheSameConnectionString()
+    Public Sub SecondStartAfterANormalExitReadsTheSameSettings()
         NewDatabase("R1", "R2", 7, "")
         Using run As New DesktopRun(AppContext.BaseDirectory)
             run.Run("dotnet", SqlStub.SqlStubServer.Dll() & " --port 1433 --data " & Server.DataDir)
@@ -88,6 +89,13 @@ Public Class StartTests
                 Dim intStarts As Integer = intStart
                 Dim p As Diagnostics.Process = run.Run("mono", "lorveTix.exe")
                 Pump(Function() Scalar("select count(*) from NVLog where LogDetails like '%Starting Interface%'") >= intStarts)
+                Dim strWindow As String = run.Window("^viewMAX Interface$")
+                If intStart = 1 Then
+                    run.Xdo("windowsize " & strWindow & " 650 300")
+                    Threading.Thread.Sleep(1000)
+                Else
+                    Assert.Contains("Geometry: 650x300", run.Xdo("getwindowgeometry " & strWindow))
+                End If
                 Assert.True(run.ExitByMenu(p, "^viewMAX Interface$", New Drawing.Point(27, 11), New Drawing.Point(63, 86)), run.Output.ToString)
                 Assert.Equal(intStart, Scalar("select count(*) from NVLog where LogDetails like '%Starting Interface%'"))
                 Assert.Equal(intStart, Scalar("select count(*) from NVLog where LogDetails like '%Shutting down Interface%'"))

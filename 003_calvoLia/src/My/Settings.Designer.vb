@@ -190,8 +190,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("Server=localhost\NETMAX;DataBase=viewMAX;User ID=netMAX;Password=YOUR_PASSWORD;"),  _
-         Global.System.Configuration.SettingsManageabilityAttribute(Global.System.Configuration.SettingsManageability.Roaming)>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Server=localhost\NETMAX;DataBase=viewMAX;User ID=netMAX;Password=YOUR_PASSWORD;")>  _
         Public Property ConnectionString() As String
             Get
                 Return CType(Me("ConnectionString"),String)
