@@ -302,13 +302,14 @@ Public Class TemplatesEventsTests
         Dim intTerminal As Integer = Display("Salon", 0, 800, 600, intRoom)
         Exec("update NVRoom set NVTemplateID = @p0", Template("#RoomDisplayText1"))
         Dim frm As frmEventOverview = Open(Of frmEventOverview)()
-        DoubleClickCell(frm, "Salon", 10, Sub(d)
+        ' The last half hour of the day (it ends at 23:59), not yet ended when the test runs: the door display shows no ended event.
+        DoubleClickCell(frm, "Salon", 23.5, Sub(d)
                                                  Dim det As frmEventDetails = CType(d, frmEventDetails)
                                                  det.txtRDText1.Text = "Board meeting"
                                                  Press(det.btnSaveClose)
                                              End Sub)
         Dim ev As Object() = Rows("select ID, NVRoomID, EventDtTime_From, EventDtTime_To, RoomDisplayText from NVInfoBoard").Single()
-        Assert.Equal({intRoom.ToString(), Today.AddHours(10).ToString(), Today.AddHours(10.5).ToString(), "Board meeting"}, ev.Skip(1).Select(Function(o) o.ToString()))
+        Assert.Equal({intRoom.ToString(), Today.AddHours(23.5).ToString(), Today.AddMinutes(23 * 60 + 59).ToString(), "Board meeting"}, ev.Skip(1).Select(Function(o) o.ToString()))
         Assert.Equal(1, CInt(Scalar("select Changed from NVRoom")))
 
         Press(frm.btnCommit)
@@ -320,8 +321,8 @@ Public Class TemplatesEventsTests
         Assert.Equal(0, CInt(Scalar("select Changed from NVRoom")))
 
         ' Selected in the grid and deleted.
-        frm.GridActivity.Col = 20
-        frm.GridActivity.Col = 21
+        frm.GridActivity.Col = 47
+        frm.GridActivity.Col = 48
         Press(frm.btnDelete)
         Assert.Empty(Rows("select ID from NVInfoBoard"))
     End Sub
