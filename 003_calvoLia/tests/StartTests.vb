@@ -140,6 +140,7 @@ Public Class StartTests
             Sql(db.Srv.ConnectionString(strDb), "update NVConfig set CurrentDate = getdate()")
         Next
         Dim strConnected As String = "select count(*) from NVLog where LogDetails like '%Database connected'"
+        Dim strShutDown As String = "select count(*) from NVLog where LogDetails like '%shutting down'"
         Using run As New DesktopRun(AppContext.BaseDirectory)
             run.Run("dotnet", SqlStub.SqlStubServer.Dll() & " --port 1433 --data " & db.Srv.DataDir)
             For intStart As Integer = 1 To 2
@@ -157,7 +158,7 @@ Public Class StartTests
                     run.Xdo("key alt+s")
                 End If
                 Assert.True(run.ExitByMenu(p, "^viewMAX Connector v", New Drawing.Point(29, 12), New Drawing.Point(60, 65)), run.Output.ToString)
-                Assert.Equal(intStart, Sql(cs, "select count(*) from NVLog where LogDetails like '%shutting down'") + Sql(cs2, "select count(*) from NVLog where LogDetails like '%shutting down'"))
+                Assert.Equal(intStart, Sql(cs, strShutDown) + Sql(cs2, strShutDown))
             Next
             Assert.Equal(1, Sql(cs, strConnected))
             Assert.Equal(1, Sql(cs2, strConnected))
