@@ -1776,6 +1776,7 @@ namespace CALDEZO.Bounce
 
                                 returnValue.current_firmware = new Version(current_fw_major, current_fw_minor, current_fw_build);
                                 returnValue.expected_firmware = new Version(expected_fw_major, expected_fw_minor, expected_fw_build);
+                                res = ProductRes.Success;
 
                             }
                         }
@@ -1801,8 +1802,10 @@ namespace CALDEZO.Bounce
                             }
                         }
 
-                        status = returnValue;
-                        res = ProductRes.Success;
+                        if (res == ProductRes.Success)
+                        {
+                            status = returnValue;
+                        }
                     }
                     catch (Exception e)
                     {
