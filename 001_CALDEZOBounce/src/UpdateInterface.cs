@@ -1632,13 +1632,13 @@ namespace CALDEZO.Bounce
                         cus.external_product_id = dr["externalIdentifier"].ToString();
 
                         int ustatus = Convert.ToInt32(dr["status"].ToString());
-                        // This mapping has no case for -1, so a row with status -1 is reported as
-                        // Unknown here, while the single-handle overload reports it as
-                        // UpdateFailed.
+                        // A row with status -1 is reported as UpdateFailed here, as the
+                        // single-handle overload reports it.
                         switch (ustatus)
                         {
                             case -3: cus.update_status = BounceUpdaterStatus.UpdateCancelled; break;
                             case -2: cus.update_status = BounceUpdaterStatus.UpdateFailed; break;
+                            case -1: cus.update_status = BounceUpdaterStatus.UpdateFailed; break;
                             case 0: cus.update_status = BounceUpdaterStatus.UpdateQueued; break;
                             case 1: cus.update_status = BounceUpdaterStatus.UpdateInProgress; break;
                             case 2: cus.update_status = BounceUpdaterStatus.UpdateSuccessful; break;

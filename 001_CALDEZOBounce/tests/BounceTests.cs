@@ -260,7 +260,10 @@ namespace CALDEZO.Bounce.Tests
             Sql("UPDATE display_tbl SET lastProductUpdateId = @p0, lastUpdate = 0, lastFailedReason = 7, lastRetryCount = 3, lastRSSI = -90 WHERE serialNumber = @p1", handle, s);
             List<EpopInfo> info = new List<EpopInfo>();
             List<EPOPBatchInfo> eb = new List<EPOPBatchInfo>();
+            List<CurrentUpdateStatus> all = new List<CurrentUpdateStatus>();
             Assert.Equal(BounceUpdaterStatus.UpdateFailed, updates.GetProductUpdateStatus(handle));
+            updates.GetProductUpdateStatus(ref all);
+            Assert.Equal(BounceUpdaterStatus.UpdateFailed, Assert.Single(all, u => u.update_handle == handle).update_status);
             updates.GetCompletedUpdateInfo(handle, ref info);
             Assert.Equal(CompletedUpdateResult.UpdateFailed_EpopLowBattery, Assert.Single(info).update_result);
             Assert.Equal(EpopBatteryHealth.Replace, info[0].battery_health);
