@@ -69,7 +69,7 @@ namespace CALDEZO.Bounce
         /// </summary>
         public Bounce( string app_name , string db_con_string , UInt32 update_config )
         {
-            // Unlike the other two constructors, this one passes construction failures on to the
+            // Unlike the first constructor, this one passes construction failures on to the
             // caller.
             try
             {
@@ -120,8 +120,10 @@ namespace CALDEZO.Bounce
                 _productInterface = new ProductInterface( this );
                 _systemInterface = new SystemInterface();
             }
-            catch
+            catch (Exception exc)
             {
+                Console.WriteLine( "Bounce Constructor-> {0}" , exc.Message );
+                throw;
             }
         }
 
