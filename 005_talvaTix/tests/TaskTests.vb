@@ -2,7 +2,7 @@ Imports talvaTix
 Imports talvaTix.viewMAXEvent
 Imports Xunit
 
-''' <summary>EventDBTask as 004 calls it: deleting an event, and the steps after a manual entry (frmDirectDisplayAccess.7.vb:327-330).</summary>
+''' <summary>EventDBTask as 004 calls it: deleting an event, and the steps after a manual entry (frmDirectDisplayAccess.Sequence.vb:327-330).</summary>
 Public Class TaskTests
     Inherits Harness
 
