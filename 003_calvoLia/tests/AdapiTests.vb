@@ -4,7 +4,7 @@ Imports System.Net
 Imports System.Net.Sockets
 Imports Xunit
 
-''' <summary>Issue 12, SMIL players with ADAPI SOAP (protocol 1) through the player stand-in on 127.0.0.3 and a free port.</summary>
+''' <summary>SMIL players with ADAPI SOAP (protocol 1) through the player stand-in on 127.0.0.3 and a free port.</summary>
 Public Class AdapiTests
     Implements IClassFixture(Of DbFixture), IDisposable
     Private ReadOnly cs As String

@@ -4,7 +4,7 @@ Imports System.Net
 Imports System.Net.Sockets
 Imports Xunit
 
-''' <summary>Issue 12: LC/tag labels through the label server stand-in, and the device-check timer.</summary>
+''' <summary>LC/tag labels through the label server stand-in, and the device-check timer.</summary>
 Public Class DeviceTests
     Implements IClassFixture(Of DbFixture)
     Private ReadOnly cs As String

@@ -3,7 +3,7 @@ Imports System.IO
 Imports System.Windows.Forms
 Imports Xunit
 
-''' <summary>Issue 12, EPOP labels (protocol 3) through 001's Bounce API on the Bounce database stand-in
+''' <summary>EPOP labels (protocol 3) through 001's Bounce API on the Bounce database stand-in
 ''' (stubs/BounceDatabase/bounce.sql); the test plays the Bounce server's part (an EPOP reporting itself configured).</summary>
 Public Class EpopTests
     Implements IClassFixture(Of DbFixture)

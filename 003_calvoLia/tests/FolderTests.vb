@@ -5,7 +5,7 @@ Imports System.Net.Sockets
 Imports System.Windows.Forms
 Imports Xunit
 
-''' <summary>Issue 12, folder terminals: UNC/local folder (protocol 2) and HTML5 folder (protocol 6) with the built-in web server.</summary>
+''' <summary>Folder terminals: UNC/local folder (protocol 2) and HTML5 folder (protocol 6) with the built-in web server.</summary>
 Public Class FolderTests
     Implements IClassFixture(Of DbFixture), IDisposable
     Private ReadOnly cs As String

@@ -49,7 +49,7 @@ Public Class FtpFixture
     End Sub
 End Class
 
-''' <summary>Issue 12, FTP terminals (protocol 0): each task group through frmMain's upload tick and ComChannel.</summary>
+''' <summary>FTP terminals (protocol 0): each task group through frmMain's upload tick and ComChannel.</summary>
 Public Class FtpTests
     Implements IClassFixture(Of FtpFixture)
     Private ReadOnly ftp As FtpFixture

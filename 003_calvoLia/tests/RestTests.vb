@@ -2,7 +2,7 @@ Imports System.Drawing
 Imports System.IO
 Imports Xunit
 
-''' <summary>Issue 12, SMIL players with the REST API (protocol 4) through the player stand-in at 127.0.0.3:8080.</summary>
+''' <summary>SMIL players with the REST API (protocol 4) through the player stand-in at 127.0.0.3:8080.</summary>
 Public Class RestTests
     Implements IClassFixture(Of DbFixture), IDisposable
     Private ReadOnly cs As String

@@ -3,7 +3,7 @@ Imports System.Net.Sockets
 Imports System.Windows.Forms
 Imports Xunit
 
-''' <summary>Issue 11: the connector window's own jobs, each through frmMain against a viewMAX database on the SQL Server stand-in.</summary>
+''' <summary>The connector window's own jobs, each through frmMain against a viewMAX database on the SQL Server stand-in.</summary>
 Public Class StartTests
     Implements IClassFixture(Of DbFixture)
     Private ReadOnly db As DbFixture
@@ -127,7 +127,7 @@ Public Class StartTests
         End Using
     End Sub
 
-    ''' <summary>Issues 18 and 21: calvoLia.exe as the README starts it, ended by File > Exit > Yes and started again. The first
+    ''' <summary>calvoLia.exe as the README starts it, ended by File > Exit > Yes and started again. The first
     ''' start reads the built-in settings: the viewMAX database at localhost\NETMAX (here the stand-in in the run's own network,
     ''' on this class's database files) and the heartbeat address, which takes an IP address. With no connector row, File >
     ''' Configuration points it at the viewMAXSaved database, and the second start connects there.</summary>

@@ -4,7 +4,7 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' Issue 9: the setup forms' jobs as frmMain's menu opens them (New frmX().Show()), on a fresh
+''' The setup forms' jobs as frmMain's menu opens them (New frmX().Show()), on a fresh
 ''' viewMAX database per test; tests begin behind the licence check by setting frmMain's flags.
 ''' Message boxes are answered by Answer, which returns their texts.
 ''' </summary>

@@ -4,7 +4,7 @@ Imports Xunit
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
-''' <summary>Issue 8: the start through frmStart, frmMain's licence check and every form opening from frmMain.</summary>
+''' <summary>The start through frmStart, frmMain's licence check and every form opening from frmMain.</summary>
 Public Class StartTests
     Implements IClassFixture(Of DbFixture)
     Private ReadOnly db As DbFixture

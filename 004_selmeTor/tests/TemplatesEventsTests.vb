@@ -6,7 +6,7 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' Issue 10: templates and the designer, events, room labels, info texts, direct display access, picture upload and
+''' Templates and the designer, events, room labels, info texts, direct display access, picture upload and
 ''' imports, each through the forms as frmMain opens them, on a viewMAX database of update.sql. Tests begin behind the
 ''' licence check: frmMain's flags are set as a valid licence would set them.
 ''' </summary>

@@ -2,7 +2,7 @@ Imports System.Drawing
 Imports System.Windows.Forms
 Imports Xunit
 
-''' <summary>Issue 10: the picture upload and the manual import, as frmMain's menu opens them.</summary>
+''' <summary>The picture upload and the manual import, as frmMain's menu opens them.</summary>
 Public Class UploadTests
     Implements IClassFixture(Of DbFixture)
     Private ReadOnly db As DbFixture

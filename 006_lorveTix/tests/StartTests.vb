@@ -76,7 +76,7 @@ Public Class StartTests
         End Using
     End Sub
 
-    ''' <summary>Issues 18 and 21: lorveTix.exe as the README starts it, ended by File > Exit > Yes and started again: both
+    ''' <summary>lorveTix.exe as the README starts it, ended by File > Exit > Yes and started again: both
     ''' starts read the same connection string, the built-in one (localhost\NETMAX, database viewMAX: here the stand-in in the
     ''' run's own network, on this run's database files), and the second start opens the window at the size the first one
     ''' was given.</summary>
