@@ -99,12 +99,11 @@ Public Class AdapiWrapper
         Dim chunks() As Adapi.ChunkInfo
         Dim intAttempts As Integer
         Dim lngLength As Long = stePayload.Length
-        Dim strType As String = strMimeType
         chunks = Nothing
         Dim strObjectId As String
         Dim strUploadPath As String = ""
 
-        strObjectId = Contents.CreateObject(strTargetURL, strType, CULng(lngLength), DateTime.Now, "", "", Adapi.DigestAlgorithm.NONE, 0UL, chunks, strUploadPath)
+        strObjectId = Contents.CreateObject(strTargetURL, strMimeType, CULng(lngLength), DateTime.Now, "", "", Adapi.DigestAlgorithm.NONE, 0UL, chunks, strUploadPath)
 
         Dim strResult As String
         Dim uriTarget As New Uri(m_ServerRootUrl & strUploadPath)
@@ -132,7 +131,7 @@ Public Class AdapiWrapper
                 request = CType(WebRequest.Create(uriTarget), HttpWebRequest)
                 With request
                     .Method = "PUT"
-                    .ContentType = strType
+                    .ContentType = strMimeType
                     .ContentLength = lngLength
                     .CookieContainer = m_SessionCookie
                     .Timeout = CInt(Math.Max(100000, lngLength * 8 / 10000 * 1000))

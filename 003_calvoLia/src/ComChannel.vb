@@ -159,10 +159,10 @@ Public Class ComChannel
         Dim intTerminalID As Integer = -1
         Dim intTerminalRes As Integer = 0
         Dim intUploadCounter As Integer = 0
-        Dim intDefaultTerminalRes As Integer = 0
+        Dim intHTMLReload As Integer = 0
         Dim intImageRes As Integer = 0
         Dim lngStatusLEDColor As Long = 0
-        Dim strLogFile As String
+        Dim strExportPath As String
         Dim strFileList() As String
         Dim strIndex As String = Nothing
         Dim strFileListDefault() As String = Nothing
@@ -190,9 +190,8 @@ Public Class ComChannel
 
                     If reader.Read Then
                         intTerminalID = CType(reader("TerminalID"), Integer)
-                        ' The HTMLReload column is kept in intDefaultTerminalRes and passed only
-                        ' to the HTML5 uploader.
-                        intDefaultTerminalRes = CType(reader("HTMLReload"), Integer)
+                        ' The HTMLReload column is passed only to the HTML5 uploader.
+                        intHTMLReload = CType(reader("HTMLReload"), Integer)
 
                         Me.WriteToLog("viewMAX Connector", "Task #C" & Me.intJobID.ToString & " [" & Me.strConnectorName & "] : started - " & reader("TerminalName").ToString & "/" & reader("Protocol").ToString)
 
@@ -246,9 +245,9 @@ Public Class ComChannel
                             ' Trailing backslashes are trimmed before joining, so "D:\Export\"
                             ' with VirtualID 17 gives "D:\Export\17". This per-terminal directory
                             ' goes to the file share and HTML5 uploaders.
-                            strLogFile = Me.strDefaultExportPath.TrimEnd("\") & "\" & reader("VirtualID").ToString
+                            strExportPath = Me.strDefaultExportPath.TrimEnd("\") & "\" & reader("VirtualID").ToString
                         Else
-                            strLogFile = reader("ExportPath").ToString.TrimEnd("\") & "\" & reader("VirtualID").ToString
+                            strExportPath = reader("ExportPath").ToString.TrimEnd("\") & "\" & reader("VirtualID").ToString
                         End If
 
                         ' With IgnoreStatus False, only a terminal whose Status is exactly
@@ -385,7 +384,7 @@ Public Class ComChannel
                                                                             userCred, _
                                                                             intTerminalID, _
                                                                             reader("TerminalName").ToString, _
-                                                                            strLogFile, _
+                                                                            strExportPath, _
                                                                             False, _
                                                                             strDBConnection)
 
@@ -403,10 +402,10 @@ Public Class ComChannel
                                                                            userCred, _
                                                                            intTerminalID, _
                                                                            reader("TerminalName").ToString, _
-                                                                           intDefaultTerminalRes, _
+                                                                           intHTMLReload, _
                                                                            intImageRes, _
                                                                            intTerminalRes, _
-                                                                           strLogFile, _
+                                                                           strExportPath, _
                                                                            False, _
                                                                            strDBConnection)
 
@@ -559,7 +558,7 @@ Public Class ComChannel
                                                                         userCred, _
                                                                         intTerminalID, _
                                                                         reader("TerminalName").ToString, _
-                                                                        strLogFile, _
+                                                                        strExportPath, _
                                                                         False, _
                                                                         strDBConnection)
 
@@ -574,10 +573,10 @@ Public Class ComChannel
                                                                            userCred, _
                                                                            intTerminalID, _
                                                                            reader("TerminalName").ToString, _
-                                                                           intDefaultTerminalRes, _
+                                                                           intHTMLReload, _
                                                                            intImageRes, _
                                                                            intTerminalRes, _
-                                                                           strLogFile, _
+                                                                           strExportPath, _
                                                                            False, _
                                                                            strDBConnection)
 
@@ -694,10 +693,10 @@ Public Class ComChannel
                                                                            userCred, _
                                                                            intTerminalID, _
                                                                            reader("TerminalName").ToString, _
-                                                                           intDefaultTerminalRes, _
+                                                                           intHTMLReload, _
                                                                            intImageRes, _
                                                                            intTerminalRes, _
-                                                                           strLogFile, _
+                                                                           strExportPath, _
                                                                            False, _
                                                                            strDBConnection)
 
@@ -709,13 +708,13 @@ Public Class ComChannel
                                                 ' The movie and its sequence are found through the
                                                 ' current task of this terminal; the sequence is
                                                 ' read by that task's ID, not by the job ID.
-                                                Dim intTaskID As vmMedia.sTask = vmMedia.GetCurrentTaskID(CType(reader("TerminalID"), Integer), Me.intJobID, strDBConnection)
-                                                Dim m_Movie As vmMedia.sMovie = myHTML.UploadMovie(intTaskID)
+                                                Dim currentTask As vmMedia.sTask = vmMedia.GetCurrentTaskID(CType(reader("TerminalID"), Integer), Me.intJobID, strDBConnection)
+                                                Dim m_Movie As vmMedia.sMovie = myHTML.UploadMovie(currentTask)
 
                                                 ' A negative movie ID fails the task without
                                                 ' generating any HTML.
                                                 If m_Movie.ID >= 0 Then
-                                                    Dim m_Sequence As vmMedia.sSequence = vmMedia.GetSequenceDetails(intTaskID.ID, strDBConnection)
+                                                    Dim m_Sequence As vmMedia.sSequence = vmMedia.GetSequenceDetails(currentTask.ID, strDBConnection)
                                                     If bolTaskFail = False Then
                                                         bolTaskFail = Not myHTML.GenerateMediaDisplayHTML(m_Sequence, m_Movie)
                                                     End If

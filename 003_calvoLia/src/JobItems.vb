@@ -85,23 +85,15 @@ Public Class JobItems
     End Property
 
     Public Overrides Function ToString() As String
-        Dim strInfo As String
-
         ' Fields are joined with semicolons in constructor order and are not escaped, so a
         ' semicolon inside RecurrentDay, Note or Status shifts the later fields. The date is
         ' formatted with the current culture.
-        strInfo = mID & ";" & mJobTime & ";" & mProtocol & ";" & mRecurrentDay & ";" & mNote & ";" & mType & ";" & mStatus & ";" & mCounter & ";" & mTerminalID
-
-        ToString = strInfo
+        ToString = mID & ";" & mJobTime & ";" & mProtocol & ";" & mRecurrentDay & ";" & mNote & ";" & mType & ";" & mStatus & ";" & mCounter & ";" & mTerminalID
     End Function
 
     Public Function JobID() As String
-        Dim strInfo As String
-
         ' The integer ID becomes its decimal text, so 42 becomes "42".
-        strInfo = mID
-
-        JobID = strInfo
+        JobID = mID
     End Function
 
 End Class

@@ -631,7 +631,7 @@ Public Class vmFTP
         Dim blnLocal As Boolean
         Dim intMovieID As Integer = -1
 
-        Dim strMovieName As String = Nothing
+        Dim strTerminalName As String = Nothing
         Dim strPhysicalPath As String = Nothing
         Dim strSQLString As String
         Dim strXMLParameter As String = Nothing
@@ -660,9 +660,7 @@ Public Class vmFTP
                             blnLocal = CBool(sqlReader("Local"))
                             ' A NULL Local or MovieID throws here, and nothing is deleted.
                             intMovieID = CInt(sqlReader("MovieID"))
-                            ' strMovieName holds the terminal name here and is used only in log
-                            ' lines.
-                            strMovieName = sqlReader("TerminalName").ToString
+                            strTerminalName = sqlReader("TerminalName").ToString
                             strPhysicalPath = sqlReader("PhysicalPath").ToString
                             ' Parameter XML File
                             If Not IsDBNull(sqlReader("ParameterXML")) Then
@@ -685,8 +683,8 @@ Public Class vmFTP
                     Dim objFTPUploaded As FtpWebRequest = CType(WebRequest.Create("ftp://" & mHost & "/mplayer.xml"), FtpWebRequest)
 
                     Try
-                        frmMain.UpdateLog("Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : stopping Movie  - " & strMovieName & ": ")
-                        vmLog.WriteToDBLog("viewMAX Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : stopping Movie  - " & strMovieName & ": ")
+                        frmMain.UpdateLog("Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : stopping Movie  - " & strTerminalName & ": ")
+                        vmLog.WriteToDBLog("viewMAX Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : stopping Movie  - " & strTerminalName & ": ")
 
                         With objFTPUploaded
                             If mNotUseProxy Then
@@ -713,9 +711,9 @@ Public Class vmFTP
                             Stream = Nothing
                         End With
 
-                        frmMain.UpdateLog("Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : Movie stopped - " & strMovieName)
-                        vmLog.WriteToDBLog("viewMAX Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : Movie stopped - " & strMovieName)
-                        Console.WriteLine("Movie stopped " & Now.ToLongTimeString & " - " & mTaskID.ToString & " - " & strMovieName)
+                        frmMain.UpdateLog("Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : Movie stopped - " & strTerminalName)
+                        vmLog.WriteToDBLog("viewMAX Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : Movie stopped - " & strTerminalName)
+                        Console.WriteLine("Movie stopped " & Now.ToLongTimeString & " - " & mTaskID.ToString & " - " & strTerminalName)
 
                     Catch ex As Exception
                         blnFTPstopmovieResult = False

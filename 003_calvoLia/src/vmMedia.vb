@@ -106,8 +106,7 @@ Public Class vmMedia
             Dim iciByte As Imaging.ImageCodecInfo
             Dim eparJpegCompression As Imaging.EncoderParameter
 
-            Dim bytTemp = bytImage
-            Dim bmpImage As New Bitmap(New IO.MemoryStream(bytTemp))
+            Dim bmpImage As New Bitmap(New IO.MemoryStream(bytImage))
             Dim eprGeneral_Parameter As Imaging.EncoderParameters = New Imaging.EncoderParameters(2)
 
             Dim eparJpegQuality As New Imaging.EncoderParameter(Imaging.Encoder.Quality, 100L)

@@ -69,8 +69,8 @@ Public Class UNC
         Dim imageCount As Integer = 0
         Dim duration As Integer
         Dim imageName As String
-        Dim localFilePath As MemoryStream
-        Dim playlistName As String = ""
+        Dim jpegStream As MemoryStream
+        Dim terminalName As String = ""
         Dim imageList As String = ""
         imageName = ""
         Dim strSQL As String
@@ -94,7 +94,7 @@ Public Class UNC
                     Using MainReader As SqlDataReader = MainCommand.ExecuteReader
                         ' With no matching row the name stays empty and the duration stays zero.
                         If MainReader.Read Then
-                            playlistName = MainReader.Item("TerminalName").ToString
+                            terminalName = MainReader.Item("TerminalName").ToString
                             duration = MainReader.Item("Duration")
                         End If
                     End Using
@@ -122,7 +122,7 @@ Public Class UNC
                         Do While MainReader.Read And Result
                             If Not IsDBNull(MainReader.Item("Image")) Then
                                 ImageData = MainReader.Item("Image")
-                                localFilePath = vmMedia.WriteJpegToStream(ImageData, mDeviceID.ToString & ".jpg", mTaskID, mConnectorName)
+                                jpegStream = vmMedia.WriteJpegToStream(ImageData, mDeviceID.ToString & ".jpg", mTaskID, mConnectorName)
                                 imageCount += 1
                                 ' Numbering counts only written images and keeps at least two
                                 ' digits: the third image becomes picture03.jpg, the hundredth
@@ -131,7 +131,7 @@ Public Class UNC
                                 Result = UploadImage(imageName, ImageData)
                                 imageList &= imageName & ","
                                 ImageData = Nothing
-                                localFilePath = Nothing
+                                jpegStream = Nothing
                             Else
                                 Result = False
                             End If

@@ -298,9 +298,9 @@ Namespace vmHTML
                                 If Not bolMediaExists Then
                                     ' upload images
                                     Select Case TaskDetails.Type
-                                        ' Task types 5, 6 and 12 export a numbered sequence; all
+                                        ' The multi-screen task types export a numbered sequence; all
                                         ' other types export a single picture01.jpg.
-                                        Case 5, 6, 12
+                                        Case ComChannel.TaskType.vmPublicMultiScreen, ComChannel.TaskType.vmMultiScreen, ComChannel.TaskType.vmManualMultiScreen
                                             ' The Boolean results are not used, so the returned
                                             ' movie details do not reflect image export failures.
                                             Call UploadSequence(TaskDetails.ID)

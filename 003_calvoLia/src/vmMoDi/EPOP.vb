@@ -606,7 +606,7 @@ Public Class EPOP
 
         Do Until bSuccess = True
             ' Reset before each call so the state tested is the one this poll wrote.
-            current_state = CType(0, ProductInterface.EpopConfigurationState)
+            current_state = ProductInterface.EpopConfigurationState.Unknown
             bouAPI.productInterface.GetEpopStatus(mMoDiID, current_state)
             If current_state = ProductInterface.EpopConfigurationState.FullyConfigured Then
                 Console.WriteLine("MoDi {0} configuration complete (res = {1})", mMoDiID, current_state)

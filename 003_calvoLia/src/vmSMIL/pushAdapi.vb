@@ -434,7 +434,7 @@ Public Class pushAdapi
         lRes_X = 0
         Dim strMovieName As String = ""
         Dim lMovieID As Integer = -1
-        Dim strPushMovieName As String
+        Dim strUserDataUri As String
         Dim strTerminalName As String = ""
         Dim strMovieURL As String = ""
         Dim strMoviePath As String = ""
@@ -446,13 +446,13 @@ Public Class pushAdapi
         Dim lMovieWidth As Integer
         Dim lMovieHeight As Integer
 
-        Dim mCurrentTaskID As vmMedia.sTask
+        Dim currentTask As vmMedia.sTask
         Dim mObjectID As String
 
 
         lImage = Nothing
         Dim str As String
-        strPushMovieName = "file:///user-data/"
+        strUserDataUri = "file:///user-data/"
 
         ' A failure in this first read is logged and does not stop the second read below.
         Try
@@ -561,7 +561,7 @@ Public Class pushAdapi
 
                             ' The current task is looked up by terminal and may be a different
                             ' task from mTaskID. Its ID drives the image upload below.
-                            mCurrentTaskID = vmMedia.GetCurrentTaskID(rdReader("TerminalID"), mTaskID, mDBConnectString)
+                            currentTask = vmMedia.GetCurrentTaskID(rdReader("TerminalID"), mTaskID, mDBConnectString)
 
                             strMoviePath = rdReader("PhysicalPath").ToString
 
@@ -592,7 +592,7 @@ Public Class pushAdapi
                                     Dim bin() As Byte = binReader.ReadBytes(CType(binReader.BaseStream.Length, Integer))
                                     Dim ms As System.IO.MemoryStream = New System.IO.MemoryStream(bin, 0, bin.Length)
                                     ms.Write(bin, 0, bin.Length)
-                                    mObjectID = adapiConnect.PushObject(strPushMovieName & strMovieName, ms, "")
+                                    mObjectID = adapiConnect.PushObject(strUserDataUri & strMovieName, ms, "")
                                     ms.Dispose()
                                 Else
                                     lError = True
@@ -608,18 +608,18 @@ Public Class pushAdapi
                                 ' Normal, Sequence and Prepare tasks place the movie over the
                                 ' slideshow of that task's sequence. Any other type places it over
                                 ' a single uploaded image.
-                                Select Case mCurrentTaskID.Type
+                                Select Case currentTask.Type
                                     Case ComChannel.TaskType.vmPublicMultiScreen, ComChannel.TaskType.vmMultiScreen, ComChannel.TaskType.vmManualMultiScreen
-                                        Dim mySequenceDetails As vmMedia.sSequence = vmMedia.GetSequenceDetails(mCurrentTaskID.ID, mDBConnectString)
+                                        Dim mySequenceDetails As vmMedia.sSequence = vmMedia.GetSequenceDetails(currentTask.ID, mDBConnectString)
                                         ' The return values of the uploads are not checked here.
                                         ' The SMIL is built either way.
-                                        UploadSequence(mCurrentTaskID.ID)
+                                        UploadSequence(currentTask.ID)
                                         Dim iSMIL As New IndexSMIL(lImagePanelWidth, lImagePanelHeight, mySequenceDetails.ImageCount, mySequenceDetails.Duration, lMovieX, lMovieY, lMovieWidth, lMovieHeight, strMovieName)
                                         strSMILConfig = iSMIL.Create
 
 
                                     Case Else
-                                        UploadImage(mCurrentTaskID.ID)
+                                        UploadImage(currentTask.ID)
 
                                         ' A single-image layout uses an image count of 1 and a
                                         ' fixed duration value instead of sequence details.

@@ -387,7 +387,7 @@ Namespace vmSMIL
 
                                     Select Case task.Type
 
-                                        Case 5, 6, 12
+                                        Case ComChannel.TaskType.vmPublicMultiScreen, ComChannel.TaskType.vmMultiScreen, ComChannel.TaskType.vmManualMultiScreen
 
                                             Dim sq As vmMedia.sSequence
 
