@@ -522,9 +522,9 @@ Public Class GroupDisplay
 
                             rawData = CType(rcdset.Item("smallimage"), Byte())
                             backImage = New MemoryStream(rawData)
-                            Dim Bmp As New TextureBrush(Image.FromStream(backImage))
+                            Dim bruTexture As New TextureBrush(Image.FromStream(backImage))
                             backImage.Close()
-                            imgScreenGraphic.FillRectangle(Bmp, rectBitmap)
+                            imgScreenGraphic.FillRectangle(bruTexture, rectBitmap)
 
                         End If
 
@@ -630,12 +630,12 @@ Public Class GroupDisplay
                         Dim fcolor As SolidBrush = New SolidBrush(Col)
 
                         Dim strFont As String = rcdset.Item("fontname").ToString
-                        Dim lng1 As Integer = rcdset.Item("fontsize")
+                        Dim intFontSize As Integer = rcdset.Item("fontsize")
                         ' Enum.Parse accepts a name, a comma-separated list such as "Bold,
                         ' Italic", or a number. Anything else throws, and the fields after it
                         ' are not drawn.
-                        Dim lng2 As FontStyle = [Enum].Parse(GetType(FontStyle), CStr(rcdset.Item("fontstyle")))
-                        Dim myfont As Font = New Font(strFont, lng1, lng2, GraphicsUnit.Point)
+                        Dim fsyFontStyle As FontStyle = [Enum].Parse(GetType(FontStyle), CStr(rcdset.Item("fontstyle")))
+                        Dim myfont As Font = New Font(strFont, intFontSize, fsyFontStyle, GraphicsUnit.Point)
 
                         objGraphic.InterpolationMode = InterpolationMode.HighQualityBicubic
                         objGraphic.SmoothingMode = SmoothingMode.AntiAlias
@@ -836,9 +836,9 @@ Public Class GroupDisplay
 
                                 rawData = CType(rcdset.Item("smallimage"), Byte())
                                 backImage = New MemoryStream(rawData)
-                                Dim Bmp As New TextureBrush(Image.FromStream(backImage))
+                                Dim bruTexture As New TextureBrush(Image.FromStream(backImage))
                                 backImage.Close()
-                                imgScreenGraphic.FillRectangle(Bmp, rectBitmap)
+                                imgScreenGraphic.FillRectangle(bruTexture, rectBitmap)
 
                             End If
 
@@ -1004,9 +1004,9 @@ Public Class GroupDisplay
 
                             rawData = CType(rcdset.Item("smallimage"), Byte())
                             backImage = New MemoryStream(rawData)
-                            Dim Bmp As New TextureBrush(Image.FromStream(backImage))
+                            Dim bruTexture As New TextureBrush(Image.FromStream(backImage))
                             backImage.Close()
-                            imgScreenGraphic.FillRectangle(Bmp, rectBitmap)
+                            imgScreenGraphic.FillRectangle(bruTexture, rectBitmap)
 
                         End If
 
@@ -1239,9 +1239,9 @@ Public Class GroupDisplay
                         Dim fcolor As SolidBrush = New SolidBrush(Col)
 
                         Dim strFont As String = rcdset.Item("fontname").ToString
-                        Dim lng1 As Integer = rcdset.Item("fontsize")
-                        Dim lng2 As FontStyle = [Enum].Parse(GetType(FontStyle), CStr(rcdset.Item("fontstyle")))
-                        Dim myfont As Font = New Font(strFont, lng1, lng2, GraphicsUnit.Point)
+                        Dim intFontSize As Integer = rcdset.Item("fontsize")
+                        Dim fsyFontStyle As FontStyle = [Enum].Parse(GetType(FontStyle), CStr(rcdset.Item("fontstyle")))
+                        Dim myfont As Font = New Font(strFont, intFontSize, fsyFontStyle, GraphicsUnit.Point)
 
                         objGraphic.InterpolationMode = InterpolationMode.HighQualityBicubic
                         objGraphic.SmoothingMode = SmoothingMode.AntiAlias
@@ -1335,7 +1335,7 @@ Public Class GroupDisplay
                             ' 141, 131. The font swap applies to the whole field, including
                             ' any other text in it.
                             If InStr(strDraw, "{$Sequence}") > 0 Then
-                                myfont = New Font("Wingdings", lng1, lng2)
+                                myfont = New Font("Wingdings", intFontSize, fsyFontStyle)
                                 Dim strSign As String = ""
                                 For i = 1 To intPageCount
                                     If intCurrentPage = i Then

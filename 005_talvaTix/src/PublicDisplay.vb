@@ -94,11 +94,11 @@ Public Class PublicDisplay
                                           ByVal bolLicenseValid As Boolean, ByVal strDoNotShow As String)
 
         Dim strSQL As String
-        Dim bolOverLoad As Boolean = False
+        Dim bolShowAllRooms As Boolean = False
         Dim intSortOrder As Integer = eOrder.vmNone
-        Dim intStartTemplateID As Integer = 1
-        Dim intOverLoadRows As Integer = 0
-        Dim intOverloadTemplateID As Integer = -1
+        Dim intTemplateID As Integer = 1
+        Dim intLowOccupancyRowsThreshold As Integer = 0
+        Dim intLowOccupancyTemplateID As Integer = -1
 
         ' intColumnCount is Shared, so it is cleared here before anything is drawn for the new
         ' terminal.
@@ -130,9 +130,9 @@ Public Class PublicDisplay
 
                             'Get default template
                             If Not frjDtReaderPD.IsDBNull(frjDtReaderPD.GetOrdinal("TemplateID")) Then
-                                intStartTemplateID = frjDtReaderPD("TemplateID")
+                                intTemplateID = frjDtReaderPD("TemplateID")
                             Else
-                                intStartTemplateID = 0
+                                intTemplateID = 0
                             End If
 
                             'Get send default
@@ -157,30 +157,30 @@ Public Class PublicDisplay
 
                             'Get LowOccupancyRowsThreshold 
                             If Not frjDtReaderPD.IsDBNull(frjDtReaderPD.GetOrdinal("LowOccupancyRowsThreshold")) Then
-                                intOverLoadRows = frjDtReaderPD("LowOccupancyRowsThreshold")
+                                intLowOccupancyRowsThreshold = frjDtReaderPD("LowOccupancyRowsThreshold")
                             Else
                                 ' With no threshold stored, any list of up to 99 items counts as
                                 ' low occupancy. The low-occupancy template is then used whenever
                                 ' one is set.
-                                intOverLoadRows = 99
+                                intLowOccupancyRowsThreshold = 99
                             End If
 
                             'Get low occupancy template ID
                             If Not frjDtReaderPD.IsDBNull(frjDtReaderPD.GetOrdinal("NVLowOccupancyTemplateID")) Then
-                                intOverloadTemplateID = frjDtReaderPD("NVLowOccupancyTemplateID")
+                                intLowOccupancyTemplateID = frjDtReaderPD("NVLowOccupancyTemplateID")
                             Else
-                                ' An overload template ID of 0 means there is no low-occupancy
+                                ' A low-occupancy template ID of 0 means there is no low-occupancy
                                 ' template, and the choice below never picks it.
-                                intOverloadTemplateID = 0
+                                intLowOccupancyTemplateID = 0
                             End If
 
                             If Not frjDtReaderPD.IsDBNull(frjDtReaderPD.GetOrdinal("ShowAllRooms")) Then
                                 ' ShowAllRooms switches the whole run to room IDs instead of event
                                 ' IDs. The same flag is passed on to GetTemplate, so the IDs are
                                 ' drawn by the matching writer.
-                                bolOverLoad = frjDtReaderPD("ShowAllRooms")
+                                bolShowAllRooms = frjDtReaderPD("ShowAllRooms")
                             Else
-                                bolOverLoad = False
+                                bolShowAllRooms = False
                             End If
                         End If
 
@@ -190,7 +190,7 @@ Public Class PublicDisplay
             End Using
 
             'Are there any events to show?
-            If bolOverLoad = True Then
+            If bolShowAllRooms = True Then
                 ' Both loaders replace the Shared arrItems with a fresh list and return its
                 ' length. The count has to be known before the template is chosen below.
                 intItemCount = GetRoomsToShow(viewMAXModule, _
@@ -222,12 +222,12 @@ Public Class PublicDisplay
                 ' A threshold of 5 with 3 items picks the low-occupancy template, and 6 items pick
                 ' the standard one. The comparison is >=, so exactly 5 items still count as low
                 ' occupancy.
-                If intOverLoadRows >= intItemCount And Not intOverloadTemplateID = 0 Then
+                If intLowOccupancyRowsThreshold >= intItemCount And Not intLowOccupancyTemplateID = 0 Then
                     'Use low occupancy template
-                    GetTemplate(viewMAXModule, strDBConnection, intOverloadTemplateID, datReference, bolOverLoad, bolLicenseValid)
+                    GetTemplate(viewMAXModule, strDBConnection, intLowOccupancyTemplateID, datReference, bolShowAllRooms, bolLicenseValid)
                 Else
                     'Use standard template
-                    GetTemplate(viewMAXModule, strDBConnection, intStartTemplateID, datReference, bolOverLoad, bolLicenseValid)
+                    GetTemplate(viewMAXModule, strDBConnection, intTemplateID, datReference, bolShowAllRooms, bolLicenseValid)
                 End If
             End If
 
@@ -810,10 +810,10 @@ Public Class PublicDisplay
         Dim strTerminalName As String = ""
         Dim intRow As Integer
         Dim intRotation As Integer = 0
-        Dim intStartID As Integer = -1
+        Dim intStartTemplateID As Integer = -1
         Dim intImageID As Integer = -1
-        Dim intStartTemplateID As Integer = 0
-        Dim intNewSrtID As Integer
+        Dim intAddStartTemplate As Integer = 0
+        Dim intSequenceID As Integer
         Dim intEntryCount As Integer = 0
         Dim strImageName As String = ""
         Dim arrEvents As ArrayList = Nothing
@@ -867,9 +867,9 @@ Public Class PublicDisplay
 
                             'Get start template
                             If Not frjDtReaderTD.IsDBNull(frjDtReaderTD.GetOrdinal("NVStartTemplateID")) Then
-                                intStartID = frjDtReaderTD("NVStartTemplateID")
+                                intStartTemplateID = frjDtReaderTD("NVStartTemplateID")
                             Else
-                                intStartID = 0
+                                intStartTemplateID = 0
                             End If
 
                             'Set RowsHeight
@@ -928,7 +928,7 @@ Public Class PublicDisplay
                             ' copy it into their rows.
                             strParameterXML = objParameter.Create
 
-                            intNewSrtID = -1
+                            intSequenceID = -1
 
                             For i = 0 To intPageCount - 1
                                 ' TmpBitmap is Nothing at this point, and Graphics.FromImage needs
@@ -1040,7 +1040,7 @@ Public Class PublicDisplay
                                 End Select
 
                                 'Save Template
-                                If intPageCount = 1 And intStartID = 0 Then
+                                If intPageCount = 1 And intStartTemplateID = 0 Then
                                     ' One page with no start template becomes a single image job.
                                     ' Everything else becomes a sequence, including a single page
                                     ' that has a start template.
@@ -1064,20 +1064,20 @@ Public Class PublicDisplay
                                     ' (id): [terminal]".
                                     If i = 0 Then
                                         strImageName = "PD: [" & strTerminalName & "]"
-                                        intNewSrtID = AddSequence(viewMAXModule, strDBConnection, strImageName)
+                                        intSequenceID = AddSequence(viewMAXModule, strDBConnection, strImageName)
 
                                         'Add Start image
-                                        strImageName = "PD (" & intNewSrtID.ToString & "): [" & strTerminalName & "]"
+                                        strImageName = "PD (" & intSequenceID.ToString & "): [" & strTerminalName & "]"
                                         ' When a start image is added, it takes SequenceOrder 1
                                         ' and GetStartTemplate returns 1, which shifts the content
                                         ' pages up by one. Three pages with a start template get
                                         ' orders 2, 3 and 4. When no start template row is found,
                                         ' it returns 0 and the pages get 1, 2 and 3.
-                                        intStartTemplateID = GetStartTemplate(viewMAXModule, _
+                                        intAddStartTemplate = GetStartTemplate(viewMAXModule, _
                                                              strDBConnection, _
                                                              datReference, _
-                                                             intNewSrtID, _
-                                                             intStartID, _
+                                                             intSequenceID, _
+                                                             intStartTemplateID, _
                                                              strTerminalName, _
                                                              intRotation, _
                                                              bolLicenseValid)
@@ -1086,22 +1086,22 @@ Public Class PublicDisplay
                                     'Add image
                                     intImageID = AddMultiImage(viewMAXModule, _
                                                                strDBConnection, _
-                                                               intNewSrtID, _
+                                                               intSequenceID, _
                                                                TmpBitmap, _
                                                                strImageName, _
-                                                               i + 1 + intStartTemplateID)
+                                                               i + 1 + intAddStartTemplate)
 
                                     'update sequence
                                     If i = intPageCount - 1 Then
                                         ' The sequence's ImageCount is written and the upload job
                                         ' is queued only after the last page is stored, so the job
                                         ' is queued once all page images exist.
-                                        UpdateSequence(viewMAXModule, strDBConnection, intNewSrtID)
+                                        UpdateSequence(viewMAXModule, strDBConnection, intSequenceID)
 
                                         'AddSequence to FTP uploder
                                         AddMultiScreenToFTPuploader(viewMAXModule, _
                                                                     strDBConnection, _
-                                                                    intNewSrtID, _
+                                                                    intSequenceID, _
                                                                     strImageName, _
                                                                     datReference)
                                     End If

@@ -36,8 +36,8 @@ Public Class Displays
     '
     Public Shared Sub UpdateRoomBoards()
         Dim strSQL As String
-        Dim did As Integer
-        Dim arrRooms As New ArrayList
+        Dim intTerminalID As Integer
+        Dim arrTerminals As New ArrayList
         Dim blnHasChanged As Boolean
         '
         Try
@@ -80,10 +80,10 @@ Public Class Displays
                     Using sqlCom As New SqlClient.SqlCommand(strSQL, cn)
                         Using objRead As SqlClient.SqlDataReader = sqlCom.ExecuteReader
                             Do While objRead.Read
-                                ' CInt makes every entry a boxed Integer, the same type as did
+                                ' CInt makes every entry a boxed Integer, the same type as intTerminalID
                                 ' below, so Contains matches IDs across both queries.
-                                If Not arrRooms.Contains(CInt(objRead.Item("TerminalID"))) Then
-                                    arrRooms.Add(CInt(objRead.Item("TerminalID")))
+                                If Not arrTerminals.Contains(CInt(objRead.Item("TerminalID"))) Then
+                                    arrTerminals.Add(CInt(objRead.Item("TerminalID")))
                                 End If
                             Loop
                         End Using
@@ -107,12 +107,12 @@ Public Class Displays
                             ' NULL NVParentTerminalID fails CInt and sends the whole method to the
                             ' catch, so no boards are built in that run.
                             If CInt(objRead.Item("TerminalID")) <> CInt(objRead.Item("NVParentTerminalID")) Then
-                                did = objRead.Item("NVParentTerminalID")
+                                intTerminalID = objRead.Item("NVParentTerminalID")
                             Else
-                                did = objRead.Item("TerminalID")
+                                intTerminalID = objRead.Item("TerminalID")
                             End If
-                            If Not arrRooms.Contains(did) Then
-                                arrRooms.Add(did)
+                            If Not arrTerminals.Contains(intTerminalID) Then
+                                arrTerminals.Add(intTerminalID)
                             End If
                         Loop
                     End Using
@@ -121,7 +121,7 @@ Public Class Displays
             '
             ' Update Room displays
             ' ------------------------------------------------------------------------------------
-            RoomBoards.Create(mModule, mDBConnection, mLicenseValid, arrRooms, mShowNextEvent, mPostEnd, mQuality, mBrightness, mDoNotShow, mDefaultStartTime, mDefaultEndTime)
+            RoomBoards.Create(mModule, mDBConnection, mLicenseValid, arrTerminals, mShowNextEvent, mPostEnd, mQuality, mBrightness, mDoNotShow, mDefaultStartTime, mDefaultEndTime)
         Catch ex As Exception
             ' Errors are written to the console and the log and are not rethrown, so a caller
             ' cannot tell a failed run from a successful one.
@@ -140,7 +140,7 @@ Public Class Displays
         Dim strSQL As String
         Dim i As Integer
         Dim blnNoInfoAtAll As Boolean
-        Dim arrRooms As ArrayList
+        Dim arrChangeTimes As ArrayList
         '
         Console.WriteLine("PD Start time: {0}", Now)
         Try
@@ -167,7 +167,7 @@ Public Class Displays
                                     blnNoInfoAtAll = True
                                     ' The list is rebuilt for each terminal, so times never carry
                                     ' over from one terminal to the next.
-                                    arrRooms = New ArrayList
+                                    arrChangeTimes = New ArrayList
 
                                     ' Get all schedules for board and display
                                     strSQL = "select distinct "
@@ -193,7 +193,7 @@ Public Class Displays
                                             ' Now goes in first so the display is rebuilt for the
                                             ' current moment even when neither query returns a
                                             ' row.
-                                            arrRooms.Add(Now)
+                                            arrChangeTimes.Add(Now)
                                             Do While objReadSub.Read
                                                 blnNoInfoAtAll = False
                                                 ' An entry that has ended by this machine's clock
@@ -205,13 +205,13 @@ Public Class Displays
                                                     ' period ends. Contains compares boxed DateTime
                                                     ' values by value, so a boundary shared by several
                                                     ' entries is created once.
-                                                    If Not arrRooms.Contains(objReadSub.Item("PublicDateTime_From")) Then
+                                                    If Not arrChangeTimes.Contains(objReadSub.Item("PublicDateTime_From")) Then
                                                         If CDate(objReadSub.Item("PublicDateTime_From")) > Now Then
-                                                            arrRooms.Add(objReadSub.Item("PublicDateTime_From"))
+                                                            arrChangeTimes.Add(objReadSub.Item("PublicDateTime_From"))
                                                         End If
                                                     End If
-                                                    If Not arrRooms.Contains(objReadSub.Item("PublicDateTime_To")) Then
-                                                        arrRooms.Add(objReadSub.Item("PublicDateTime_To"))
+                                                    If Not arrChangeTimes.Contains(objReadSub.Item("PublicDateTime_To")) Then
+                                                        arrChangeTimes.Add(objReadSub.Item("PublicDateTime_To"))
                                                     End If
                                                 End If
                                             Loop
@@ -235,13 +235,13 @@ Public Class Displays
                                             Do While objReadSub.Read
                                                 blnNoInfoAtAll = False
                                                 If CDate(objReadSub.Item("DateTime_To")) > Now() Then
-                                                    If Not arrRooms.Contains(objReadSub.Item("DateTime_From")) Then
+                                                    If Not arrChangeTimes.Contains(objReadSub.Item("DateTime_From")) Then
                                                         If CDate(objReadSub.Item("DateTime_From")) > Now Then
-                                                            arrRooms.Add(objReadSub.Item("DateTime_From"))
+                                                            arrChangeTimes.Add(objReadSub.Item("DateTime_From"))
                                                         End If
                                                     End If
-                                                    If Not arrRooms.Contains(objReadSub.Item("DateTime_To")) Then
-                                                        arrRooms.Add(objReadSub.Item("DateTime_To"))
+                                                    If Not arrChangeTimes.Contains(objReadSub.Item("DateTime_To")) Then
+                                                        arrChangeTimes.Add(objReadSub.Item("DateTime_To"))
                                                     End If
                                                 End If
                                             Loop
@@ -252,7 +252,7 @@ Public Class Displays
                                     ' through the midnights. Sort needs every item to be a
                                     ' DateTime, and all values added here are Now, datetime
                                     ' columns or Date values.
-                                    arrRooms.Sort()
+                                    arrChangeTimes.Sort()
                                     For i = 1 To intDaysInAdvance
                                         ' DateValue cuts the time off, so this adds midnight of
                                         ' each following day. With intDaysInAdvance = 3 it adds
@@ -260,17 +260,17 @@ Public Class Displays
                                         ' These are added without a Contains check, so a schedule
                                         ' boundary that falls on one of those midnights gets a
                                         ' display created twice.
-                                        arrRooms.Add(DateValue(Now.ToString).AddDays(i))
+                                        arrChangeTimes.Add(DateValue(Now.ToString).AddDays(i))
                                     Next i
                                     ' Create public displays for calculated dates
                                     PublicDisplay.DeleteOldMovies(mModule, mDBConnection, objRead.Item("ID"))
                                     ' Clean-up for this terminal runs before any new display is
                                     ' created for it.
                                     PublicDisplay.DeleteOldFTPjobs(mModule, mDBConnection, objRead.Item("ID"))
-                                    For i = 0 To arrRooms.Count - 1
-                                        PublicDisplay.CreatePublicDisplay(mModule, mDBConnection, objRead.Item("ID"), arrRooms.Item(i), mLicenseValid, mDoNotShow)
+                                    For i = 0 To arrChangeTimes.Count - 1
+                                        PublicDisplay.CreatePublicDisplay(mModule, mDBConnection, objRead.Item("ID"), arrChangeTimes.Item(i), mLicenseValid, mDoNotShow)
                                     Next i
-                                    arrRooms.Sort()
+                                    arrChangeTimes.Sort()
                                 Loop
                             End Using
                         Catch ex As Exception
@@ -297,7 +297,7 @@ Public Class Displays
         Dim strSQL As String
         Dim i As Integer
         Dim blnNoInfoAtAll As Boolean
-        Dim arrRooms As ArrayList
+        Dim arrChangeTimes As ArrayList
         '
         Try
             ' Get all info text terminals
@@ -316,7 +316,7 @@ Public Class Displays
                                     ' ------------------------------------------------------------------------------------
                                     ' Get Info Boards for specific infotext display
                                     ' ------------------------------------------------------------------------------------
-                                    arrRooms = New ArrayList
+                                    arrChangeTimes = New ArrayList
                                     blnNoInfoAtAll = True
 
                                     ' Get all schedules for board and display
@@ -332,17 +332,17 @@ Public Class Displays
                                     Using objCommandSub As New SqlCommand(strSQL, cnSub)
                                         objCommandSub.Parameters.AddWithValue("@TerminalID", objRead.Item("ID"))
                                         Using objReadSub As SqlDataReader = objCommandSub.ExecuteReader
-                                            arrRooms.Add(Now)
+                                            arrChangeTimes.Add(Now)
                                             Do While objReadSub.Read
                                                 blnNoInfoAtAll = False
                                                 If CDate(objReadSub.Item("PublicDateTime_To")) > Now() Then
-                                                    If Not arrRooms.Contains(objReadSub.Item("PublicDateTime_From")) Then
+                                                    If Not arrChangeTimes.Contains(objReadSub.Item("PublicDateTime_From")) Then
                                                         If CDate(objReadSub.Item("PublicDateTime_From")) > Now Then
-                                                            arrRooms.Add(objReadSub.Item("PublicDateTime_From"))
+                                                            arrChangeTimes.Add(objReadSub.Item("PublicDateTime_From"))
                                                         End If
                                                     End If
-                                                    If Not arrRooms.Contains(objReadSub.Item("PublicDateTime_To")) Then
-                                                        arrRooms.Add(objReadSub.Item("PublicDateTime_To"))
+                                                    If Not arrChangeTimes.Contains(objReadSub.Item("PublicDateTime_To")) Then
+                                                        arrChangeTimes.Add(objReadSub.Item("PublicDateTime_To"))
                                                     End If
                                                 End If
                                             Loop
@@ -366,31 +366,31 @@ Public Class Displays
                                             Do While objReadSub.Read
                                                 blnNoInfoAtAll = False
                                                 If CDate(objReadSub.Item("DateTime_To")) > Now() Then
-                                                    If Not arrRooms.Contains(objReadSub.Item("DateTime_From")) Then
+                                                    If Not arrChangeTimes.Contains(objReadSub.Item("DateTime_From")) Then
                                                         If CDate(objReadSub.Item("DateTime_From")) > Now Then
-                                                            arrRooms.Add(objReadSub.Item("DateTime_From"))
+                                                            arrChangeTimes.Add(objReadSub.Item("DateTime_From"))
                                                         End If
                                                     End If
-                                                    If Not arrRooms.Contains(objReadSub.Item("DateTime_To")) Then
-                                                        arrRooms.Add(objReadSub.Item("DateTime_To"))
+                                                    If Not arrChangeTimes.Contains(objReadSub.Item("DateTime_To")) Then
+                                                        arrChangeTimes.Add(objReadSub.Item("DateTime_To"))
                                                     End If
                                                 End If
                                             Loop
                                         End Using
                                     End Using
-                                    arrRooms.Sort()
+                                    arrChangeTimes.Sort()
                                     For i = 1 To intDaysInAdvance
-                                        arrRooms.Add(DateValue(Now.ToString).AddDays(i))
+                                        arrChangeTimes.Add(DateValue(Now.ToString).AddDays(i))
                                     Next i
                                     ' Create group displays for calculated dates
                                     GroupDisplay.DeleteOldFTPjobs(mModule, mDBConnection, objRead.Item("ID"))
-                                    For i = 0 To arrRooms.Count - 1
+                                    For i = 0 To arrChangeTimes.Count - 1
                                         ' The time goes on as text in the current culture's
                                         ' general format, which keeps seconds but drops fractions
                                         ' of a second.
-                                        GroupDisplay.CreateGroupDisplay(mModule, mDBConnection, objRead.Item("ID"), arrRooms.Item(i).ToString, mLicenseValid, mDoNotShow)
+                                        GroupDisplay.CreateGroupDisplay(mModule, mDBConnection, objRead.Item("ID"), arrChangeTimes.Item(i).ToString, mLicenseValid, mDoNotShow)
                                     Next i
-                                    arrRooms.Sort()
+                                    arrChangeTimes.Sort()
                                 Loop
                             End Using
                         Catch ex As Exception
@@ -414,7 +414,7 @@ Public Class Displays
         Dim strSQL As String
         Dim i As Integer
         Dim blnNoInfoAtAll As Boolean
-        Dim arrRooms As ArrayList
+        Dim arrChangeTimes As ArrayList
         '
         Try
             ' Connect to cluster database table
@@ -432,7 +432,7 @@ Public Class Displays
                                     ' --------------------------------------------------------------------------------------
                                     ' Get all boards that have info board or info text
                                     ' --------------------------------------------------------------------------------------
-                                    arrRooms = New ArrayList
+                                    arrChangeTimes = New ArrayList
                                     blnNoInfoAtAll = True
                                     ' --------------------------------------------------------------------------------------
                                     ' Get Info Board schedule for specific room
@@ -453,17 +453,17 @@ Public Class Displays
                                     Using objCommandSub As New SqlCommand(strSQL, cnSub)
                                         objCommandSub.Parameters.AddWithValue("@ClusterID", objRead.Item("ClusterID"))
                                         Using objReadSub As SqlDataReader = objCommandSub.ExecuteReader
-                                            arrRooms.Add(Now)
+                                            arrChangeTimes.Add(Now)
                                             Do While objReadSub.Read
                                                 blnNoInfoAtAll = False
                                                 If CDate(objReadSub.Item("PublicDateTime_To")) > Now() Then
-                                                    If Not arrRooms.Contains(objReadSub.Item("PublicDateTime_From")) Then
+                                                    If Not arrChangeTimes.Contains(objReadSub.Item("PublicDateTime_From")) Then
                                                         If CDate(objReadSub.Item("PublicDateTime_From")) > Now Then
-                                                            arrRooms.Add(objReadSub.Item("PublicDateTime_From"))
+                                                            arrChangeTimes.Add(objReadSub.Item("PublicDateTime_From"))
                                                         End If
                                                     End If
-                                                    If Not arrRooms.Contains(objReadSub.Item("PublicDateTime_To")) Then
-                                                        arrRooms.Add(objReadSub.Item("PublicDateTime_To"))
+                                                    If Not arrChangeTimes.Contains(objReadSub.Item("PublicDateTime_To")) Then
+                                                        arrChangeTimes.Add(objReadSub.Item("PublicDateTime_To"))
                                                     End If
                                                 End If
                                             Loop
@@ -488,28 +488,28 @@ Public Class Displays
                                             Do While objReadSub.Read
                                                 blnNoInfoAtAll = False
                                                 If CDate(objReadSub.Item("DateTime_To")) > Now() Then
-                                                    If Not arrRooms.Contains(objReadSub.Item("DateTime_From")) Then
+                                                    If Not arrChangeTimes.Contains(objReadSub.Item("DateTime_From")) Then
                                                         If CDate(objReadSub.Item("DateTime_From")) > Now Then
-                                                            arrRooms.Add(objReadSub.Item("DateTime_From"))
+                                                            arrChangeTimes.Add(objReadSub.Item("DateTime_From"))
                                                         End If
                                                     End If
-                                                    If Not arrRooms.Contains(objReadSub.Item("DateTime_To")) Then
-                                                        arrRooms.Add(objReadSub.Item("DateTime_To"))
+                                                    If Not arrChangeTimes.Contains(objReadSub.Item("DateTime_To")) Then
+                                                        arrChangeTimes.Add(objReadSub.Item("DateTime_To"))
                                                     End If
                                                 End If
                                             Loop
                                         End Using
                                     End Using
-                                    arrRooms.Sort()
+                                    arrChangeTimes.Sort()
                                     For i = 1 To intDaysInAdvance
-                                        arrRooms.Add(DateValue(Now.ToString).AddDays(i))
+                                        arrChangeTimes.Add(DateValue(Now.ToString).AddDays(i))
                                     Next i
                                     ' Create public displays for calculated dates
                                     ClusterDisplay.DeleteOldFTPjobs(mModule, mDBConnection, objRead.Item("ClusterID"))
-                                    For i = 0 To arrRooms.Count - 1
-                                        ClusterDisplay.CreateClusterDisplays(mModule, mDBConnection, objRead.Item("ClusterID"), arrRooms.Item(i), blnShowAllRooms, mLicenseValid, mDoNotShow)
+                                    For i = 0 To arrChangeTimes.Count - 1
+                                        ClusterDisplay.CreateClusterDisplays(mModule, mDBConnection, objRead.Item("ClusterID"), arrChangeTimes.Item(i), blnShowAllRooms, mLicenseValid, mDoNotShow)
                                     Next i
-                                    arrRooms.Sort()
+                                    arrChangeTimes.Sort()
                                 Loop
                             End Using
                         Catch ex As Exception

@@ -267,7 +267,6 @@ Namespace belvaRaScreen
 
                                     'Color pattern
                                     Dim objColor1, objColor2 As Color
-                                    Dim inta As Integer
 
                                     If Not IsDBNull(dtr("color1")) Then
                                         objColor1 = System.Drawing.Color.FromArgb(CInt(dtr("color1")))
@@ -283,9 +282,7 @@ Namespace belvaRaScreen
 
                                     ' The stored GradientType reaches ChangeColor one higher, so a
                                     ' stored 0 arrives as 1.
-                                    inta = CInt(dtr("GradientType"))
-
-                                    Call viewMAXDrawing.ChangeColor(objGraphic, objRectangle, objColor1, objColor2, inta + 1)
+                                    Call viewMAXDrawing.ChangeColor(objGraphic, objRectangle, objColor1, objColor2, CInt(dtr("GradientType")) + 1)
 
                                 ElseIf CInt(dtr("BackGroundType")) = 1 Then
 
@@ -443,7 +440,6 @@ Namespace belvaRaScreen
 
                                     'Color pattern
                                     Dim objColor1, objColor2 As Color
-                                    Dim inta As Integer
 
                                     If Not IsDBNull(dtr("color1")) Then
                                         objColor1 = System.Drawing.Color.FromArgb(CInt(dtr("color1")))
@@ -457,9 +453,7 @@ Namespace belvaRaScreen
                                         objColor2 = Color.White
                                     End If
 
-                                    inta = CInt(dtr("GradientType"))
-
-                                    Call viewMAXDrawing.ChangeColor(objGraphic, objRectangle, objColor1, objColor2, inta + 1)
+                                    Call viewMAXDrawing.ChangeColor(objGraphic, objRectangle, objColor1, objColor2, CInt(dtr("GradientType")) + 1)
 
                                 ElseIf CInt(dtr("BackGroundType")) = 1 Then
 
@@ -1077,13 +1071,13 @@ Namespace belvaRaScreen
 
                                             Dim objBitmap1 As New Bitmap(New MemoryStream(mEventItem.Logo))
 
-                                            Dim objCompareTemplate As Double
-                                            Dim objCompareData As Double
+                                            Dim dblImageHeight As Double
+                                            Dim dblImageWidth As Double
 
-                                            objCompareData = objBitmap1.Width / objRectangle.Width
-                                            objCompareTemplate = objBitmap1.Height / objRectangle.Height
+                                            dblImageWidth = objBitmap1.Width / objRectangle.Width
+                                            dblImageHeight = objBitmap1.Height / objRectangle.Height
 
-                                            If objCompareData > objCompareTemplate Then
+                                            If dblImageWidth > dblImageHeight Then
 
                                                 ' This fits the image inside the field and keeps its
                                                 ' aspect ratio. The side with the larger
@@ -1091,13 +1085,13 @@ Namespace belvaRaScreen
                                                 ' side is centred. Example: a 400x100 logo in a
                                                 ' 200x100 field gives ratios 2 and 1, so it is drawn
                                                 ' 200x50 with Y moved down by 25.
-                                                objRectangle.Y = objRectangle.Y + ((objRectangle.Height - CInt(objBitmap1.Height / objCompareData)) / 2)
-                                                objRectangle.Height = CInt(objBitmap1.Height / objCompareData)
+                                                objRectangle.Y = objRectangle.Y + ((objRectangle.Height - CInt(objBitmap1.Height / dblImageWidth)) / 2)
+                                                objRectangle.Height = CInt(objBitmap1.Height / dblImageWidth)
 
                                             Else
 
-                                                objRectangle.X = objRectangle.X + ((objRectangle.Width - CInt(objBitmap1.Width / objCompareTemplate)) / 2)
-                                                objRectangle.Width = CInt(objBitmap1.Width / objCompareTemplate)
+                                                objRectangle.X = objRectangle.X + ((objRectangle.Width - CInt(objBitmap1.Width / dblImageHeight)) / 2)
+                                                objRectangle.Width = CInt(objBitmap1.Width / dblImageHeight)
 
                                             End If
 
@@ -1121,21 +1115,21 @@ Namespace belvaRaScreen
 
                                             Dim objBitmap1 As New Bitmap(New MemoryStream(bytStaticImage))
 
-                                            Dim objCompareTemplate As Double
-                                            Dim objCompareData As Double
+                                            Dim dblImageHeight As Double
+                                            Dim dblImageWidth As Double
 
-                                            objCompareData = objBitmap1.Width / objRectangle.Width
-                                            objCompareTemplate = objBitmap1.Height / objRectangle.Height
+                                            dblImageWidth = objBitmap1.Width / objRectangle.Width
+                                            dblImageHeight = objBitmap1.Height / objRectangle.Height
 
-                                            If objCompareData > objCompareTemplate Then
+                                            If dblImageWidth > dblImageHeight Then
 
-                                                objRectangle.Y = objRectangle.Y + ((objRectangle.Height - CInt(objBitmap1.Height / objCompareData)) / 2)
-                                                objRectangle.Height = CInt(objBitmap1.Height / objCompareData)
+                                                objRectangle.Y = objRectangle.Y + ((objRectangle.Height - CInt(objBitmap1.Height / dblImageWidth)) / 2)
+                                                objRectangle.Height = CInt(objBitmap1.Height / dblImageWidth)
 
                                             Else
 
-                                                objRectangle.X = objRectangle.X + ((objRectangle.Width - CInt(objBitmap1.Width / objCompareTemplate)) / 2)
-                                                objRectangle.Width = CInt(objBitmap1.Width / objCompareTemplate)
+                                                objRectangle.X = objRectangle.X + ((objRectangle.Width - CInt(objBitmap1.Width / dblImageHeight)) / 2)
+                                                objRectangle.Width = CInt(objBitmap1.Width / dblImageHeight)
 
                                             End If
 

@@ -335,11 +335,9 @@ Public Class DefaultScreen
 								Else
 									colColor2 = Color.White
 								End If
-								Dim intGradientTypePlusOne As Integer
-								intGradientTypePlusOne = CInt(SqlReader("GradientType"))
 								' GradientType is stored one lower than ChangeColor expects, so a
 								' stored 0 is passed as 1.
-								viewMAXDrawing.ChangeColor(graTemplate, rcTemplate, colColor, colColor2, intGradientTypePlusOne + 1)
+								viewMAXDrawing.ChangeColor(graTemplate, rcTemplate, colColor, colColor2, CInt(SqlReader("GradientType")) + 1)
 							ElseIf CInt(SqlReader("BackGroundType")) = viewMAXDrawing.BackGroundColor.vmImage Then
 								Dim imageByte8() As Byte
 								Dim oBit As Bitmap
