@@ -29,8 +29,8 @@ Public Class frmMain
     Inherits System.Windows.Forms.Form
 
     ''' <summary>
-    ''' Items set PublishingType = 1, which is vmAll, by number. The order of these members must
-    ''' stay as it is. vmNo marks an item that is skipped when the NVInterface table is checked.
+    ''' Items hold PublishingType as an Integer, so the order of these members must stay as it
+    ''' is. vmNo marks an item that is skipped when the NVInterface table is checked.
     ''' </summary>
     Public Enum PublishingType
         vmNo
@@ -2121,7 +2121,7 @@ Public Class frmMain
                     objEvent.Notes2 = InterfaceData(intCount).InfoBoard
                     objEvent.Notes3 = InterfaceData(intCount).EventName
                     objEvent.DisplayText = InterfaceData(intCount).ProfileName
-                    objEvent.PublishingType = 1
+                    objEvent.PublishingType = PublishingType.vmAll
 
                     ' The hash input joins dates in their culture-dependent string form. A change
                     ' of the system date format alters every hash once, and every existing row is
@@ -2193,7 +2193,7 @@ Public Class frmMain
             objOpera.DateTimeFrom = datFromDate
             objOpera.DateTimeTo = datToDate
             objOpera.DisplayText = Trim(InterfaceData(intIFCField(0)))
-            objOpera.PublishingType = 1
+            objOpera.PublishingType = PublishingType.vmAll
 
             strMD5 = objOpera.RoomName
             strMD5 = strMD5 & datFromDate
@@ -2329,7 +2329,7 @@ Public Class frmMain
             ' schema maps to them.
             objExcel.CustomerName = objExcel.Notes1
             objExcel.DisplayText = objExcel.Notes1
-            objExcel.PublishingType = 1
+            objExcel.PublishingType = PublishingType.vmAll
 
             strSQLQuery = objExcel.RoomName
 
@@ -2631,7 +2631,7 @@ Public Class frmMain
             objCSV.DateTimeTo = datDateTimeTo
             objCSV.CustomerName = objCSV.Notes1
             objCSV.DisplayText = objCSV.Notes1
-            objCSV.PublishingType = 1
+            objCSV.PublishingType = PublishingType.vmAll
 
             strSQLQuery = objCSV.RoomName
 
@@ -2691,7 +2691,7 @@ Public Class frmMain
                     objProtel.Notes2 = InterfaceData(intCount).BookName
                     objProtel.Notes3 = InterfaceData(intCount).DoorCard
                     objProtel.DisplayText = InterfaceData(intCount).EventName
-                    objProtel.PublishingType = 1
+                    objProtel.PublishingType = PublishingType.vmAll
 
                     strSQLQuery = objProtel.RoomName
 
@@ -2751,7 +2751,7 @@ Public Class frmMain
                     objBankettProfi.Notes2 = InterfaceData(intCount).EventName
                     objBankettProfi.Notes3 = InterfaceData(intCount).DoorCard
                     objBankettProfi.DisplayText = InterfaceData(intCount).Company
-                    objBankettProfi.PublishingType = 1
+                    objBankettProfi.PublishingType = PublishingType.vmAll
 
                     strMD5 = objBankettProfi.RoomName
                     strMD5 = strMD5 & datDateTimeFrom
@@ -2829,7 +2829,7 @@ Public Class frmMain
                 ' rule, so a private subject never appears there.
                 .CustomerName = Strings.Left(objExchange.Notes1, 120)
                 .DisplayText = objExchange.Notes1
-                .PublishingType = 1
+                .PublishingType = PublishingType.vmAll
 
             End With
 

@@ -236,7 +236,7 @@ Public Class BankettProfi2viewMAX
     ''' </summary>
     Public Shared Function DeleteOld(ByVal InterfaceItem As viewMAXInterfaceCollection) As Boolean
         Dim I As Int32
-        Dim DeleteRoom As Int32
+        Dim TotalDeleted As Int32
         Dim strSQL As String = ""
         Try
             Using conNew As New SqlConnection(strDBConnection)
@@ -272,7 +272,7 @@ Public Class BankettProfi2viewMAX
 
                 Using comNew As New SqlCommand(strSQL, conNew)
                     Using rdrNew As SqlDataReader = comNew.ExecuteReader
-                        DeleteRoom = 0
+                        TotalDeleted = 0
                         While rdrNew.Read
                             Application.DoEvents()
                             viewMAXUpdate.DeleteInfoBoard(rdrNew.Item("InterfaceID").ToString, CInt(rdrNew.Item("RoomID")))
@@ -281,7 +281,7 @@ Public Class BankettProfi2viewMAX
                             Delete(rdrNew.Item("InterfaceID").ToString)
                             ' The count grows even when the NVInterface delete fails, because
                             ' Delete does not rethrow.
-                            DeleteRoom = DeleteRoom + 1
+                            TotalDeleted = TotalDeleted + 1
                         End While
                         rdrNew.Close()
                     End Using
@@ -293,8 +293,8 @@ Public Class BankettProfi2viewMAX
         End Try
         ' If an exception stops the loop part way, rows already handled still make this return
         ' True.
-        If DeleteRoom > 0 Then
-            frmMain.LogMessage("Total old Rows deleted = " & CStr(DeleteRoom))
+        If TotalDeleted > 0 Then
+            frmMain.LogMessage("Total old Rows deleted = " & CStr(TotalDeleted))
             Return True
         Else
             Return False
