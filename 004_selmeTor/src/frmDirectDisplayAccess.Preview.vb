@@ -82,7 +82,7 @@ Partial Public Class frmDirectDisplayAccess
 
                 strSQL = "update "
                 strSQL &= "NVFTPUpload set "
-                strSQL &= "Type = " & 11 & ", "
+                strSQL &= "Type = " & talvaTix.viewMAXDrawing.ImageType.vmMovieStop & ", "
                 ' The note records intPreSelectedTerminalID, not the terminal that the upload row
                 ' points to.
                 strSQL &= "Note = 'ID:" & intPreSelectedTerminalID & " - Movie stop', "
@@ -161,7 +161,7 @@ Partial Public Class frmDirectDisplayAccess
 
                 strSQL = "update "
                 strSQL &= "NVFTPUpload set "
-                strSQL &= "Type = " & 11 & ", "
+                strSQL &= "Type = " & talvaTix.viewMAXDrawing.ImageType.vmMovieStop & ", "
                 strSQL &= "Note = 'ID:" & intPreSelectedTerminalID & " - Movie stop', "
                 strSQL &= "DateTime_From = GetDate(), "
                 strSQL &= "Status = 'N', "

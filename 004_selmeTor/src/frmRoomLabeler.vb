@@ -114,7 +114,7 @@ Public Class frmRoomLabeler
                             ' jobs whose start is not later than the current second, and the new
                             ' screen below is given Now as its start.
                             ExpireFormerJobs(CInt(drSQL.Item("TerminalID")))
-                            Dim objScreen As DefaultScreen = New DefaultScreen(frmMain.bolLicenseValid, CInt(drSQL.Item("TerminalID")), 4, CInt(drSQL.Item("Protocol")), Now, CInt(drSQL.Item("Rotate")),
+                            Dim objScreen As DefaultScreen = New DefaultScreen(frmMain.bolLicenseValid, CInt(drSQL.Item("TerminalID")), talvaTix.viewMAXDrawing.ImageType.vmManualDefaultScreen, CInt(drSQL.Item("Protocol")), Now, CInt(drSQL.Item("Rotate")),
                                 frmMain.intQuality, frmMain.intBrightness, frmMain.dblDefaultStartTime, frmMain.dblDefaultEndTime, strModule, Me.strDBConnection)
                             DefaultScreen.Create(strModule)
                             '* set flag for immediate upload for this terminal
@@ -233,7 +233,7 @@ Public Class frmRoomLabeler
                 strSQL &= "inner join NVFTPUpload "
                 strSQL &= "on NVImages.ID = NVFTPUpload.NVImageID "
                 strSQL &= "where NVFTPUpload.NVTerminalID = " & intTerminalID & " "
-                strSQL &= "and NVFTPUpload.Type = " & 0 & " "
+                strSQL &= "and NVFTPUpload.Type = " & talvaTix.viewMAXDrawing.ImageType.vmDefaultScreen & " "
                 ' Style 112 gives yyyymmdd, so only rows starting on today's date match.
                 strSQL &= "and convert(varchar,DateTime_From,112) = convert(varchar,GetDate(),112) "
                 ' Style 120 gives yyyy-mm-dd hh:mi:ss. The fixed-width fields make string order
@@ -249,7 +249,7 @@ Public Class frmRoomLabeler
                 strSQL = "delete NVFTPUpload  "
                 strSQL &= "from NVFTPUpload "
                 strSQL &= "where NVFTPUpload.NVTerminalID = " & intTerminalID & " "
-                strSQL &= "and NVFTPUpload.Type = " & 0 & " "
+                strSQL &= "and NVFTPUpload.Type = " & talvaTix.viewMAXDrawing.ImageType.vmDefaultScreen & " "
                 strSQL &= "and convert(varchar,DateTime_From,112) = convert(varchar,GetDate(),112) "
                 strSQL &= "and convert(varchar,DateTime_From,120) <= convert(varchar,GetDate(),120) "
                 cmdSQL = New SqlCommand(strSQL, cn)

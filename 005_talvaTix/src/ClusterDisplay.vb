@@ -621,7 +621,7 @@ Public Class ClusterDisplay
 
                             ' Type 7 marks default screens and event pages use 2; DeleteOldFTPjobs
                             ' removes both.
-                            AddClusterScreenToFTPuploader(belvaRaModule, strDBConnection, intTerminalID, intImageID, strImageName, datReference, 7)
+                            AddClusterScreenToFTPuploader(belvaRaModule, strDBConnection, intTerminalID, intImageID, strImageName, datReference, viewMAXDrawing.ImageType.vmPublicDefaultScreen)
 
                             objGraphic.Dispose()
 
@@ -1019,7 +1019,7 @@ Public Class ClusterDisplay
 
                         intImageID = AddSingleImage(belvaRaModule, strDBConnection, intTerminalID, objBmp, strImageName)
 
-                        AddClusterScreenToFTPuploader(belvaRaModule, strDBConnection, intTerminalID, intImageID, strImageName, datReference, 2)
+                        AddClusterScreenToFTPuploader(belvaRaModule, strDBConnection, intTerminalID, intImageID, strImageName, datReference, viewMAXDrawing.ImageType.vmPublicScreen)
 
                         objGraphic.Dispose()
 
@@ -1837,9 +1837,9 @@ Public Class ClusterDisplay
                     ' Delete old images
                     strSQL = "delete "
                     strSQL &= "from NVImages "
-                    strSQL &= "where (Type = " & 2 & " "
-                    strSQL &= "or Type = " & 5 & " "
-                    strSQL &= "or Type = " & 7 & ") "
+                    strSQL &= "where (Type = " & viewMAXDrawing.ImageType.vmPublicScreen & " "
+                    strSQL &= "or Type = " & viewMAXDrawing.ImageType.vmPublicMultiScreen & " "
+                    strSQL &= "or Type = " & viewMAXDrawing.ImageType.vmPublicDefaultScreen & ") "
                     strSQL &= "and NVTerminalID = " & intPos & " "
 
                     Using cmd As New SqlCommand(strSQL, oConn)
@@ -1849,9 +1849,9 @@ Public Class ClusterDisplay
                     ' Delete old ftp jobs
                     strSQL = "delete "
                     strSQL &= "from NVFTPUpload "
-                    strSQL &= "where (Type = " & 2 & " "
-                    strSQL &= "or Type = " & 5 & " "
-                    strSQL &= "or Type = " & 7 & ") "
+                    strSQL &= "where (Type = " & viewMAXDrawing.ImageType.vmPublicScreen & " "
+                    strSQL &= "or Type = " & viewMAXDrawing.ImageType.vmPublicMultiScreen & " "
+                    strSQL &= "or Type = " & viewMAXDrawing.ImageType.vmPublicDefaultScreen & ") "
                     strSQL &= "and NVTerminalID = " & intPos & " "
 
                     Using cmd2 As New SqlCommand(strSQL, oConn)

@@ -573,7 +573,7 @@ Public Class GroupDisplay
                         intImageID = AddSingleImage(belvaRaModule, strDBConnection, TmpBitmap, strImageName)
                         ' Queue type 7 is one of the types DeleteOldFTPjobs removes for this
                         ' terminal.
-                        AddSingleScreenToFTPuploader(belvaRaModule, strDBConnection, intImageID, strImageName, datReference, 7)
+                        AddSingleScreenToFTPuploader(belvaRaModule, strDBConnection, intImageID, strImageName, datReference, viewMAXDrawing.ImageType.vmPublicDefaultScreen)
 
                         imgScreenGraphic.Dispose()
 
@@ -872,7 +872,7 @@ Public Class GroupDisplay
 
                                 strImageName = "PD: [" & strTerminalName & "]"
                                 intImageID = AddSingleImage(belvaRaModule, strDBConnection, TmpBitmap, strImageName)
-                                AddSingleScreenToFTPuploader(belvaRaModule, strDBConnection, intImageID, strImageName, datReference, 2)
+                                AddSingleScreenToFTPuploader(belvaRaModule, strDBConnection, intImageID, strImageName, datReference, viewMAXDrawing.ImageType.vmPublicScreen)
 
                             Else
 
@@ -1916,9 +1916,9 @@ Public Class GroupDisplay
 
                 strSQL = "delete "
                 strSQL = strSQL & "from NVImages "
-                strSQL = strSQL & "where (Type = " & 2 & " "
-                strSQL = strSQL & "or Type = " & 5 & " "
-                strSQL = strSQL & "or Type = " & 7 & ") "
+                strSQL = strSQL & "where (Type = " & viewMAXDrawing.ImageType.vmPublicScreen & " "
+                strSQL = strSQL & "or Type = " & viewMAXDrawing.ImageType.vmPublicMultiScreen & " "
+                strSQL = strSQL & "or Type = " & viewMAXDrawing.ImageType.vmPublicDefaultScreen & ") "
                 strSQL = strSQL & "and NVTerminalID = " & intTerminalID & " "
 
                 Using cmd As New SqlCommand(strSQL, cn)
@@ -1927,9 +1927,9 @@ Public Class GroupDisplay
 
                 strSQL = "delete NVSequences "
                 strSQL = strSQL & "from NVSequences "
-                strSQL = strSQL & "where (Type = " & 2 & " "
-                strSQL = strSQL & "or Type = " & 5 & " "
-                strSQL = strSQL & "or Type = " & 7 & ") "
+                strSQL = strSQL & "where (Type = " & viewMAXDrawing.ImageType.vmPublicScreen & " "
+                strSQL = strSQL & "or Type = " & viewMAXDrawing.ImageType.vmPublicMultiScreen & " "
+                strSQL = strSQL & "or Type = " & viewMAXDrawing.ImageType.vmPublicDefaultScreen & ") "
                 strSQL = strSQL & "and NVTerminalID = " & intTerminalID & " "
 
                 Using cmd As New SqlCommand(strSQL, cn)
@@ -1938,9 +1938,9 @@ Public Class GroupDisplay
 
                 strSQL = "delete "
                 strSQL = strSQL & "from NVFTPUpload "
-                strSQL = strSQL & "where (Type = " & 2 & " "
-                strSQL = strSQL & "or Type = " & 5 & " "
-                strSQL = strSQL & "or Type = " & 7 & ") "
+                strSQL = strSQL & "where (Type = " & viewMAXDrawing.ImageType.vmPublicScreen & " "
+                strSQL = strSQL & "or Type = " & viewMAXDrawing.ImageType.vmPublicMultiScreen & " "
+                strSQL = strSQL & "or Type = " & viewMAXDrawing.ImageType.vmPublicDefaultScreen & ") "
                 strSQL = strSQL & "and NVTerminalID = " & intTerminalID & " "
 
                 Using cmd As New SqlCommand(strSQL, cn)

@@ -391,7 +391,7 @@ Public Class RoomBoards
                         If readSQLTerminal.Read Then
                             ' The job ID is passed as -1 and the event item's board ID is used, so
                             ' the default screen is tied to the last board processed.
-                            With New viewMAXScreen.DefaultScreen(bolLicenseValid, intJobID, intTerminalID, 0, readSQLTerminal("Protocol"), eviEventItem.ID, datPostEnd, "", _
+                            With New viewMAXScreen.DefaultScreen(bolLicenseValid, intJobID, intTerminalID, viewMAXDrawing.ImageType.vmDefaultScreen, readSQLTerminal("Protocol"), eviEventItem.ID, datPostEnd, "", _
                                                                 readSQLTerminal("Rotate"), intQuality, intBrightness, _
                                                                 dblDefaultStartTime, dblDefaultEndTime, _
                                                                 readSQLTerminal("StatusLEDColor"), readSQLTerminal("StatusLEDLevel"), _
@@ -518,7 +518,7 @@ Public Class RoomBoards
                 Using cmdSQLTerminals As New SqlCommand(strSQLTerminals, conSQL)
                     Using readSQLTerminals As SqlDataReader = cmdSQLTerminals.ExecuteReader
                         While readSQLTerminals.Read
-                            With New viewMAXScreen.DefaultScreen(bolLicenseValid, intTerminalID, 0, readSQLTerminals("Protocol"), Now(), readSQLTerminals("Rotate"), _
+                            With New viewMAXScreen.DefaultScreen(bolLicenseValid, intTerminalID, viewMAXDrawing.ImageType.vmDefaultScreen, readSQLTerminals("Protocol"), Now(), readSQLTerminals("Rotate"), _
                                                                  intQuality, intBrightness, dblDefaultStartTime, dblDefaultEndTime, _
                                                                  viewMAXModule, strDBConnection)
                                 .Create(viewMAXModule)

@@ -144,11 +144,11 @@ Namespace viewMAXEvent
                     strSQL = strSQL & "where t1.ID = " & intUploadID & " "
                     strSQL = strSQL & "and ("
                     ' Only upload types 0, 1, 2, 5 and 7 are considered.
-                    strSQL = strSQL & "Type = " & 1 & " "
-                    strSQL = strSQL & "or Type = " & 0 & " "
-                    strSQL = strSQL & "or Type = " & 2 & " "
-                    strSQL = strSQL & "or Type = " & 5 & " "
-                    strSQL = strSQL & "or Type = " & 7 & ""
+                    strSQL = strSQL & "Type = " & viewMAXDrawing.ImageType.vmScreen & " "
+                    strSQL = strSQL & "or Type = " & viewMAXDrawing.ImageType.vmDefaultScreen & " "
+                    strSQL = strSQL & "or Type = " & viewMAXDrawing.ImageType.vmPublicScreen & " "
+                    strSQL = strSQL & "or Type = " & viewMAXDrawing.ImageType.vmPublicMultiScreen & " "
+                    strSQL = strSQL & "or Type = " & viewMAXDrawing.ImageType.vmPublicDefaultScreen & ""
                     strSQL = strSQL & ") "
                     ' This subquery must return at most one schedule row; overlapping windows
                     ' raise an error, which is logged and leaves False. With no matching window it
@@ -373,8 +373,8 @@ Namespace viewMAXEvent
                     strSQL = strSQL & "inner join  NVTerminal  "
                     strSQL = strSQL & "on NVFTPUpload.NVTerminalID = NVTerminal.ID "
                     strSQL = strSQL & "where NVFTPUpload.NVTerminalID = " & intTerminalID & " "
-                    strSQL = strSQL & "and (NVFTPUpload.Type = " & 3 & " "
-                    strSQL = strSQL & "or NVFTPUpload.Type = " & 12 & ") "
+                    strSQL = strSQL & "and (NVFTPUpload.Type = " & viewMAXDrawing.ImageType.vmManualScreen & " "
+                    strSQL = strSQL & "or NVFTPUpload.Type = " & viewMAXDrawing.ImageType.vmManualMultiScreen & ") "
                     Using Command As New SqlCommand(strSQL, cn)
                         Using dr As SqlClient.SqlDataReader = Command.ExecuteReader()
                             ' The reader on cn stays open while the nested calls run; each of them
@@ -392,7 +392,7 @@ Namespace viewMAXEvent
                                             '   Create Alias
                                             Call CreateAlias(viewMAXModule, strDBConnection, intPreviousTaskID, dr("UploadID"), dr("RecurrentDay").ToString)
                                         Else
-                                            Dim p As New viewMAXScreen.DefaultScreen(bolLicenseValid, dr("UploadID"), intTerminalID, 4, dr("Protocol"), 0, dr("DateTime_To"), dr("RecurrentDay").ToString, dr("Rotate"), intQuality, intBrightness, dblDefaultStartTime, dblDefaultEndTime, dr("StatusLEDColor"), dr("StatusLEDLevel"), viewMAXModule, strDBConnection)
+                                            Dim p As New viewMAXScreen.DefaultScreen(bolLicenseValid, dr("UploadID"), intTerminalID, viewMAXDrawing.ImageType.vmManualDefaultScreen, dr("Protocol"), 0, dr("DateTime_To"), dr("RecurrentDay").ToString, dr("Rotate"), intQuality, intBrightness, dblDefaultStartTime, dblDefaultEndTime, dr("StatusLEDColor"), dr("StatusLEDLevel"), viewMAXModule, strDBConnection)
                                             viewMAXScreen.DefaultScreen.Create(viewMAXModule)
                                             p = Nothing
                                         End If
@@ -605,7 +605,7 @@ Namespace viewMAXEvent
                     strSQL = strSQL & "inner join NVFTPUpload "
                     strSQL = strSQL & "on NVImages.ID = NVFTPUpload.NVImageID "
                     strSQL = strSQL & "where NVFTPUpload.NVTerminalID = " & intTerminalID & " "
-                    strSQL = strSQL & "and NVFTPUpload.Type = " & 4 & " "
+                    strSQL = strSQL & "and NVFTPUpload.Type = " & viewMAXDrawing.ImageType.vmManualDefaultScreen & " "
                     Using command As New SqlClient.SqlCommand(strSQL, cn)
                         command.ExecuteNonQuery()
                     End Using
@@ -613,8 +613,8 @@ Namespace viewMAXEvent
                     strSQL = "delete "
                     strSQL = strSQL & "from NVFTPUpload "
                     strSQL = strSQL & "where NVTerminalID = " & intTerminalID & " "
-                    strSQL = strSQL & "and (NVFTPUpload.Type = " & 99 & " "
-                    strSQL = strSQL & "or NVFTPUpload.Type = " & 4 & ") "
+                    strSQL = strSQL & "and (NVFTPUpload.Type = " & viewMAXDrawing.ImageType.vmAlias & " "
+                    strSQL = strSQL & "or NVFTPUpload.Type = " & viewMAXDrawing.ImageType.vmManualDefaultScreen & ") "
                     Using command As New SqlClient.SqlCommand(strSQL, cn)
                         command.ExecuteNonQuery()
                     End Using
