@@ -17,7 +17,7 @@ Public Class DbFixture
     Public Function NewDatabase() As String
         intNext += 1
         Dim strName As String = "viewMAX" & intNext
-        Srv.RunScript(Path.Combine(H.Root, "004_selmeTor", "src", "update.sql"), strName)
+        Srv.RunScript(Path.Combine(Helpers.Root, "004_selmeTor", "src", "update.sql"), strName)
         Return Srv.ConnectionString(strName)
     End Function
 
@@ -26,7 +26,7 @@ Public Class DbFixture
     End Sub
 End Class
 
-Public Module H
+Public Module Helpers
     Private Const Any As BindingFlags = BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic
 
     Public Function Root() As String

@@ -136,7 +136,7 @@ Public Class StartTests
         Dim cs As String = db.Srv.ConnectionString("viewMAX")
         Dim cs2 As String = db.Srv.ConnectionString("viewMAXSaved")
         For Each strDb As String In {"viewMAX", "viewMAXSaved"}
-            db.Srv.RunScript(IO.Path.Combine(H.Root, "004_selmeTor", "src", "update.sql"), strDb)
+            db.Srv.RunScript(IO.Path.Combine(Helpers.Root, "004_selmeTor", "src", "update.sql"), strDb)
             Sql(db.Srv.ConnectionString(strDb), "update NVConfig set CurrentDate = getdate()")
         Next
         Dim strConnected As String = "select count(*) from NVLog where LogDetails like '%Database connected'"

@@ -17,7 +17,7 @@ Public Class DbFixture
 
     Public Function NewDatabase() As String
         Dim cs As String = EmptyDatabase()
-        Srv.RunScript(Path.Combine(H.Root, "004_selmeTor", "src", "update.sql"), "viewMAX" & intNext)
+        Srv.RunScript(Path.Combine(Helpers.Root, "004_selmeTor", "src", "update.sql"), "viewMAX" & intNext)
         Return cs
     End Function
 
@@ -26,7 +26,7 @@ Public Class DbFixture
     End Sub
 End Class
 
-Public Module H
+Public Module Helpers
     Public Const RegPath As String = "SOFTWARE\synoBex GmbH\viewMAX"
 
     Public Function Root() As String

@@ -12,7 +12,7 @@ Public Class StartTests
     Public Sub New(ByVal fixture As DbFixture)
         db = fixture
         ' frmStart reads update.sql from the current directory, as the program does in its own folder.
-        Environment.CurrentDirectory = Path.Combine(H.Root, "004_selmeTor", "src")
+        Environment.CurrentDirectory = Path.Combine(Helpers.Root, "004_selmeTor", "src")
     End Sub
 
     Private Shared Function RunStart() As frmStart

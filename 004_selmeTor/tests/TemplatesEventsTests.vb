@@ -61,7 +61,7 @@ Public Class TemplatesEventsTests
     End Function
 
     ''' <summary>A private field of an object (or of its base classes), by its name.</summary>
-    Private Shared Function F(ByVal obj As Object, ByVal strName As String) As Object
+    Private Shared Function FieldValue(ByVal obj As Object, ByVal strName As String) As Object
         Dim t As Type = obj.GetType()
         While t.GetField(strName, BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic) Is Nothing
             t = t.BaseType
@@ -83,7 +83,7 @@ Public Class TemplatesEventsTests
         For Each frm As Form In Application.OpenForms.Cast(Of Form).ToList()
             If Not frm.Modal OrElse Not frm.Visible OrElse lstForms.Contains(frm) Then Continue For
             Dim strText As String = frm.Text
-            If frm.GetType().Name = "MessageBoxForm" Then strText &= ": " & CStr(F(frm, "msgbox_text"))
+            If frm.GetType().Name = "MessageBoxForm" Then strText &= ": " & CStr(FieldValue(frm, "msgbox_text"))
             lstDialogs.Add(strText)
             Dim dlg As FileDialog = frm.GetType().GetFields(BindingFlags.Instance Or BindingFlags.NonPublic).
                                     Select(Function(fi) TryCast(fi.GetValue(frm), FileDialog)).FirstOrDefault(Function(d) d IsNot Nothing)
@@ -92,9 +92,9 @@ Public Class TemplatesEventsTests
                     frm.DialogResult = DialogResult.Cancel
                 Else
                     ' Mono's file dialog: the name typed into its box, then Open.
-                    CType(F(dlg, "fileNameComboBox"), ComboBox).Text = lstFiles(0)
+                    CType(FieldValue(dlg, "fileNameComboBox"), ComboBox).Text = lstFiles(0)
                     lstFiles.RemoveAt(0)
-                    CType(F(dlg, "openSaveButton"), Button).PerformClick()
+                    CType(FieldValue(dlg, "openSaveButton"), Button).PerformClick()
                 End If
             ElseIf frm.GetType().Name = "MessageBoxForm" OrElse queForms.Count = 0 Then
                 frm.DialogResult = If(queAnswers.Count > 0, queAnswers.Dequeue(), DialogResult.OK)
@@ -581,7 +581,7 @@ Public Class TemplatesEventsTests
         Application.DoEvents()
         Press(frm.btnStopMovie)
         Dim stopped As Object() = Rows("select Type, Status, ParameterXML from NVFTPUpload where ID = @p0", upload(0)).Single()
-        ' A new job ('N'), the status that the connector (003 ReadContentJobsFromDB) takes.
+        ' A new job ('N'), the status that the connector (calvoLia's ReadContentJobsFromDB) takes.
         Assert.Equal({"11", "N"}, {stopped(0).ToString(), stopped(1).ToString().Trim()})
         Assert.Contains("../movie/stop", stopped(2).ToString())
     End Sub
