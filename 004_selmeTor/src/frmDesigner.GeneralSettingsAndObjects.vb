@@ -350,7 +350,7 @@ Partial Public Class frmDesigner
     Private Sub btnRemoveScreenPicture_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRemoveScreenPicture.Click
         ' 0 is the gradient type, as set by radScreenGradient. Removing the picture therefore
         ' falls back to gradient and clears the editor image.
-        tepTemplate.BackGroundType = 0
+        tepTemplate.BackGroundType = TemplateBackgroundTypes.Gradient
         picScreenPicture.Image = Nothing
         picEditor.SizeMode = PictureBoxSizeMode.Zoom
         picEditor.Image = Nothing
@@ -359,7 +359,7 @@ Partial Public Class frmDesigner
     Private Sub btnRemoveScreenTexture_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRemoveScreenTexture.Click
         ' 0 is the gradient type, as set by radScreenGradient. Removing the texture therefore
         ' falls back to gradient and clears the editor image.
-        tepTemplate.BackGroundType = 0
+        tepTemplate.BackGroundType = TemplateBackgroundTypes.Gradient
         picScreenTexture.Image = Nothing
         picEditor.SizeMode = PictureBoxSizeMode.Zoom
         picEditor.Image = Nothing
@@ -376,7 +376,7 @@ Partial Public Class frmDesigner
     ''' for the button being unchecked, and this handler does not test Checked.
     ''' </summary>
     Private Sub radScreenGradient_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles radScreenGradient.CheckedChanged
-        tepTemplate.BackGroundType = 0
+        tepTemplate.BackGroundType = TemplateBackgroundTypes.Gradient
         panScreenGradient.Visible = True
         panScreenImage.Visible = False
         panScreenTexture.Visible = False
@@ -384,7 +384,7 @@ Partial Public Class frmDesigner
     End Sub
 
     Private Sub radScreenImage_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles radScreenImage.CheckedChanged
-        tepTemplate.BackGroundType = 1
+        tepTemplate.BackGroundType = TemplateBackgroundTypes.FullScreenBmp
         panScreenGradient.Visible = False
         panScreenImage.Visible = True
         panScreenTexture.Visible = False
@@ -392,7 +392,7 @@ Partial Public Class frmDesigner
     End Sub
 
     Private Sub radScreenTexture_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles radScreenTexture.CheckedChanged
-        tepTemplate.BackGroundType = 2
+        tepTemplate.BackGroundType = TemplateBackgroundTypes.TinyTexture
         panScreenGradient.Visible = False
         panScreenImage.Visible = False
         panScreenTexture.Visible = True

@@ -644,8 +644,8 @@ Partial Public Class frmDesigner
                                     txtName.Text = myReader("Name").ToString
                                 End If
 
-                                If CInt(myReader("BackGroundType")) = 0 Then 'Back Color
-                                    tepTemplate.BackGroundType = 0
+                                If CInt(myReader("BackGroundType")) = TemplateBackgroundTypes.Gradient Then 'Back Color
+                                    tepTemplate.BackGroundType = TemplateBackgroundTypes.Gradient
                                     If Not IsDBNull(myReader("color1")) Then
                                         ' A stored colour of 0 means white here, because
                                         ' Color.FromArgb(0) would be fully transparent black.
@@ -686,14 +686,14 @@ Partial Public Class frmDesigner
                                     ' reaches ChangeColor as 1 and index 2 reaches it as 3.
                                     ChangeColor(picEditor, Rect, Color1, Color2, intCurrentGrading + 1)
                                     radScreenGradient.Checked = True
-                                ElseIf CInt(myReader("BackGroundType")) = 1 Then 'Picture 
+                                ElseIf CInt(myReader("BackGroundType")) = TemplateBackgroundTypes.FullScreenBmp Then 'Picture 
                                     ' A NULL fullimage fails the cast to Byte(), which jumps to
                                     ' the catch and leaves every later field unloaded. The stream
                                     ' is not closed because an Image made by Image.FromStream
                                     ' needs its stream for as long as the image lives.
                                     rawBytes = DirectCast(myReader("fullimage"), Byte())
                                     VMAXMemoryStream = New MemoryStream(rawBytes)
-                                    tepTemplate.BackGroundType = 1
+                                    tepTemplate.BackGroundType = TemplateBackgroundTypes.FullScreenBmp
                                     picEditor.Image = objBitmap
                                     With picEditor
                                         .SizeMode = PictureBoxSizeMode.StretchImage
@@ -702,13 +702,13 @@ Partial Public Class frmDesigner
                                     picScreenPicture.Image = Image.FromStream(VMAXMemoryStream)
                                     picEditor.Invalidate()
                                     radScreenImage.Checked = True
-                                ElseIf CInt(myReader("BackGroundType")) = 2 Then 'Pattern 
+                                ElseIf CInt(myReader("BackGroundType")) = TemplateBackgroundTypes.TinyTexture Then 'Pattern 
                                     ' The small image is tiled across Rect on objBitmap. Normal
                                     ' size mode then shows that bitmap at its own size rather than
                                     ' stretched.
                                     VMAXRawBytes = DirectCast(myReader("smallimage"), Byte())
                                     VMAXMemoryStream1 = New MemoryStream(VMAXRawBytes)
-                                    tepTemplate.BackGroundType = 2
+                                    tepTemplate.BackGroundType = TemplateBackgroundTypes.TinyTexture
                                     With picScreenTexture
                                         .Image = Image.FromStream(VMAXMemoryStream1)
                                     End With

@@ -217,12 +217,12 @@ Partial Public Class frmDesigner
     ''' </summary>
     Private Sub UpdatefromPropertyScreen()
 
-        If tepTemplate.BackGroundType = 0 Then ' selected color
+        If tepTemplate.BackGroundType = TemplateBackgroundTypes.Gradient Then ' selected color
             ChangeColor(picEditor, Rect, txtColor1.BackColor, txtColor2.BackColor, cboGradient.SelectedIndex + 1)
-        ElseIf tepTemplate.BackGroundType = 1 Then ' selected picture
+        ElseIf tepTemplate.BackGroundType = TemplateBackgroundTypes.FullScreenBmp Then ' selected picture
             picEditor.Image = picScreenPicture.Image
             picEditor.Invalidate()
-        ElseIf tepTemplate.BackGroundType = 2 Then ' selected texture
+        ElseIf tepTemplate.BackGroundType = TemplateBackgroundTypes.TinyTexture Then ' selected texture
             ' The texture is drawn into objBitmap, so this is only visible while picEditor.Image
             ' is objBitmap.
             Dim graph As Graphics = Graphics.FromImage(objBitmap)
@@ -303,7 +303,7 @@ Partial Public Class frmDesigner
             ClearBackGroundTab()
 
             ' Type 2 makes UpdatefromPropertyScreen redraw this texture.
-            tepTemplate.BackGroundType = 2
+            tepTemplate.BackGroundType = TemplateBackgroundTypes.TinyTexture
 
             picScreenTexture.Image = Image.FromFile(OpenFileDialog1.FileName)
             ' picEditor must show objBitmap before the texture is drawn into it, otherwise the
@@ -353,7 +353,7 @@ Partial Public Class frmDesigner
             ClearBackGroundTab()
 
             ' Type 1 makes UpdatefromPropertyScreen show picScreenPicture again.
-            tepTemplate.BackGroundType = 1
+            tepTemplate.BackGroundType = TemplateBackgroundTypes.FullScreenBmp
 
             picScreenPicture.Image = Image.FromFile(OpenFileDialog1.FileName)
 
@@ -620,7 +620,7 @@ Partial Public Class frmDesigner
     Private Sub ChangeColor(ByVal sender As Object, ByVal Rec As Rectangle, ByVal color1 As Color, ByVal color2 As Color, ByVal SelectType As Integer)
         ' 2 matching color to give full background defined by viewMAX designer
         Dim graph As Graphics = Graphics.FromImage(objBitmap)
-        tepTemplate.BackGroundType = 0
+        tepTemplate.BackGroundType = TemplateBackgroundTypes.Gradient
         CType(sender, PictureBox).Image = CType(objBitmap, Image)
 
         'Clear Transparent if exist

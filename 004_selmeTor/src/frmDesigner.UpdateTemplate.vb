@@ -29,9 +29,9 @@ Partial Public Class frmDesigner
             ' radio buttons chosen in PictureEditor_Click. Any other value keeps the empty
             ' ScreenBackground created above.
             Select Case tepTemplate.BackGroundType
-                Case 0
+                Case TemplateBackgroundTypes.Gradient
                     sbgTemplate = New ScreenBackground(tepTemplate.BackGroundType, txtColor1.BackColor, txtColor2.BackColor, cboGradient.SelectedIndex)
-                Case 1
+                Case TemplateBackgroundTypes.FullScreenBmp
                     Using ms = New MemoryStream
                         If Not picScreenPicture.Image Is Nothing Then
                             picScreenPicture.Image.Save(ms, picScreenPicture.Image.RawFormat)
@@ -39,7 +39,7 @@ Partial Public Class frmDesigner
                         End If
                     End Using
                     sbgTemplate = New ScreenBackground(tepTemplate.BackGroundType, images)
-                Case 2
+                Case TemplateBackgroundTypes.TinyTexture
                     Using ms = New MemoryStream
                         If Not picScreenTexture.Image Is Nothing Then
                             picScreenTexture.Image.Save(ms, picScreenTexture.Image.RawFormat)
@@ -97,7 +97,7 @@ Partial Public Class frmDesigner
                         ' Colour and gradient columns are only meaningful for a gradient
                         ' background. For every other type they are written as NULL, so a reader
                         ' must not expect colours there.
-                        If tepTemplate.BackGroundType = 0 Then
+                        If tepTemplate.BackGroundType = TemplateBackgroundTypes.Gradient Then
                             .Parameters.Add(New SqlParameter("@Color1", SqlDbType.Int)).Value = sbgTemplate.Color1.ToArgb
                             .Parameters.Add(New SqlParameter("@Color2", SqlDbType.Int)).Value = sbgTemplate.Color2.ToArgb
                             .Parameters.Add(New SqlParameter("@GradientType", SqlDbType.Int)).Value = sbgTemplate.GradientType
@@ -110,12 +110,12 @@ Partial Public Class frmDesigner
                         ' The same images buffer serves both image kinds. A texture (type 2) goes
                         ' to smallimage and a full image (type 1) goes to fullimage, and the
                         ' column not used for the current type is set to NULL.
-                        If tepTemplate.BackGroundType = 2 Then
+                        If tepTemplate.BackGroundType = TemplateBackgroundTypes.TinyTexture Then
                             .Parameters.Add(New SqlParameter("@SmallImage", SqlDbType.Image, images.Length)).Value = images
                         Else
                             .Parameters.Add(New SqlParameter("@SmallImage", SqlDbType.Image)).Value = SqlTypes.SqlBinary.Null
                         End If
-                        If tepTemplate.BackGroundType = 1 Then
+                        If tepTemplate.BackGroundType = TemplateBackgroundTypes.FullScreenBmp Then
                             .Parameters.Add(New SqlParameter("@fullimage", SqlDbType.Image, images.Length)).Value = images
                         Else
                             .Parameters.Add(New SqlParameter("@fullimage", SqlDbType.Image)).Value = SqlTypes.SqlBinary.Null
@@ -502,11 +502,11 @@ Partial Public Class frmDesigner
         ' returns to the first tab. It then restores the background radio that matches the stored
         ' type. Types other than 0, 1 and 2 leave the radios as they are.
         Me.tabMain.SelectedIndex = 0
-        If tepTemplate.BackGroundType = 0 Then
+        If tepTemplate.BackGroundType = TemplateBackgroundTypes.Gradient Then
             Me.radScreenGradient.Checked = True
-        ElseIf tepTemplate.BackGroundType = 1 Then
+        ElseIf tepTemplate.BackGroundType = TemplateBackgroundTypes.FullScreenBmp Then
             Me.radScreenImage.Checked = True
-        ElseIf tepTemplate.BackGroundType = 2 Then
+        ElseIf tepTemplate.BackGroundType = TemplateBackgroundTypes.TinyTexture Then
             Me.radScreenTexture.Checked = True
         End If
     End Sub
