@@ -64,12 +64,12 @@ Partial Public Class frmDirectDisplayAccess
                 ' Column 6 holds the task type. Types 5 and 6 remove their sequence rows before
                 ' the upload row, type 9 goes through DeleteMovie only, and type 99 passes False.
                 Select Case CInt(lsvTasks.SelectedItems.Item(0).SubItems(6).Text)
-                    Case 6, 5
+                    Case viewMAXDrawing.ImageType.vmMultiScreen, viewMAXDrawing.ImageType.vmPublicMultiScreen
                         DeleteSequence(intSelectedUploadID)
                         DeleteFTPUpload(intSelectedUploadID, True)
-                    Case 9
+                    Case viewMAXDrawing.ImageType.vmMovie
                         DeleteMovie(intSelectedUploadID)
-                    Case 99
+                    Case viewMAXDrawing.ImageType.vmAlias
                         ' deletes only operation
                         DeleteFTPUpload(intSelectedUploadID, False)
                     Case Else
@@ -99,12 +99,12 @@ Partial Public Class frmDirectDisplayAccess
                 msgResult = MsgBox("Do really want to delete this task?", MsgBoxStyle.OkCancel, "Direct Display Access")
                 If msgResult = MsgBoxResult.Ok Then
                     Select Case CInt(lsvTasks.SelectedItems.Item(0).SubItems(6).Text)
-                        Case 6, 12, 5
+                        Case viewMAXDrawing.ImageType.vmMultiScreen, viewMAXDrawing.ImageType.vmManualMultiScreen, viewMAXDrawing.ImageType.vmPublicMultiScreen
                             DeleteSequence(intSelectedUploadID)
                             DeleteFTPUpload(intSelectedUploadID, True)
-                        Case 9
+                        Case viewMAXDrawing.ImageType.vmMovie
                             DeleteMovie(intSelectedUploadID)
-                        Case 99
+                        Case viewMAXDrawing.ImageType.vmAlias
                             ' deletes only operation
                             DeleteFTPUpload(intSelectedUploadID, False)
                         Case Else
@@ -447,7 +447,7 @@ Partial Public Class frmDirectDisplayAccess
                     ' are movies, and 9 also loads the last image at its start time. Any other
                     ' type shows the image tab with the type reset to 0.
                     Select Case CInt(Me.lsvTasks.SelectedItems(0).SubItems(6).Text)
-                        Case 3
+                        Case viewMAXDrawing.ImageType.vmManualScreen
                             intImageType = CInt(Me.lsvTasks.SelectedItems(0).SubItems(6).Text)
                             tabMedia.SelectedIndex = 0
                             panTiming.Enabled = True
@@ -463,7 +463,7 @@ Partial Public Class frmDirectDisplayAccess
                             LoadImage(intSelectedUploadID)
                             PopulateForm()
 
-                        Case 0, 1, 2, 4, 7, 99
+                        Case viewMAXDrawing.ImageType.vmDefaultScreen, viewMAXDrawing.ImageType.vmScreen, viewMAXDrawing.ImageType.vmPublicScreen, viewMAXDrawing.ImageType.vmManualDefaultScreen, viewMAXDrawing.ImageType.vmPublicDefaultScreen, viewMAXDrawing.ImageType.vmAlias
                             intImageType = CInt(Me.lsvTasks.SelectedItems(0).SubItems(6).Text)
                             tabMedia.SelectedIndex = 0
                             panTiming.Enabled = False
@@ -479,7 +479,7 @@ Partial Public Class frmDirectDisplayAccess
                             LoadImage(intSelectedUploadID)
                             PopulateForm()
 
-                        Case 12
+                        Case viewMAXDrawing.ImageType.vmManualMultiScreen
                             intImageType = CInt(Me.lsvTasks.SelectedItems(0).SubItems(6).Text)
                             tabMedia.SelectedIndex = 1
                             panTiming.Enabled = True
@@ -494,7 +494,7 @@ Partial Public Class frmDirectDisplayAccess
                             FillSequenceList(CInt(Me.lsvTasks.SelectedItems(0).Text))
                             PopulateForm()
 
-                        Case 5, 6
+                        Case viewMAXDrawing.ImageType.vmPublicMultiScreen, viewMAXDrawing.ImageType.vmMultiScreen
                             intImageType = CInt(Me.lsvTasks.SelectedItems(0).SubItems(6).Text)
                             tabMedia.SelectedIndex = 1
                             panTiming.Enabled = False
@@ -509,8 +509,8 @@ Partial Public Class frmDirectDisplayAccess
                             FillSequenceList(CInt(Me.lsvTasks.SelectedItems(0).Text))
                             PopulateForm()
 
-                        Case 9
-                            intImageType = 9
+                        Case viewMAXDrawing.ImageType.vmMovie
+                            intImageType = viewMAXDrawing.ImageType.vmMovie
                             tabMedia.SelectedIndex = 2
                             panImage.Enabled = False
                             panSequence.Enabled = False
@@ -528,8 +528,8 @@ Partial Public Class frmDirectDisplayAccess
                             LoadMovie(intSelectedUploadID)
                             PopulateForm()
 
-                        Case 10
-                            intImageType = 10
+                        Case viewMAXDrawing.ImageType.vmMovieSys
+                            intImageType = viewMAXDrawing.ImageType.vmMovieSys
                             tabMedia.SelectedIndex = 2
                             panImage.Enabled = False
                             panSequence.Enabled = False

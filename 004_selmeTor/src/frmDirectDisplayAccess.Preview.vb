@@ -220,7 +220,7 @@ Partial Public Class frmDirectDisplayAccess
                 If Me.Mode.ToUpper = "UPDATE" Then
                     ' These image job types are 0, 1, 2, 3, 4 and 7, sequence types are 5, 6 and
                     ' 12, and movie types are 9, 10 and 11.
-                    If intImageType = 1 Or intImageType = 0 Or intImageType = 2 Or intImageType = 7 Or intImageType = 3 Or intImageType = 4 Then
+                    If intImageType = talvaTix.viewMAXDrawing.ImageType.vmScreen Or intImageType = talvaTix.viewMAXDrawing.ImageType.vmDefaultScreen Or intImageType = talvaTix.viewMAXDrawing.ImageType.vmPublicScreen Or intImageType = talvaTix.viewMAXDrawing.ImageType.vmPublicDefaultScreen Or intImageType = talvaTix.viewMAXDrawing.ImageType.vmManualScreen Or intImageType = talvaTix.viewMAXDrawing.ImageType.vmManualDefaultScreen Then
                         If picImage.Image IsNot Nothing Then
                             btnSaveImage.Enabled = True
                         End If
@@ -236,7 +236,7 @@ Partial Public Class frmDirectDisplayAccess
                 btnSaveSequence.Enabled = False
                 btnSaveSequence.Visible = True
                 If Me.Mode.ToUpper = "UPDATE" Then
-                    If intImageType = 6 Or intImageType = 5 Or intImageType = 12 Then
+                    If intImageType = talvaTix.viewMAXDrawing.ImageType.vmMultiScreen Or intImageType = talvaTix.viewMAXDrawing.ImageType.vmPublicMultiScreen Or intImageType = talvaTix.viewMAXDrawing.ImageType.vmManualMultiScreen Then
                         If lsvSlideShow.Items.Count > 0 Then
                             btnSaveSequence.Enabled = True
                         End If
@@ -252,7 +252,7 @@ Partial Public Class frmDirectDisplayAccess
                 btnSaveMovie.Enabled = False
                 btnSaveMovie.Visible = True
                 If Me.Mode.ToUpper = "UPDATE" Then
-                    If intImageType = 9 Or intImageType = 11 Or intImageType = 10 Then
+                    If intImageType = talvaTix.viewMAXDrawing.ImageType.vmMovie Or intImageType = talvaTix.viewMAXDrawing.ImageType.vmMovieStop Or intImageType = talvaTix.viewMAXDrawing.ImageType.vmMovieSys Then
                         ' File.Exists returns False for an empty or invalid path, so the button
                         ' stays disabled until a real file is chosen.
                         If File.Exists(txtMovieFileName.Text) Then
