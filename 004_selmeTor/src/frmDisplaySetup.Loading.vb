@@ -140,19 +140,19 @@ Partial Public Class frmDisplaySetup
                 lsvRow.SubItems.Add("")
                 ' A protocol value outside 0 to 6 leaves the protocol column empty.
                 Select Case CInt(mySqlRdr("Protocol"))
-                    Case 0
+                    Case Protocol.vmFTP
                         lsvRow.SubItems(3).Text = "FTP"
-                    Case 1
+                    Case Protocol.vmSMILad
                         lsvRow.SubItems(3).Text = "SMIL"
-                    Case 2
+                    Case Protocol.vmUNC
                         lsvRow.SubItems(3).Text = "UNC"
-                    Case 3
+                    Case Protocol.vmMoDi
                         lsvRow.SubItems(3).Text = "MoDi"
-                    Case 4
+                    Case Protocol.vmSMILrest
                         lsvRow.SubItems(3).Text = "REST"
-                    Case 5
+                    Case Protocol.vmLCtag
                         lsvRow.SubItems(3).Text = "LCTag"
-                    Case 6
+                    Case Protocol.vmHTML5
                         lsvRow.SubItems(3).Text = "HTML5"
                 End Select
 
@@ -164,10 +164,10 @@ Partial Public Class frmDisplaySetup
                 ' their gray foreground.
                 If IsDBNull(mySqlRdr("SubDisplay")) OrElse Not CBool(mySqlRdr("SubDisplay")) Then
                     Select Case CInt(mySqlRdr("Status"))
-                        Case 2     ' Player sent "LISTENING" command --> looks ready for action
+                        Case TerminalStatus.vmConnected     ' Player sent "LISTENING" command --> looks ready for action
                             lsvRow.SubItems(5).Text = "---"
                             lsvRow.BackColor = Color.FromKnownColor(KnownColor.PaleGreen)
-                        Case 3     ' No connection from player re-produced within timeout period
+                        Case TerminalStatus.vmDisconnected     ' No connection from player re-produced within timeout period
                             lsvRow.SubItems(5).Text = "-X-"
                             ' Fades from white toward red as the last contact ages: green and blue
                             ' drop by one per minute. 30 minutes gives RGB(255, 225, 225) and the
@@ -175,7 +175,7 @@ Partial Public Class frmDisplaySetup
                             ' zero keep every component within 0 to 255, which Color.FromArgb
                             ' requires.
                             lsvRow.BackColor = Color.FromArgb(&HFF, &HFF, &HFF - intDifference, &HFF - intDifference)
-                        Case 4     ' Hasn't reacted to DMP command yet
+                        Case TerminalStatus.vmUnknown     ' Hasn't reacted to DMP command yet
                             lsvRow.SubItems(5).Text = "-?-"
                             lsvRow.BackColor = Color.FromKnownColor(KnownColor.LightBlue)
                         Case Else
@@ -346,14 +346,14 @@ Partial Public Class frmDisplaySetup
                 ' Add terminal to combo
 
                 objTerminalDetails = New TerminalDetails(
-                    CType(mySqlRdr("Name").ToString, String),
+                    mySqlRdr("Name").ToString,
                     CType(mySqlRdr("ID"), Integer),
-                    CType(mySqlRdr("IP_add").ToString, String),
-                    CType(mySqlRdr("Login").ToString, String),
-                    CType(mySqlRdr("Password").ToString, String),
-                    CType(intHorizontal, Integer),
-                    CType(intVertical, Integer),
-                    CType(CInt(mySqlRdr("rotate")), Integer)
+                    mySqlRdr("IP_add").ToString,
+                    mySqlRdr("Login").ToString,
+                    mySqlRdr("Password").ToString,
+                    intHorizontal,
+                    intVertical,
+                    CInt(mySqlRdr("rotate"))
                     )
 
                 Me.cboSelectTerminal.Items.Add(objTerminalDetails)

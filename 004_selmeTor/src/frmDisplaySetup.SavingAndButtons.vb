@@ -460,7 +460,7 @@ Partial Public Class frmDisplaySetup
                             End If
 
                             If IsDBNull(SQLreader("TerminalType")) Then
-                                cboTerminalType.SelectedIndex = 0
+                                cboTerminalType.SelectedIndex = TerminalType.vmRoom
                             Else
                                 cboTerminalType.SelectedIndex = CInt(SQLreader("TerminalType"))
                             End If
@@ -522,23 +522,23 @@ Partial Public Class frmDisplaySetup
                                 chkShowAllRooms.Checked = False
                             End If
 
-                            cboProtocol.SelectedIndex = 0
+                            cboProtocol.SelectedIndex = Protocol.vmFTP
                             If Not IsDBNull(SQLreader("Protocol")) Then
                                 cboProtocol.SelectedIndex = CInt(SQLreader("Protocol"))
                             End If
 
                             ' MoDiConfiguration is read only for protocol index 3. Every other
                             ' protocol shows 0.
-                            If CInt(SQLreader("Protocol")) = 3 Then
+                            If CInt(SQLreader("Protocol")) = Protocol.vmMoDi Then
 
                                 If Not IsDBNull(SQLreader("MoDiConfiguration")) Then
                                     intMoDiConfiguration = CInt(SQLreader("MoDiConfiguration"))
                                 Else
-                                    intMoDiConfiguration = 0
+                                    intMoDiConfiguration = MoDiConfig.vmUnconfigured
                                 End If
                                 txtMoDiConfigurationStatus.Text = intMoDiConfiguration.ToString
                             Else
-                                intMoDiConfiguration = 0
+                                intMoDiConfiguration = MoDiConfig.vmUnconfigured
                                 txtMoDiConfigurationStatus.Text = intMoDiConfiguration.ToString
                             End If
 
@@ -683,9 +683,9 @@ Partial Public Class frmDisplaySetup
         panDisplayRooms.Visible = False
         panDisplayGroups.Visible = False
 
-        cboProtocol.SelectedIndex = 0
+        cboProtocol.SelectedIndex = Protocol.vmFTP
         cboRotate.SelectedIndex = 0
-        cboTerminalType.SelectedIndex = 0
+        cboTerminalType.SelectedIndex = TerminalType.vmRoom
 
         intConnectorID = 0
         intRoomID = 0
@@ -763,7 +763,7 @@ Partial Public Class frmDisplaySetup
         btnDelete.Enabled = False
         btnSave.Enabled = True
         ' A new display starts with MoDiConfiguration 2.
-        intMoDiConfiguration = 2
+        intMoDiConfiguration = MoDiConfig.vmAdd
         txtMoDiConfigurationStatus.Text = intMoDiConfiguration.ToString
         Mode = "Add"
     End Sub
@@ -780,10 +780,10 @@ Partial Public Class frmDisplaySetup
 
         ' For protocol index 3, the address is reset to "N/A" and the MoDi configuration to 2
         ' instead of being copied.
-        If cboProtocol.SelectedIndex = 3 Then
+        If cboProtocol.SelectedIndex = Protocol.vmMoDi Then
             txtBIPAdd.Text = "N/A"
             txtBIPAdd.Enabled = True
-            intMoDiConfiguration = 2
+            intMoDiConfiguration = MoDiConfig.vmAdd
             txtMoDiConfigurationStatus.Text = intMoDiConfiguration.ToString
             panMoDiConfiguration.Enabled = False
         End If
