@@ -178,8 +178,6 @@ Partial Public Class frmDirectDisplayAccess
 
 
         Dim MD5 As MD5CryptoServiceProvider = New MD5CryptoServiceProvider      ' used to create hash
-        Dim fileHash As String = ""             ' file hash
-        Dim strCash As String = ""              ' file hash
         Dim ByteHash As Byte()                  ' byte output returned from Hash.ComputeHash
         Dim ex As Exception
 
@@ -194,15 +192,13 @@ Partial Public Class frmDirectDisplayAccess
             ByteHash = MD5.Hash
             ' BitConverter gives "0A-FF-..."; the hyphens are removed so the value matches the
             ' stored FileHash format.
-            fileHash = Replace(BitConverter.ToString(ByteHash), "-", "")
             ' And finally return the file's hash
             ' value as hex values without hyphens
-            CreateMD5FileHash = fileHash
+            CreateMD5FileHash = Replace(BitConverter.ToString(ByteHash), "-", "")
 
         Catch ex
             MsgBox(ex.ToString, MsgBoxStyle.Critical, "General Error")
-            fileHash = ""
-            Return fileHash
+            Return ""
 
         End Try
 
@@ -349,13 +345,13 @@ Partial Public Class frmDirectDisplayAccess
         ' rotate
         Select Case intRotate
             Case 0
-                intMovieRotate = -1
+                intMovieRotate = MovieRotate.vmRotate0FlipNone
             Case 1
-                intMovieRotate = 1
+                intMovieRotate = MovieRotate.vmRotate90FlipNone
             Case 3
-                intMovieRotate = 2
+                intMovieRotate = MovieRotate.vmRotate270FlipNone
             Case 2
-                intMovieRotate = 0
+                intMovieRotate = MovieRotate.vmRotate180FlipNone
         End Select
 
         ' sound
@@ -423,12 +419,12 @@ Partial Public Class frmDirectDisplayAccess
                 ' set resolution, position x and y
                 ' sets position x and y, resolution x and y
                 Select Case intMovieRotate
-                    Case 2
+                    Case MovieRotate.vmRotate270FlipNone
                         intResolutionX = labResVertical.Text
                         intResolutionY = labResHorizontal.Text
                         intPositionX = labMoviePositionY.Text
                         intPositionY = (CInt(labResHorizontal.Text) - CInt(labMovieWidth.Text) - CInt(labMoviePositionX.Text))
-                    Case 1
+                    Case MovieRotate.vmRotate90FlipNone
                         intResolutionX = labResVertical.Text
                         intResolutionY = labResHorizontal.Text
                         intPositionX = (CInt(labResVertical.Text) - CInt(labMovieHeight.Text) - CInt(labMoviePositionY.Text))
@@ -582,13 +578,13 @@ Partial Public Class frmDirectDisplayAccess
         ' rotate
         Select Case intRotate
             Case 0
-                intMovieRotate = -1
+                intMovieRotate = MovieRotate.vmRotate0FlipNone
             Case 1
-                intMovieRotate = 1
+                intMovieRotate = MovieRotate.vmRotate90FlipNone
             Case 3
-                intMovieRotate = 2
+                intMovieRotate = MovieRotate.vmRotate270FlipNone
             Case 2
-                intMovieRotate = 0
+                intMovieRotate = MovieRotate.vmRotate180FlipNone
         End Select
 
         ' sound
@@ -685,7 +681,7 @@ Partial Public Class frmDirectDisplayAccess
 
                     ' width & height
                     Select Case intMovieRotate
-                        Case 2
+                        Case MovieRotate.vmRotate270FlipNone
                             .ResolutionX = labResVertical.Text
                             .ResolutionY = labResHorizontal.Text
                             .PositionX = labMoviePositionY.Text

@@ -722,10 +722,9 @@ Public Class frmEventDetails
     ''' </summary>
     Private Function FormatFormula(ByVal FormulaString As String) As String
 
-        Dim sTmp As String = FormulaString
         Dim sFormulated As String
 
-        sFormulated = sTmp.Replace("#", "")
+        sFormulated = FormulaString.Replace("#", "")
         sFormulated = sFormulated.Replace("<br>", vbLf)
 
         sFormulated = sFormulated.Replace("{RoomName}", strRoomName)

@@ -55,7 +55,7 @@ Public Class frmRoomSetup
             cboSelectTemplate.Items.Add(iItem)
 
             While drdData.Read
-                iItem = New DisplayItem(CType(drdData.Item("Name").ToString, String), _
+                iItem = New DisplayItem(drdData.Item("Name").ToString, _
                                      CType(drdData.Item("ID"), Integer))
                 cboSelectTemplate.Items.Add(iItem)
             End While
