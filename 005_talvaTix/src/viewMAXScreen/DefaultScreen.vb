@@ -535,7 +535,7 @@ Public Class DefaultScreen
 							strformat.FormatFlags = StringFormatFlags.FitBlackBox
 
 							'REPLACE VALUE
-							Dim strFormula As String = CStr(SqlReader("DefValue").ToString)
+							Dim strFormula As String = SqlReader("DefValue").ToString
 
 							'CONDITION - NO MOVIES
 							If InStr(strFormula, "{$Movie}") > 0 Then
@@ -1551,11 +1551,11 @@ Public Class DefaultScreen
 					Using SqlReader = SqlCmd.ExecuteReader
 
 						If SqlReader.Read Then
-							strInfoText(1) = CStr(SqlReader("InfoText1").ToString)
-							strInfoText(2) = CStr(SqlReader("InfoText2").ToString)
-							strInfoText(3) = CStr(SqlReader("InfoText3").ToString)
-							strInfoText(4) = CStr(SqlReader("InfoText4").ToString)
-							strInfoText(5) = CStr(SqlReader("InfoText5").ToString)
+							strInfoText(1) = SqlReader("InfoText1").ToString
+							strInfoText(2) = SqlReader("InfoText2").ToString
+							strInfoText(3) = SqlReader("InfoText3").ToString
+							strInfoText(4) = SqlReader("InfoText4").ToString
+							strInfoText(5) = SqlReader("InfoText5").ToString
 						End If
 					End Using
 				End Using
