@@ -16,7 +16,6 @@ Namespace ViewMAXXML
         ''' cleared, refilled and returned.
         ''' </summary>
         Public Shared Function GetCCMValue(ByVal xmlMarkup As String, ByVal elementName As String, ByVal attributeName As String, ByVal FidelioV8Items As XMLItems.FidelioV8ItemCollection) As XMLItems.FidelioV8ItemCollection
-            Dim currentFidelioV8Item As XMLItems.FidelioV8Item = Nothing
             Dim xmlReader As New XmlTextReader(xmlMarkup)
             FidelioV8Items = XML2Value(xmlReader, elementName, attributeName, FidelioV8Items)
             Return (FidelioV8Items)
@@ -26,7 +25,6 @@ Namespace ViewMAXXML
         ''' Wrapping the markup in a StringReader makes the reader parse the string itself as XML.
         ''' </summary>
         Public Shared Function GetCCMValueFromStringReader(ByVal xmlMarkup As String, ByVal elementName As String, ByVal attributeName As String, ByVal FidelioV8Items As XMLItems.FidelioV8ItemCollection) As XMLItems.FidelioV8ItemCollection
-            Dim currentFidelioV8Item As XMLItems.FidelioV8Item = Nothing
 
             Dim xmlReader As New XmlTextReader(New StringReader(xmlMarkup))
             FidelioV8Items = XML2Value(xmlReader, elementName, attributeName, FidelioV8Items)
