@@ -97,7 +97,7 @@ namespace CALDEZO.Bounce
          * Builds the prefix for each log message from the application name, the current thread's hash code and,
          * when set, the current thread's name.
          */
-        string GetFileExtension()
+        string GetMessagePrefix()
         {
             // Unnamed threads get only the hash code, e.g. "App-12"; named ones add the name, e.g.
             // "App-12-Worker".
@@ -120,8 +120,8 @@ namespace CALDEZO.Bounce
             // interleaved.
             lock (DbLock)
             {
-                string extn = this.GetFileExtension();
-                msg = extn + ": " + msg;
+                string prefix = this.GetMessagePrefix();
+                msg = prefix + ": " + msg;
                 dbgLogger.appendDebug(msg);
             }
         }
@@ -133,8 +133,8 @@ namespace CALDEZO.Bounce
         {
             lock (DbLock)
             {
-                string extn = this.GetFileExtension();
-                msg = extn + ": " + msg;
+                string prefix = this.GetMessagePrefix();
+                msg = prefix + ": " + msg;
                 dbgLogger.appendInfo(msg);
             }
         }
@@ -146,8 +146,8 @@ namespace CALDEZO.Bounce
         {
             lock (DbLock)
             {
-                string extn = this.GetFileExtension();
-                msg = extn + ": " + msg;
+                string prefix = this.GetMessagePrefix();
+                msg = prefix + ": " + msg;
                 dbgLogger.appendWarn(msg);
             }
         }
@@ -159,8 +159,8 @@ namespace CALDEZO.Bounce
         {
             lock (DbLock)
             {
-                string extn = this.GetFileExtension();
-                msg = extn + ": " + msg;
+                string prefix = this.GetMessagePrefix();
+                msg = prefix + ": " + msg;
                 dbgLogger.appendError(msg);
             }
         }
