@@ -1733,7 +1733,7 @@ namespace CALDEZO.Bounce
                                               "ISNULL(B.major,0) AS expected_fw_major, ISNULL(B.minor,0) AS expected_fw_minor, ISNULL(B.build,0) AS expected_fw_build " +
                                               "FROM display_tbl A LEFT OUTER JOIN expected_display_firmware_tbl B ON A.fw_type = B.type " +
                                               "WHERE serialNumber = @p_serial_number";
-                            dbc.Parameters.Add(database.AddParameter(dbc, "@p_serial_number", DbType.String, 50, epop_id));
+                            dbc.Parameters.Add(database.AddParameter(dbc, "@p_serial_number", DbType.String, DisplayIIDSize, epop_id));
 
                             reader = dbc.ExecuteReader();
 
@@ -1909,11 +1909,11 @@ namespace CALDEZO.Bounce
                             // updates are NULL in update_tag.
                             if (update_tag == null)
                             {
-                                dbc.Parameters.Add(database.AddParameter(dbc, "@p_update_tag", DbType.String, 100, DBNull.Value));
+                                dbc.Parameters.Add(database.AddParameter(dbc, "@p_update_tag", DbType.String, UpdateInterface.UpdateTagSize, DBNull.Value));
                             }
                             else
                             {
-                                dbc.Parameters.Add(database.AddParameter(dbc, "@p_update_tag", DbType.String, 100, update_tag));
+                                dbc.Parameters.Add(database.AddParameter(dbc, "@p_update_tag", DbType.String, UpdateInterface.UpdateTagSize, update_tag));
                             }
                             dbc.ExecuteNonQuery();
                             res = ProductRes.Success;
@@ -2621,7 +2621,7 @@ namespace CALDEZO.Bounce
 
                     dbc.CommandText = "BounceAPI_GetEPOPImageId";
                     dbc.CommandType = CommandType.StoredProcedure;
-                    dbc.Parameters.Add(database.AddParameter(dbc, "@serial_number", DbType.String, 50, epop_id));
+                    dbc.Parameters.Add(database.AddParameter(dbc, "@serial_number", DbType.String, DisplayIIDSize, epop_id));
                     dbc.Parameters.Add(database.AddReturnParameter(dbc, "@image_id", DbType.Int32));
                     dbc.UpdatedRowSource = UpdateRowSource.OutputParameters;
                     dbc.ExecuteNonQuery();
@@ -3005,8 +3005,7 @@ namespace CALDEZO.Bounce
                 // caller's list without clearing it.
                 while (reader.Read())
                 {
-                    string epop_id = reader["serialNumber"].ToString();
-                    epop_list.Add(epop_id);
+                    epop_list.Add(reader["serialNumber"].ToString());
                 }
                 res = ProductRes.Success;
 

@@ -169,7 +169,7 @@ namespace CALDEZO.Bounce
 
             foreach (UpdateInterface.BounceImageInternal bi in internal_image_list)
             {
-                Bitmap bmap = (Bitmap)bi.bmap_data;
+                Bitmap bmap = bi.bmap_data;
 
                 switch (ProductImageCollection.DetermineEpopType(bi.type, bmap.Width, bmap.Height))
                 {
@@ -1252,9 +1252,8 @@ namespace CALDEZO.Bounce
                         "LEFT JOIN antenna_tbl ON antenna_tbl.antenna_id = bounce_manager_queue_tbl.antenna_id " +
                         "WHERE params2 = @epop_serial_number AND cAction = 11";
 
-                    // The size passed is LicenseKeySize (50), not the antenna size. Display
-                    // serials longer than 50 characters would be cut to that length.
-                    dbCommand.Parameters.Add(db.AddParameter(dbCommand, "@epop_serial_number", DbType.String, LicenseKeySize, epop_serial_number));
+                    // Display serials longer than 50 characters would be cut to that length.
+                    dbCommand.Parameters.Add(db.AddParameter(dbCommand, "@epop_serial_number", DbType.String, ProductInterface.DisplayIIDSize, epop_serial_number));
                 }
 
                 dataReader = dbCommand.ExecuteReader();
@@ -2597,7 +2596,7 @@ namespace CALDEZO.Bounce
                             dbCommand.Parameters.Add(db.AddParameter(dbCommand, "@p_model", DbType.Int32, 0));
                         }
                         dbCommand.Parameters.Add(db.AddParameter(dbCommand, "@p_location", DbType.Int32, location_type));
-                        dbCommand.Parameters.Add(db.AddParameter(dbCommand, "@p_hostname", DbType.String, 50, hostname));
+                        dbCommand.Parameters.Add(db.AddParameter(dbCommand, "@p_hostname", DbType.String, AntennaHostnameSize, hostname));
 
                         dbCommand.ExecuteNonQuery();
                         RetVal = SystemRes.Success;
@@ -2736,7 +2735,7 @@ namespace CALDEZO.Bounce
                         hostname = location.hostname;
                     }
                     dbCommand.Parameters.Add(db.AddParameter(dbCommand, "@p_location", DbType.Int32, location_type));
-                    dbCommand.Parameters.Add(db.AddParameter(dbCommand, "@p_hostname", DbType.String, 50, hostname));
+                    dbCommand.Parameters.Add(db.AddParameter(dbCommand, "@p_hostname", DbType.String, AntennaHostnameSize, hostname));
                     dbCommand.ExecuteNonQuery();
                     RetVal = SystemRes.Success;
                 }

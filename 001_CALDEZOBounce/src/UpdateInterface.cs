@@ -257,9 +257,6 @@ namespace CALDEZO.Bounce
                 try
                 {
                     SHA512Managed hashString = new SHA512Managed();
-
-                    ImageConverter converter = new ImageConverter();
-                    hashString = new SHA512Managed();
                     key_str = Convert.ToBase64String(hashString.ComputeHash(key_data));
                 }
                 catch (Exception ex)
@@ -773,11 +770,11 @@ namespace CALDEZO.Bounce
         {
             Logger.Instance.appendInfo("ParseConfiguration(): config = " + String.Format("0x{0:X}", config));
 
-            if ((config & 1u) == 1u)
+            if ((config & Bounce.AutoProductCreationMask) == Bounce.AutoProductCreationMask)
             {
                 AutoProductCreation = true;
             }
-            if ((config & 2u) == 2u)
+            if ((config & Bounce.AutoEpopAssignmentMask) == Bounce.AutoEpopAssignmentMask)
             {
                 AutoEpopAssigment = true;
             }
@@ -1966,7 +1963,7 @@ namespace CALDEZO.Bounce
                     cmd.CommandText = "BounceAPI_GetLastCompletedUpdateInfo";
                     cmd.CommandType = CommandType.StoredProcedure;
 
-                    cmd.Parameters.Add(db.AddParameter(cmd, "@extenal_identifier", DbType.String, 50, external_product_id));
+                    cmd.Parameters.Add(db.AddParameter(cmd, "@extenal_identifier", DbType.String, ProductInterface.ProductIIDSize, external_product_id));
 
                     dr = cmd.ExecuteReader();
 
@@ -2169,7 +2166,7 @@ namespace CALDEZO.Bounce
                 db = new Database();
                 db.InitialiseDbConnection(ref cmd);
 
-                cmd.Parameters.Add(db.AddParameter(cmd, "@serialNumber", DbType.String, 50, epop_serial_number));
+                cmd.Parameters.Add(db.AddParameter(cmd, "@serialNumber", DbType.String, ProductInterface.DisplayIIDSize, epop_serial_number));
                 cmd.CommandText = "BounceGUIForceEpopUpdate";
                 cmd.CommandType = CommandType.StoredProcedure;
                 cmd.Parameters.Add(db.AddReturnParameter(cmd, "@ret", DbType.Int32));
@@ -2220,7 +2217,7 @@ namespace CALDEZO.Bounce
                 db = new Database();
                 db.InitialiseDbConnection(ref cmd);
 
-                cmd.Parameters.Add(db.AddParameter(cmd, "@serialNumber", DbType.String, 50, epop_serial_number));
+                cmd.Parameters.Add(db.AddParameter(cmd, "@serialNumber", DbType.String, ProductInterface.DisplayIIDSize, epop_serial_number));
                 cmd.CommandText = "BounceAPI_ForceEPOPToDisplayCurrentProductImage";
                 cmd.CommandType = CommandType.StoredProcedure;
                 cmd.Parameters.Add(db.AddReturnParameter(cmd, "@ret", DbType.Int32));
@@ -2437,7 +2434,7 @@ namespace CALDEZO.Bounce
                         case 2: ebi.action = JobType.DownloadProductImage; break;
                         // 19 is the same cAction code that InsertShowProductImageRequest and the
                         // checker-board request write.
-                        case 19: ebi.action = JobType.DisplayProductImage; break;
+                        case (int)SystemInterface.InternalcActions.EpopDisplayImage: ebi.action = JobType.DisplayProductImage; break;
                         default: ebi.action = JobType.Unknown; break;
                     }
                     ebi.page = Convert.ToInt32(dr["page"]);
@@ -2587,7 +2584,7 @@ namespace CALDEZO.Bounce
 
 
                     cmd.Parameters.Add(db.AddParameter(cmd, "@priority", DbType.Int32, Convert.ToInt32(priority)));
-                    cmd.Parameters.Add(db.AddParameter(cmd, "@serialNumber", DbType.String, 50, epop_serial_number));
+                    cmd.Parameters.Add(db.AddParameter(cmd, "@serialNumber", DbType.String, ProductInterface.DisplayIIDSize, epop_serial_number));
                     cmd.Parameters.Add(db.AddParameter(cmd, "@update_tag", DbType.String, UpdateTagSize, ping_idx.ToString()));
                     cmd.Parameters.Add(db.AddParameter(cmd, "@params1", DbType.String, 255, CalculatePingParameter(rfStats, timer, battery, temperature, num_updates))); 
 
@@ -2689,7 +2686,7 @@ namespace CALDEZO.Bounce
 
                     cmd.Parameters.Add(db.AddParameter(cmd, "@application_id", DbType.Int32, ApplicationId));
                     cmd.Parameters.Add(db.AddParameter(cmd, "@priority", DbType.Int32, Convert.ToInt32(priority)));
-                    cmd.Parameters.Add(db.AddParameter(cmd, "@serialNumber", DbType.String, 50, epop_serial_number));
+                    cmd.Parameters.Add(db.AddParameter(cmd, "@serialNumber", DbType.String, ProductInterface.DisplayIIDSize, epop_serial_number));
                     cmd.Parameters.Add(db.AddParameter(cmd, "@update_tag", DbType.String, UpdateTagSize, ping_idx.ToString()));
                     cmd.Parameters.Add(db.AddParameter(cmd, "@params1", DbType.String, 255, CalculatePingParameter(rfStats, timer, battery, temperature, num_updates))); 
 
@@ -2793,7 +2790,7 @@ namespace CALDEZO.Bounce
                     "WHERE A.epopSerialNumber = @serialNumber " +
                     "ORDER BY audit_display_ping_id DESC, A.result DESC";
                 
-                cmd.Parameters.Add(db.AddParameter(cmd, "@serialNumber", DbType.String, 50, epop_serial_number));
+                cmd.Parameters.Add(db.AddParameter(cmd, "@serialNumber", DbType.String, ProductInterface.DisplayIIDSize, epop_serial_number));
 
                 dr = cmd.ExecuteReader();
                 if (dr.Read())
@@ -2858,7 +2855,7 @@ namespace CALDEZO.Bounce
                     "ORDER BY audit_display_ping_id DESC, A.result DESC";
 
 
-                cmd.Parameters.Add(db.AddParameter(cmd, "@serialNumber", DbType.String, 50, epop_serial_number));
+                cmd.Parameters.Add(db.AddParameter(cmd, "@serialNumber", DbType.String, ProductInterface.DisplayIIDSize, epop_serial_number));
 
                 dr = cmd.ExecuteReader();
                 if (dr.Read())
@@ -2997,7 +2994,7 @@ namespace CALDEZO.Bounce
 
                     cmd.Parameters.Add(db.AddParameter(cmd, "@application_id", DbType.Int32, ApplicationId));
                     cmd.Parameters.Add(db.AddParameter(cmd, "@priority", DbType.Int32, Convert.ToInt32(priority)));
-                    cmd.Parameters.Add(db.AddParameter(cmd, "@serialNumber", DbType.String, 50, epop_serial_number));
+                    cmd.Parameters.Add(db.AddParameter(cmd, "@serialNumber", DbType.String, ProductInterface.DisplayIIDSize, epop_serial_number));
                     cmd.Parameters.Add(db.AddParameter(cmd, "@update_tag", DbType.String, UpdateTagSize, ping_idx.ToString()));
                     cmd.Parameters.Add(db.AddParameter(cmd, "@params1", DbType.String, 255, "BuiltInCheckerBoard"));
                     cmd.Parameters.Add(db.AddParameter(cmd, "@params2", DbType.String, 255, "FUonLB"));
@@ -3543,7 +3540,7 @@ namespace CALDEZO.Bounce
                     db = new Database();
                     db.InitialiseDbConnection(ref cmd);
                     cmd.CommandText = "SELECT product_id FROM product_tbl WHERE externalIdentifier=@p_external_product_id";
-                    cmd.Parameters.Add(db.AddParameter(cmd, "@p_external_product_id", System.Data.DbType.String, 50, external_product_id));
+                    cmd.Parameters.Add(db.AddParameter(cmd, "@p_external_product_id", System.Data.DbType.String, ProductInterface.ProductIIDSize, external_product_id));
                     // A missing product gives null from ExecuteScalar, which becomes an int? with
                     // no value.
                     int? _product_id = (int?)cmd.ExecuteScalar();
@@ -3614,7 +3611,7 @@ namespace CALDEZO.Bounce
                     db = new Database();
                     db.InitialiseDbConnection(ref cmd);
                     cmd.CommandText = "INSERT INTO product_tbl (externalIdentifier) VALUES (@p_externalIdentifier); SELECT SCOPE_IDENTITY()";
-                    cmd.Parameters.Add(db.AddParameter(cmd, "@p_externalIdentifier", DbType.String, 50, external_product_id));
+                    cmd.Parameters.Add(db.AddParameter(cmd, "@p_externalIdentifier", DbType.String, ProductInterface.ProductIIDSize, external_product_id));
 
                     int id = Convert.ToInt32(cmd.ExecuteScalar());
                     if (id > 0)
@@ -3991,7 +3988,7 @@ namespace CALDEZO.Bounce
                     cmd.Parameters.Add(db.AddParameter(cmd, "@p_update_page", DbType.Int32, Convert.ToInt32(update_mode.page)));
                     cmd.Parameters.Add(db.AddParameter(cmd, "@p_show_update", DbType.Int32, 1));
                     cmd.Parameters.Add(db.AddParameter(cmd, "@p_priority", DbType.Int32, Convert.ToInt32(priority)));
-                    cmd.Parameters.Add(db.AddParameter(cmd, "@p_cAction", DbType.Int32, 19));
+                    cmd.Parameters.Add(db.AddParameter(cmd, "@p_cAction", DbType.Int32, (int)SystemInterface.InternalcActions.EpopDisplayImage));
                     cmd.Parameters.Add(db.AddParameter(cmd, "@p_update_images_id", DbType.Int32, image_set));
 
                     int new_up_handle = Convert.ToInt32(cmd.ExecuteScalar());
@@ -4047,7 +4044,7 @@ namespace CALDEZO.Bounce
                                         "LEFT JOIN product_tbl ON assigned_display_tbl.product_id = product_tbl.product_id " +
                                         "LEFT JOIN display_tbl ON assigned_display_tbl.display_id = display_tbl.display_id " +
                                         "WHERE product_tbl.externalIdentifier = @p_external_product_identifier AND display_tbl.configured = 2";
-                    cmd.Parameters.Add(db.AddParameter(cmd, "@p_external_product_identifier", DbType.String, 50, product_external_identifier));
+                    cmd.Parameters.Add(db.AddParameter(cmd, "@p_external_product_identifier", DbType.String, ProductInterface.ProductIIDSize, product_external_identifier));
 
                     count = (int)cmd.ExecuteScalar();
                 }
@@ -4103,7 +4100,7 @@ namespace CALDEZO.Bounce
                     db = new Database();
                     db.InitialiseDbConnection(ref cmd);
                     cmd.CommandText = "INSERT INTO assigned_display_tbl (display_id, product_id) (SELECT TOP(1) display_tbl.display_id AS display_id, product_tbl.product_id AS product_id FROM display_tbl, product_tbl WHERE display_tbl.display_id NOT IN (SELECT display_id FROM assigned_display_tbl) AND product_tbl.externalIdentifier=@p_product_external_identifier)";
-                    cmd.Parameters.Add(db.AddParameter(cmd, "p_product_external_identifier", DbType.String, 50, external_product_id));
+                    cmd.Parameters.Add(db.AddParameter(cmd, "p_product_external_identifier", DbType.String, ProductInterface.ProductIIDSize, external_product_id));
                     int rows_inserted = cmd.ExecuteNonQuery();
                     if (db != null)
                     {
@@ -4565,7 +4562,7 @@ namespace CALDEZO.Bounce
                    "FROM EPOP_communicator_rfStats_vw " +
                    "WHERE displaySerialNumber = @p_serial_number";
 
-                cmd.Parameters.Add(db.AddParameter(cmd, "@p_serial_number", DbType.String, 50, epop_serial_number));
+                cmd.Parameters.Add(db.AddParameter(cmd, "@p_serial_number", DbType.String, ProductInterface.DisplayIIDSize, epop_serial_number));
                 dr = cmd.ExecuteReader();
                 while (dr.Read())
                 {
@@ -4638,7 +4635,7 @@ namespace CALDEZO.Bounce
 
                 cmd.CommandText = "SELECT A.time_stamp, A.antennaSerialNumber, A.displaySerialNumber, B.product_update_id, B.retries, B.result, A.bounce_manager_queue_id, A.audit_id, A.LQI, A.RSSI, A.sessionsOutstanding, packetErrors, averageWindowSize, retransReRequest, retransTimeout, wakeupFailures, sessionTime, invalidPacketCount, packetSuccess, lbtBackoff, sessionFail FROM audit_antenna_get_epop_stats_tbl A LEFT JOIN audit_display_image_update_tbl B ON B.bounce_manager_queue_id = A.bounce_manager_queue_id WHERE A.displaySerialNumber = @p_serial_number ORDER BY time_stamp DESC";
 
-                cmd.Parameters.Add(db.AddParameter(cmd, "@p_serial_number", DbType.String, 50, epop_serial_number));
+                cmd.Parameters.Add(db.AddParameter(cmd, "@p_serial_number", DbType.String, ProductInterface.DisplayIIDSize, epop_serial_number));
                 dr = cmd.ExecuteReader();
                 while (dr.Read())
                 {
@@ -4707,7 +4704,7 @@ namespace CALDEZO.Bounce
 
                 cmd.CommandText = "SELECT A.time_stamp, A.antennaSerialNumber, A.displaySerialNumber, B.product_update_id, B.retries, B.result, A.bounce_manager_queue_id, A.audit_id, A.LQI, A.RSSI, A.sessionsOutstanding, packetErrors, averageWindowSize, retransReRequest, retransTimeout, wakeupFailures, sessionTime, invalidPacketCount, packetSuccess, lbtBackoff, sessionFail FROM audit_antenna_get_epop_stats_tbl A LEFT JOIN audit_display_image_update_tbl B ON B.bounce_manager_queue_id = A.bounce_manager_queue_id WHERE audit_id > @p_audit_id  AND A.displaySerialNumber = @p_serial_number ORDER BY time_stamp DESC";
 
-                cmd.Parameters.Add(db.AddParameter(cmd, "@p_serial_number", DbType.String, 50, epop_serial_number));
+                cmd.Parameters.Add(db.AddParameter(cmd, "@p_serial_number", DbType.String, ProductInterface.DisplayIIDSize, epop_serial_number));
                 cmd.Parameters.Add(db.AddParameter(cmd, "@p_audit_id", DbType.Int32, audit_id));
                 dr = cmd.ExecuteReader();
                 while (dr.Read())
@@ -4848,7 +4845,7 @@ namespace CALDEZO.Bounce
 
                 cmd.CommandText = "SELECT time_stamp, antennaSerialNumber, displaySerialNumber, result, bounce_manager_queue_id, audit_id, RSSI, packetErrors, transmissionFailures, missedSyncPackets, numberOfResyncs, numberOfUpdates, LQI FROM audit_epop_stats_tbl WHERE displaySerialNumber = @p_serial_number ORDER BY time_stamp DESC";
 
-                cmd.Parameters.Add(db.AddParameter(cmd, "@p_serial_number", DbType.String, 50, epop_serial_number));
+                cmd.Parameters.Add(db.AddParameter(cmd, "@p_serial_number", DbType.String, ProductInterface.DisplayIIDSize, epop_serial_number));
                 dr = cmd.ExecuteReader();
                 while (dr.Read())
                 {
@@ -4907,7 +4904,7 @@ namespace CALDEZO.Bounce
 
                 cmd.CommandText = "SELECT time_stamp, antennaSerialNumber, displaySerialNumber, result, bounce_manager_queue_id, audit_id, RSSI, packetErrors, transmissionFailures, missedSyncPackets, numberOfResyncs, numberOfUpdates, LQI FROM audit_epop_stats_tbl WHERE audit_id > @p_audit_id AND displaySerialNumber = @p_serial_number ORDER BY time_stamp DESC";
 
-                cmd.Parameters.Add(db.AddParameter(cmd, "@p_serial_number", DbType.String, 50, epop_serial_number));
+                cmd.Parameters.Add(db.AddParameter(cmd, "@p_serial_number", DbType.String, ProductInterface.DisplayIIDSize, epop_serial_number));
                 cmd.Parameters.Add(db.AddParameter(cmd, "@p_audit_id", DbType.Int32, audit_id));
                 dr = cmd.ExecuteReader();
                 while (dr.Read())
@@ -5034,7 +5031,7 @@ namespace CALDEZO.Bounce
 
                 cmd.CommandText = "SELECT time_stamp, antennaSerialNumber, RSSI, averageWindowSize, retransReRequest, retransTimeout, wakeupFailures, lbtBackoff, invalidPacketCount, audit_id FROM audit_antenna_get_ec_stats_tbl WHERE antennaSerialNumber = @p_serial_number ORDER BY time_stamp DESC";
 
-                cmd.Parameters.Add(db.AddParameter(cmd, "@p_serial_number", DbType.String, 30, communicator_serial_number));
+                cmd.Parameters.Add(db.AddParameter(cmd, "@p_serial_number", DbType.String, SystemInterface.AntennaSerialNumberSize, communicator_serial_number));
                 dr = cmd.ExecuteReader();
                 while (dr.Read())
                 {
@@ -5089,7 +5086,7 @@ namespace CALDEZO.Bounce
 
                 cmd.CommandText = "SELECT time_stamp, antennaSerialNumber, RSSI, averageWindowSize, retransReRequest, retransTimeout, wakeupFailures, lbtBackoff, invalidPacketCount, audit_id FROM audit_antenna_get_ec_stats_tbl WHERE audit_id > @p_audit_id AND antennaSerialNumber = @p_serial_number ORDER BY time_stamp DESC";
 
-                cmd.Parameters.Add(db.AddParameter(cmd, "@p_serial_number", DbType.String, 30, communicator_serial_number));
+                cmd.Parameters.Add(db.AddParameter(cmd, "@p_serial_number", DbType.String, SystemInterface.AntennaSerialNumberSize, communicator_serial_number));
                 cmd.Parameters.Add(db.AddParameter(cmd, "@p_audit_id", DbType.Int32, audit_id));
                 dr = cmd.ExecuteReader();
                 while (dr.Read())

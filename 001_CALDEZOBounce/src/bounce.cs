@@ -16,12 +16,12 @@ namespace CALDEZO.Bounce
         // 'AutoProductCreation' mask scan be used to determine whether
         // items being processed should be created if they don't already
         // exist.
-        public const UInt32 AutoProductCreationMask = (UInt32)1;
+        public const UInt32 AutoProductCreationMask = 1;
         // 'AutoEpopAssignment' mask can be used to determine whether an
         // epopDevice should be assigned to a target automatically based
         // on the position it is assigned to when performing "AssignEpopToTargetBy..."
         // methods.
-        public const UInt32 AutoEpopAssignmentMask = (UInt32)2;
+        public const UInt32 AutoEpopAssignmentMask = 2;
         /// <summary>
         /// These fields are static, so they are shared by every instance in the AppDomain.
         /// </summary>
