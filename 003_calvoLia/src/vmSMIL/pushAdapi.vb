@@ -605,8 +605,8 @@ Public Class pushAdapi
                             If Not lError Then
 
                                 ' The type of the terminal's current task decides the layout.
-                                ' Normal, Sequence and Prepare tasks place the movie over the
-                                ' slideshow of that task's sequence. Any other type places it over
+                                ' The multi-screen tasks place the movie over the slideshow of
+                                ' that task's sequence. Any other type places it over
                                 ' a single uploaded image.
                                 Select Case currentTask.Type
                                     Case ComChannel.TaskType.vmPublicMultiScreen, ComChannel.TaskType.vmMultiScreen, ComChannel.TaskType.vmManualMultiScreen
