@@ -52,8 +52,8 @@ Public Class frmConfiguration
                 With My.Settings
 
                     .ConnectionString = Me.txtDBConnection.Text
-                    ' A non-numeric or empty box makes CInt throw; the settings assigned above
-                    ' stay changed in memory, but Save is skipped and the error is swallowed.
+                    ' A non-numeric or empty box makes CInt throw; the settings are then
+                    ' reloaded from the last saved values and the error is shown.
                     .Threads = CInt(Me.txtThreads.Text)
                     .FailCount = CInt(Me.txtFailCount.Text)
                     .UploadInterval = CInt(Me.txtUploadInterval.Text)
@@ -70,7 +70,8 @@ Public Class frmConfiguration
                 End With
 
             Catch ex As Exception
-
+                My.Settings.Reload()
+                MessageBox.Show(Me, "Settings could not be saved: " & ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
 
         Finally
