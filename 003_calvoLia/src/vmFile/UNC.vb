@@ -53,11 +53,14 @@ Public Class UNC
                     Next fileName
                 Catch ex As Exception
                     Console.WriteLine(ex.ToString())
+                    Return False
                 End Try
             End If
         Catch ex As Exception
             Console.WriteLine(ex.ToString())
+            Return False
         End Try
+        Return True
     End Function
 
     ''' <summary>
