@@ -287,7 +287,9 @@ Namespace vmHTML
                                         ' Integer count, so a file of 2 GB or more throws and is
                                         ' caught below.
                                         objReader = New System.IO.BinaryReader(System.IO.File.OpenRead(strMoviePath))
-                                        bytMedia = objReader.ReadBytes(objReader.BaseStream.Length())
+                                        Using objReader
+                                            bytMedia = objReader.ReadBytes(objReader.BaseStream.Length())
+                                        End Using
                                         ' The file is saved under the movie's Name, which
                                         ' GenerateMediaDisplayHTML uses as the video source.
                                         System.IO.File.WriteAllBytes(mExportPath & "\" & MediaDetails.Name, bytMedia)
@@ -357,7 +359,9 @@ Namespace vmHTML
                 objFileReader = Nothing
                 objFileReader = New System.IO.StreamReader("template.imagedisplay.txt")
 
-                strHTMLOpen = objFileReader.ReadToEnd()
+                Using objFileReader
+                    strHTMLOpen = objFileReader.ReadToEnd()
+                End Using
                 ' Duration is in seconds and the page expects milliseconds, so 8 becomes "8000".
                 strHTMLOpen = strHTMLOpen.Replace("[@interval]", (seqDetails.Duration * 1000).ToString)
                 strHTMLClose = ""
@@ -396,7 +400,9 @@ Namespace vmHTML
                 objFileReader = Nothing
                 objFileReader = New System.IO.StreamReader("template.mediadisplay.txt")
 
-                strHTMLOpen = objFileReader.ReadToEnd
+                Using objFileReader
+                    strHTMLOpen = objFileReader.ReadToEnd
+                End Using
                 strHTMLOpen = strHTMLOpen.Replace("[@interval]", (SequenceDetails.Duration * 1000).ToString)
                 strMediaTag = "<video id=""media"" width=""" & MediaDetails.Width & """ height=""" & MediaDetails.Height & """ autoplay loop muted>"
                 ' The type carries the suffix from GetMediaType, for example "video/mp4;
@@ -434,7 +440,10 @@ Namespace vmHTML
             Try
                 objFileReader = Nothing
                 objFileReader = New System.IO.StreamReader("template.index.txt")
-                Dim strHTML As String = objFileReader.ReadToEnd()
+                Dim strHTML As String
+                Using objFileReader
+                    strHTML = objFileReader.ReadToEnd()
+                End Using
                 strHTML = strHTML.Replace("[@reload]", mReload.ToString)
                 strHTML = strHTML.Replace("[@width]", mResolutionX.ToString)
                 strHTML = strHTML.Replace("[@height]", mResolutionY.ToString)
