@@ -110,15 +110,19 @@ Public Class EPOP
 
     Public Overloads Function SendImage(mstImage As MemoryStream) As Boolean
 
-        Dim imageObj As Bitmap
+        Dim imageObj As Bitmap = Nothing
         Dim Handle As Integer = -1
         Dim UploadSuccess As Boolean = False
         Dim UpdateEmbedded As Boolean = True
 
         Try
             'Turn the image back into bitmap
-            imageObj = New Bitmap(Image.FromStream(mstImage))
-            imageObj = ConvertToBitmap(imageObj)
+            Using srcImage As Image = Image.FromStream(mstImage)
+                imageObj = New Bitmap(srcImage)
+            End Using
+            Dim copyObj As Bitmap = imageObj
+            imageObj = ConvertToBitmap(copyObj)
+            If imageObj IsNot copyObj Then copyObj.Dispose()
 
             If BounceInstanceOK() = True Then
                 Dim updRes As UpdateInterface.BounceUpdateRequest
@@ -175,6 +179,8 @@ Public Class EPOP
             Console.WriteLine(ex.ToString)
             frmMain.UpdateLog("Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & ex.ToString)
             vmLog.WriteToDBLog("viewMAX Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & ex.ToString)
+        Finally
+            If imageObj IsNot Nothing Then imageObj.Dispose()
         End Try
 
         Return UploadSuccess
