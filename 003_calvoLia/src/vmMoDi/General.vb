@@ -98,7 +98,15 @@ Public Class General
                 For intWidthStep = 0 To Width - 1
                     intTargetGrey = intDitheringArray(intHeightStep, intWidthStep)
                     ' Cells that went through dithering hold 0 or 1 at this point, while border
-                    ' cells still hold raw grey. Any value above 0 becomes white.
+                    ' cells still hold raw grey and are thresholded at 128 first. Any value above 0
+                    ' then becomes white.
+                    If intHeightStep = 0 OrElse intHeightStep = Height - 1 OrElse intWidthStep = 0 OrElse intWidthStep = Width - 1 Then
+                        If intTargetGrey < 128 Then
+                            intTargetGrey = 0
+                        Else
+                            intTargetGrey = 1
+                        End If
+                    End If
                     If intTargetGrey > 0 Then
                         intTargetGrey = 255
                     Else
