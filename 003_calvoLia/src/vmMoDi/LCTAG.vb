@@ -97,24 +97,28 @@ Namespace vmMoDi
                 ' Scrittura nella richiesta da inderizzare al web server
                 ' della variabile e il suo contenuto
                 Dim requestStream As Stream = requestDATA.GetRequestStream()
-                requestStream.Write(dataBytes, 0, dataBytes.Length)
-                requestStream.Close()
+                Try
+                    requestStream.Write(dataBytes, 0, dataBytes.Length)
+                Finally
+                    requestStream.Close()
+                End Try
 
                 ' Ricezione della risposta del web server
-                Dim responseRES As System.Net.WebResponse = requestDATA.GetResponse()
+                Using responseRES As System.Net.WebResponse = requestDATA.GetResponse()
 
-                requestStream = responseRES.GetResponseStream()
-                Dim requestReader As StreamReader = New StreamReader(requestStream)
-                Dim responseFromServer As String = requestReader.ReadToEnd
-                ' InStr is 1-based and returns 0 when the text is absent, so only a marker found
-                ' after the first character counts as success; a reply that begins with the marker
-                ' gives False.
-                If InStr(responseFromServer, "<Transaction id=") > 1 Then
-                    boolResult = True
-                End If
-                requestReader.Close()
-                requestStream.Close()
-                responseRES.Close()
+                    requestStream = responseRES.GetResponseStream()
+                    Using requestReader As StreamReader = New StreamReader(requestStream)
+                        Dim responseFromServer As String = requestReader.ReadToEnd
+                        ' InStr is 1-based and returns 0 when the text is absent, so a marker found
+                        ' at any position, including the first character, counts as success.
+                        If InStr(responseFromServer, "<Transaction id=") > 0 Then
+                            boolResult = True
+                        End If
+                        requestReader.Close()
+                        requestStream.Close()
+                    End Using
+                    responseRES.Close()
+                End Using
             Catch ex As Exception
                 System.Console.WriteLine(ex.ToString)
                 frmMain.UpdateLog("Task #C" + mTaskID.ToString + " [" + mConnectorName + "] : " + ex.ToString)
@@ -157,15 +161,17 @@ Namespace vmMoDi
 
 
                 ' 2.2 Read image from blob
-                Dim imgImageToConvert As New Bitmap(New MemoryStream(ImageBLOB))
-                ' The return value is set before saving, so an exception in the save or the disk
-                ' write still returns this stream instead of Nothing. The stream is left
-                ' positioned at its end.
-                ReadPNG = New MemoryStream()
-                imgImageToConvert.Save(ReadPNG, ImageFormat.Png)
+                Using imgImageToConvert As New Bitmap(New MemoryStream(ImageBLOB))
+                    ' The return value is set only after a complete save, so an exception in the
+                    ' save returns Nothing, while one in the disk write still returns this stream.
+                    ' The stream is left positioned at its end.
+                    Dim memPNG As New MemoryStream()
+                    imgImageToConvert.Save(memPNG, ImageFormat.Png)
+                    ReadPNG = memPNG
 
-                ' 2.3 Control for create file under .dll data 
-                WriteImageToDisk(imgImageToConvert, strFileName)
+                    ' 2.3 Control for create file under .dll data 
+                    WriteImageToDisk(imgImageToConvert, strFileName)
+                End Using
             Catch ex As Exception
                 Console.WriteLine(ex.ToString)
                 frmMain.UpdateLog("[" + mConnectorName + "] : " + ex.ToString)
