@@ -58,6 +58,7 @@ Public Class pushAdapi
 
         ' No Session.Timeout is set here, so mTimeOut does not apply to clearing.
         Dim adapiConnect As New AdapiWrapper("http://" & mHost, mCredential)
+        Dim bolLoggedIn As Boolean = False
 
         Try
 
@@ -68,6 +69,7 @@ Public Class pushAdapi
             End If
 
             adapiConnect.Session.Login()
+            bolLoggedIn = True
 
             Dim aListOfFilters() As ObjectFilter = Nothing
             Dim lListOfObjects As Adapi.DeviceReport = adapiConnect.Contents.FindObject(aListOfFilters, Nothing, aListOfFilters)
@@ -111,6 +113,12 @@ Public Class pushAdapi
                 vmLog.WriteToDBLog("viewMAX Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & exAuth.ToString)
 
             End If
+            If bolLoggedIn Then
+                Try
+                    adapiConnect.Session.Logout()
+                Catch
+                End Try
+            End If
             ' Any failure, including one after some objects were already removed, returns False.
             Return False
 
@@ -139,15 +147,17 @@ Public Class pushAdapi
 
                 .Session.Login()
 
-                .PushSmil(strIndexFile, strSMIL)
+                Try
+                    .PushSmil(strIndexFile, strSMIL)
 
-                ' Play must follow the push so that display:0 starts the index file just written.
-                .MediaControl.Play("display:0", strIndexFile, "")
+                    ' Play must follow the push so that display:0 starts the index file just written.
+                    .MediaControl.Play("display:0", strIndexFile, "")
 
-
-                ' The logout is asynchronous and not awaited, so True is returned before it
-                ' completes.
-                .Session.LogoutAsync()
+                Finally
+                    ' The logout is asynchronous and not awaited, so True is returned before it
+                    ' completes.
+                    .Session.LogoutAsync()
+                End Try
 
             End With
 
@@ -191,8 +201,11 @@ Public Class pushAdapi
                 adapiConnect.Session.Proxy = Nothing
             End If
             adapiConnect.Session.Login()
-            Dim ojID As String = adapiConnect.PushObject(strFileLocation & strFileName, mstImage, "")
-            adapiConnect.Session.Logout()
+            Try
+                Dim ojID As String = adapiConnect.PushObject(strFileLocation & strFileName, mstImage, "")
+            Finally
+                adapiConnect.Session.Logout()
+            End Try
 
         Catch exAuth As Exception
 
@@ -576,6 +589,7 @@ Public Class pushAdapi
                             ' Login happens before the local check, so an unreachable player fails
                             ' the whole call even when nothing is to be pushed.
                             adapiConnect.Session.Login()
+                            Try
 
                             ' Only local movies are pushed to the player. For other movies the
                             ' SMIL is still built, naming the movie by strMovieName.
@@ -584,7 +598,7 @@ Public Class pushAdapi
                                     frmMain.UpdateLog("Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : Movie " & strMovieName & " upload started - " & strTerminalName & ": ")
                                     vmLog.WriteToDBLog("viewMAX Connector", "Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : Movie " & strMovieName & " upload started - " & strTerminalName & ": ")
 
-                                    Dim binReader As New System.IO.BinaryReader(System.IO.File.OpenRead(strMoviePath))
+                                    Using binReader As New System.IO.BinaryReader(System.IO.File.OpenRead(strMoviePath))
                                     ' The file is read whole into memory. The length is converted
                                     ' to Integer, so a file over Integer.MaxValue bytes throws
                                     ' OverflowException, which the catch below logs, and the
@@ -594,14 +608,21 @@ Public Class pushAdapi
                                     ms.Write(bin, 0, bin.Length)
                                     mObjectID = adapiConnect.PushObject(strUserDataUri & strMovieName, ms, "")
                                     ms.Dispose()
+                                    End Using
                                 Else
                                     lError = True
+                                    strSMILConfig = ""
                                 End If
                             End If
+                            Finally
+                                Try
+                                    adapiConnect.Session.Logout()
+                                Catch
+                                End Try
+                            End Try
 
-                            ' A missing local file sets lError, which skips the SMIL build. The
-                            ' method then returns whatever strSMILConfig still holds from the
-                            ' first query: the ParameterXML column, or empty if that query failed.
+                            ' A missing local file sets lError and clears strSMILConfig, which
+                            ' skips the SMIL build. The method then returns empty.
                             If Not lError Then
 
                                 ' The type of the terminal's current task decides the layout.
