@@ -17,9 +17,9 @@ Public Class SMILParameterFile
 
     End Sub
     Sub New(ByVal Looping As Boolean, ByVal ResolutionX As Integer, ByVal ResolutionY As Integer, ByVal PositionX As Integer, ByVal PositionY As Integer, ByVal Width As Integer, ByVal Height As Integer, ByVal strLocation As String)
-        ' Looping is stored negated, as in FTPParameterFile. The setter stores its value
+        ' Looping is stored as passed. The setter stores its value
         ' unchanged.
-        m_Loop = Not (Looping)
+        m_Loop = Looping
         m_Resolution_X = ResolutionX
         m_Resolution_Y = ResolutionY
         m_Position_X = PositionX
@@ -108,13 +108,17 @@ Public Class SMILParameterFile
         m_XML += "</layout> "
         m_XML += "</head> "
         m_XML += "<body> "
-        ' indefinite plays the image and video together and restarts them without end.
-        m_XML += "<par repeatCount=""indefinite"">  "
+        ' When looping, indefinite plays the image and video together and restarts them without end.
+        If m_Loop Then
+            m_XML += "<par repeatCount=""indefinite"">  "
+        Else
+            m_XML += "<par>  "
+        End If
         ' The background file name is fixed, so the picture must be available as picture.jpg.
         m_XML += "<img src=""picture.jpg"" region=""background"" /> "
         ' Location is concatenated without escaping. A double quote, ampersand or less-than sign
         ' in it leaves the result not well-formed.
-        m_XML += "<video src=""" & m_Location & """ region=""overlay"" />  "
+        m_XML += "<video src=""" & System.Security.SecurityElement.Escape(m_Location) & """ region=""overlay"" />  "
         m_XML += "</par> "
         m_XML += "</body> "
         m_XML += "</smil>"
