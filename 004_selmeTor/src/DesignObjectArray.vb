@@ -143,14 +143,14 @@ Public Class DesignObjectArray
 
     Public Sub Remove()
         If Count > 0 Then
-            mHostForm.Controls.Remove(Me(Count - 1))
+            DisposeObject(Me(Count - 1))
             List.RemoveAt(Count - 1)
         End If
     End Sub
 
     Public Sub Remove(ByVal Index As Integer)
         If Count > 0 Then
-            mHostForm.Controls.Remove(Me(Index))
+            DisposeObject(Me(Index))
             List.RemoveAt(Index)
         End If
     End Sub
@@ -160,10 +160,15 @@ Public Class DesignObjectArray
             ' The upper bound is read once, and each pass removes the current last item, so
             ' every object is removed.
             For i As Integer = 0 To ItemCount - 1
-                mHostForm.Controls.Remove(Me(Count - 1))
+                DisposeObject(Me(Count - 1))
                 List.RemoveAt(Count - 1)
             Next
         End If
+    End Sub
+
+    Private Sub DisposeObject(ByVal lblObject As Label)
+        mHostForm.Controls.Remove(lblObject)
+        lblObject.Dispose()
     End Sub
 
     ''' <summary>
@@ -216,6 +221,7 @@ Public Class DesignObjectArray
             If thisLabel.Top + thisLabel.Height > mHostForm.Height Then thisLabel.Height = mHostForm.Height - thisLabel.Top
             If thisLabel.Left + thisLabel.Width > mHostForm.Width Then thisLabel.Width = mHostForm.Width - thisLabel.Left
 
+            If mNudLATop Is Nothing Then Return
             mNudLATop.Value = thisLabel.Top
             mNudLALeft.Value = thisLabel.Left
             mNudLAHeight.Value = thisLabel.Height
@@ -236,6 +242,7 @@ Public Class DesignObjectArray
             If thisLabel.Top + thisLabel.Height > mHostForm.Height Then thisLabel.Height = mHostForm.Height - thisLabel.Top
             If thisLabel.Left + thisLabel.Width > mHostForm.Width Then thisLabel.Width = mHostForm.Width - thisLabel.Left
 
+            If mNudLATop Is Nothing Then Return
             mNudLATop.Value = thisLabel.Top
             mNudLALeft.Value = thisLabel.Left
             mNudLAHeight.Value = thisLabel.Height
