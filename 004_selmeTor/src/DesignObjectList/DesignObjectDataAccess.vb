@@ -18,7 +18,7 @@ Public Class DesignObjectDataAccess
             Using str As New MemoryStream()
                 xsDatasets.Serialize(str, New DesignObjectList(doaLabels))
                 str.Position = 0
-                Return str.GetBuffer()
+                Return str.ToArray()
             End Using
 
         Catch objException As Exception
