@@ -124,6 +124,7 @@ Public Class DesignPictureArray
 
         If Me.Count > 0 Then
             mHostForm.Controls.Remove(Me.Item(Me.Count - 1))
+            Me.Item(Me.Count - 1).Dispose()
 
             List.RemoveAt((Me.Count) - 1)
         End If
@@ -134,6 +135,7 @@ Public Class DesignPictureArray
 
         If Me.Count > 0 Then
             mHostForm.Controls.Remove(Me.Item(Index))
+            Me.Item(Index).Dispose()
             List.RemoveAt(Index)
         End If
 
@@ -147,6 +149,7 @@ Public Class DesignPictureArray
             ' from both the host and the list.
             For i = 0 To ItemCount - 1
                 mHostForm.Controls.Remove(Me.Item(Me.Count - 1))
+                Me.Item(Me.Count - 1).Dispose()
                 List.RemoveAt((Me.Count) - 1)
             Next i
         End If
@@ -175,6 +178,7 @@ Public Class DesignPictureArray
 
 
     Private Sub ResizeHandler(ByVal sender As Object, ByVal e As System.EventArgs)
+        If mNudLATop Is Nothing Then Return
         Dim ctlmsender As Control = DirectCast(sender, Control)
         mNudLATop.Value = ctlmsender.Top
         mNudLALeft.Value = ctlmsender.Left
@@ -184,6 +188,7 @@ Public Class DesignPictureArray
     End Sub
 
     Private Sub PositionHandler(ByVal sender As Object, ByVal e As System.EventArgs)
+        If mNudLATop Is Nothing Then Return
         Dim ctlmsender As Control = DirectCast(sender, Control)
         mNudLATop.Value = ctlmsender.Top
         mNudLALeft.Value = ctlmsender.Left
