@@ -81,10 +81,13 @@ Public Class ControlSelect
 
     Sub WireControls()
         If WiredControls.Count > 0 Then
-            ' ToArray takes a copy because WireControl adds to WiredControls, and changing an
-            ' ArrayList during For Each throws.
+            ' ToArray takes a copy, since changing an ArrayList during For Each throws.
             For Each c As Control In WiredControls.ToArray()
-                WireControl(c)
+                If Not ParentForm Is c.FindForm Then ParentForm = c.FindForm
+                RemoveHandler c.Click, AddressOf SelectControl
+                RemoveHandler c.KeyDown, AddressOf ctl_KeyDown
+                AddHandler c.Click, AddressOf SelectControl
+                AddHandler c.KeyDown, AddressOf ctl_KeyDown
             Next
         End If
     End Sub
@@ -233,16 +236,16 @@ Public Class ControlSelect
                     ' MIN_SIZE short of it.
                     l1 = IIf(startl + e.X < startl + startw - MIN_SIZE, startl + e.X, startl + startw - MIN_SIZE)
                     t1 = IIf(startt + e.Y < startt + starth - MIN_SIZE, startt + e.Y, startt + starth - MIN_SIZE)
-                    w1 = startl + startw - m_control.Left
-                    h1 = startt + starth - m_control.Top
+                    w1 = startl + startw - Math.Max(l1, 0)
+                    h1 = startt + starth - Math.Max(t1, 0)
                 Case 1
                     t1 = IIf(startt + e.Y < startt + starth - MIN_SIZE, startt + e.Y, startt + starth - MIN_SIZE)
-                    h1 = startt + starth - m_control.Top
+                    h1 = startt + starth - Math.Max(t1, 0)
                 Case 2
                     ' Right and bottom drags keep width and height at least MIN_SIZE (20).
                     w1 = IIf(startw + e.X > MIN_SIZE, startw + e.X, MIN_SIZE)
                     t1 = IIf(startt + e.Y < startt + starth - MIN_SIZE, startt + e.Y, startt + starth - MIN_SIZE)
-                    h1 = startt + starth - m_control.Top
+                    h1 = startt + starth - Math.Max(t1, 0)
                 Case 3
                     w1 = IIf(startw + e.X > MIN_SIZE, startw + e.X, MIN_SIZE)
                 Case 4
@@ -252,11 +255,11 @@ Public Class ControlSelect
                     h1 = IIf(starth + e.Y > MIN_SIZE, starth + e.Y, MIN_SIZE)
                 Case 6
                     l1 = IIf(startl + e.X < startl + startw - MIN_SIZE, startl + e.X, startl + startw - MIN_SIZE)
-                    w1 = startl + startw - m_control.Left
+                    w1 = startl + startw - Math.Max(l1, 0)
                     h1 = IIf(starth + e.Y > MIN_SIZE, starth + e.Y, MIN_SIZE)
                 Case 7
                     l1 = IIf(startl + e.X < startl + startw - MIN_SIZE, startl + e.X, startl + startw - MIN_SIZE)
-                    w1 = startl + startw - m_control.Left
+                    w1 = startl + startw - Math.Max(l1, 0)
             End Select
             ' Only negative left and top are clamped; right and bottom are not limited here.
             l1 = IIf(l1 < 0, 0, l1)
