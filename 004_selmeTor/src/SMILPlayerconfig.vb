@@ -324,53 +324,53 @@ Public Class SMILPlayerconfig
         strXMLconfig &= "<security>"
         ' The user name is fixed; only the password comes from this object.
         strXMLconfig &= "<user>admin</user>"
-        strXMLconfig &= "<password>" & Password & "</password>"
+        strXMLconfig &= "<password>" & EscapeXml(Password) & "</password>"
         strXMLconfig &= "</security>"
 
         strXMLconfig &= "<userPref>"
         ' Each setting becomes one prop element whose name attribute is the key the player reads.
         ' Renaming a key here changes which setting the player receives.
-        strXMLconfig &= "<prop name=" & Chr(34) & "info.playerName" & Chr(34) & " value=" & Chr(34) & PlayerName & Chr(34) & "/>"
-        strXMLconfig &= "<prop name=" & Chr(34) & "net.proxy.type" & Chr(34) & " value=" & Chr(34) & NetProxyType & Chr(34) & "/>"
-        strXMLconfig &= "<prop name=" & Chr(34) & "net.proxy.host" & Chr(34) & " value=" & Chr(34) & NetProxyUser & Chr(34) & "/>"
+        strXMLconfig &= "<prop name=" & Chr(34) & "info.playerName" & Chr(34) & " value=" & Chr(34) & EscapeXml(PlayerName) & Chr(34) & "/>"
+        strXMLconfig &= "<prop name=" & Chr(34) & "net.proxy.type" & Chr(34) & " value=" & Chr(34) & EscapeXml(NetProxyType) & Chr(34) & "/>"
+        strXMLconfig &= "<prop name=" & Chr(34) & "net.proxy.host" & Chr(34) & " value=" & Chr(34) & EscapeXml(NetProxyUser) & Chr(34) & "/>"
         strXMLconfig &= "<prop name=" & Chr(34) & "net.proxy.port" & Chr(34) & " value=" & Chr(34) & NetProxyPort & Chr(34) & "/>"
-        strXMLconfig &= "<prop name=" & Chr(34) & "net.proxy.user" & Chr(34) & " value=" & Chr(34) & NetProxyUser & Chr(34) & "/>"
-        strXMLconfig &= "<prop name=" & Chr(34) & "net.proxy.password" & Chr(34) & " value=" & Chr(34) & NetProxyPassword & Chr(34) & "/>"
+        strXMLconfig &= "<prop name=" & Chr(34) & "net.proxy.user" & Chr(34) & " value=" & Chr(34) & EscapeXml(NetProxyUser) & Chr(34) & "/>"
+        strXMLconfig &= "<prop name=" & Chr(34) & "net.proxy.password" & Chr(34) & " value=" & Chr(34) & EscapeXml(NetProxyPassword) & Chr(34) & "/>"
 
-        strXMLconfig &= "<prop name=" & Chr(34) & "net.wifi.ssid" & Chr(34) & " value=" & Chr(34) & NetWifiSSID & Chr(34) & "/>"
-        strXMLconfig &= "<prop name=" & Chr(34) & "net.wifi.authentication" & Chr(34) & " value=" & Chr(34) & NetWifiAuthentication & Chr(34) & "/>"
-        strXMLconfig &= "<prop name=" & Chr(34) & "net.wifi.encryption" & Chr(34) & " value=" & Chr(34) & NetWifiEncryption & Chr(34) & "/>"
-        strXMLconfig &= "<prop name=" & Chr(34) & "net.wifi.password" & Chr(34) & " value=" & Chr(34) & NetWifiPassword & Chr(34) & "/>"
+        strXMLconfig &= "<prop name=" & Chr(34) & "net.wifi.ssid" & Chr(34) & " value=" & Chr(34) & EscapeXml(NetWifiSSID) & Chr(34) & "/>"
+        strXMLconfig &= "<prop name=" & Chr(34) & "net.wifi.authentication" & Chr(34) & " value=" & Chr(34) & EscapeXml(NetWifiAuthentication) & Chr(34) & "/>"
+        strXMLconfig &= "<prop name=" & Chr(34) & "net.wifi.encryption" & Chr(34) & " value=" & Chr(34) & EscapeXml(NetWifiEncryption) & Chr(34) & "/>"
+        strXMLconfig &= "<prop name=" & Chr(34) & "net.wifi.password" & Chr(34) & " value=" & Chr(34) & EscapeXml(NetWifiPassword) & Chr(34) & "/>"
 
         ' Boolean.ToString gives "True" or "False" with a capital first letter, and that exact
         ' text is what goes into the value attribute.
         strXMLconfig &= "<prop name=" & Chr(34) & "net.ethernet.dhcp.enabled" & Chr(34) & " value=" & Chr(34) & NetEthernetDhcpEnabled.ToString & Chr(34) & "/>"
-        strXMLconfig &= "<prop name=" & Chr(34) & "net.ethernet.dhcp.vendorClass" & Chr(34) & " value=" & Chr(34) & NetEthernetDhcpVendorClass & Chr(34) & "/>"
-        strXMLconfig &= "<prop name=" & Chr(34) & "net.ethernet.ip" & Chr(34) & " value=" & Chr(34) & NetEthernetIP & Chr(34) & "/>"
-        strXMLconfig &= "<prop name=" & Chr(34) & "net.ethernet.netmask" & Chr(34) & " value=" & Chr(34) & NetEthernetNetmask & Chr(34) & "/>"
-        strXMLconfig &= "<prop name=" & Chr(34) & "net.ethernet.gateway" & Chr(34) & " value=" & Chr(34) & NetEthernetGateway & Chr(34) & "/>"
-        strXMLconfig &= "<prop name=" & Chr(34) & "net.ethernet.domain" & Chr(34) & " value=" & Chr(34) & NetEthernetDomain & Chr(34) & "/>"
-        strXMLconfig &= "<prop name=" & Chr(34) & "net.ethernet.dnsServers" & Chr(34) & " value=" & Chr(34) & NetEthernetDnsServers & Chr(34) & "/>"
+        strXMLconfig &= "<prop name=" & Chr(34) & "net.ethernet.dhcp.vendorClass" & Chr(34) & " value=" & Chr(34) & EscapeXml(NetEthernetDhcpVendorClass) & Chr(34) & "/>"
+        strXMLconfig &= "<prop name=" & Chr(34) & "net.ethernet.ip" & Chr(34) & " value=" & Chr(34) & EscapeXml(NetEthernetIP) & Chr(34) & "/>"
+        strXMLconfig &= "<prop name=" & Chr(34) & "net.ethernet.netmask" & Chr(34) & " value=" & Chr(34) & EscapeXml(NetEthernetNetmask) & Chr(34) & "/>"
+        strXMLconfig &= "<prop name=" & Chr(34) & "net.ethernet.gateway" & Chr(34) & " value=" & Chr(34) & EscapeXml(NetEthernetGateway) & Chr(34) & "/>"
+        strXMLconfig &= "<prop name=" & Chr(34) & "net.ethernet.domain" & Chr(34) & " value=" & Chr(34) & EscapeXml(NetEthernetDomain) & Chr(34) & "/>"
+        strXMLconfig &= "<prop name=" & Chr(34) & "net.ethernet.dnsServers" & Chr(34) & " value=" & Chr(34) & EscapeXml(NetEthernetDnsServers) & Chr(34) & "/>"
 
-        strXMLconfig &= "<prop name=" & Chr(34) & "time.tzDescription" & Chr(34) & " value=" & Chr(34) & TimeTzDescription & Chr(34) & "/>"
-        strXMLconfig &= "<prop name=" & Chr(34) & "time.tzCode" & Chr(34) & " value=" & Chr(34) & TimeTzCode & Chr(34) & "/>"
+        strXMLconfig &= "<prop name=" & Chr(34) & "time.tzDescription" & Chr(34) & " value=" & Chr(34) & EscapeXml(TimeTzDescription) & Chr(34) & "/>"
+        strXMLconfig &= "<prop name=" & Chr(34) & "time.tzCode" & Chr(34) & " value=" & Chr(34) & EscapeXml(TimeTzCode) & Chr(34) & "/>"
 
-        strXMLconfig &= "<prop name=" & Chr(34) & "time.autoUpdate.protocol" & Chr(34) & " value=" & Chr(34) & TimeAutoUpdateProtocol & Chr(34) & "/>"
-        strXMLconfig &= "<prop name=" & Chr(34) & "time.autoUpdate.server" & Chr(34) & " value=" & Chr(34) & TimeAutoUpdateServer & Chr(34) & "/>"
+        strXMLconfig &= "<prop name=" & Chr(34) & "time.autoUpdate.protocol" & Chr(34) & " value=" & Chr(34) & EscapeXml(TimeAutoUpdateProtocol) & Chr(34) & "/>"
+        strXMLconfig &= "<prop name=" & Chr(34) & "time.autoUpdate.server" & Chr(34) & " value=" & Chr(34) & EscapeXml(TimeAutoUpdateServer) & Chr(34) & "/>"
 
-        strXMLconfig &= "<prop name=" & Chr(34) & "display.format" & Chr(34) & " value=" & Chr(34) & DisplayFormat & Chr(34) & "/>"
-        strXMLconfig &= "<prop name=" & Chr(34) & "display.brightness" & Chr(34) & " value=" & Chr(34) & DisplayBrightness & Chr(34) & "/>"
+        strXMLconfig &= "<prop name=" & Chr(34) & "display.format" & Chr(34) & " value=" & Chr(34) & EscapeXml(DisplayFormat) & Chr(34) & "/>"
+        strXMLconfig &= "<prop name=" & Chr(34) & "display.brightness" & Chr(34) & " value=" & Chr(34) & EscapeXml(DisplayBrightness) & Chr(34) & "/>"
 
-        strXMLconfig &= "<prop name=" & Chr(34) & "audio.soundLevel" & Chr(34) & " value=" & Chr(34) & AudioSoundLevel & Chr(34) & "/>"
+        strXMLconfig &= "<prop name=" & Chr(34) & "audio.soundLevel" & Chr(34) & " value=" & Chr(34) & EscapeXml(AudioSoundLevel) & Chr(34) & "/>"
 
         ' Written the same way as the DHCP flag, as "True" or "False".
         strXMLconfig &= "<prop name=" & Chr(34) & "content.bootFromServer" & Chr(34) & " value=" & Chr(34) & ContentbBootFromServer.ToString & Chr(34) & "/>"
-        strXMLconfig &= "<prop name=" & Chr(34) & "content.serverUrl" & Chr(34) & " value=" & Chr(34) & ContentServerUrl & Chr(34) & "/>"
+        strXMLconfig &= "<prop name=" & Chr(34) & "content.serverUrl" & Chr(34) & " value=" & Chr(34) & EscapeXml(ContentServerUrl) & Chr(34) & "/>"
 
         ' Days and time are passed through as the caller supplies them; no format is checked or
         ' converted here.
-        strXMLconfig &= "<prop name=" & Chr(34) & "task.scheduledReboot.days" & Chr(34) & " value=" & Chr(34) & TaskScheduledRebootDays & Chr(34) & "/>"
-        strXMLconfig &= "<prop name=" & Chr(34) & "task.scheduledReboot.time" & Chr(34) & " value=" & Chr(34) & TaskScheduledRebootTime & Chr(34) & "/>"
+        strXMLconfig &= "<prop name=" & Chr(34) & "task.scheduledReboot.days" & Chr(34) & " value=" & Chr(34) & EscapeXml(TaskScheduledRebootDays) & Chr(34) & "/>"
+        strXMLconfig &= "<prop name=" & Chr(34) & "task.scheduledReboot.time" & Chr(34) & " value=" & Chr(34) & EscapeXml(TaskScheduledRebootTime) & Chr(34) & "/>"
 
         ' Closes userPref and then the root element. Any prop added later must go above this line
         ' to stay inside userPref.
@@ -378,5 +378,9 @@ Public Class SMILPlayerconfig
         strXMLconfig &= "</configuration>"
 
     End Sub
+
+    Private Function EscapeXml(ByVal s As String) As String
+        Return System.Security.SecurityElement.Escape(s)
+    End Function
 
 End Class
