@@ -52,16 +52,16 @@ Namespace belvaRaEventClass
         Private mListOfEvents As Collection
 
         ''' <summary>
-        ''' A new collection is made on every call, so after Add the list holds only the latest
-        ''' event.
+        ''' A new collection is made on the first call, and each Add appends one event to the
+        ''' list.
         ''' </summary>
         Public Sub Add(ByVal intID As Integer, ByVal datFromDate As Date, ByVal datToDate As Date)
-            mListOfEvents = New Collection  'resets the collection
-            Dim listTemp As ArrayList
+            If mListOfEvents Is Nothing Then mListOfEvents = New Collection  'creates the collection
+            Dim listTemp As EventID
             Try
-                mListOfEvents.Add(intID, datFromDate, datToDate)
+                mListOfEvents.Add(New EventID(intID, datFromDate, datToDate))
                 For Each listTemp In mListOfEvents
-                    Console.WriteLine(listTemp.Item(0))
+                    Console.WriteLine(listTemp.ID)
                 Next
 
 
