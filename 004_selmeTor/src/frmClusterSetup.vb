@@ -18,6 +18,7 @@ Public Class frmClusterSetup
     Private bolChanged As Boolean = False
     Private HasConnected As Boolean = False
     Private Mode As String = "Update"
+    Private bolSaveFailed As Boolean = False
 
     'Dialog attributes
     Private intRoomID As Integer = 0                'Selected viewMAX room
@@ -724,6 +725,8 @@ Public Class frmClusterSetup
         Catch ex As Exception
             Console.WriteLine(ex.ToString)
             frmMain.LogMessage("ERROR > " & ex.ToString)
+            bolSaveFailed = True
+            MsgBox(ex.ToString, MsgBoxStyle.Critical, "General Error")
         Finally
             If Not (Command Is Nothing) Then
                 Command.Dispose()
@@ -782,6 +785,8 @@ Public Class frmClusterSetup
         Catch ex As Exception
             Console.WriteLine(ex.ToString)
             frmMain.LogMessage("ERROR > " & ex.ToString)
+            bolSaveFailed = True
+            MsgBox(ex.ToString, MsgBoxStyle.Critical, "General Error")
         Finally
             If Not (Command Is Nothing) Then
                 Command.Dispose()
@@ -1160,7 +1165,7 @@ Public Class frmClusterSetup
                 ' Only the first intPos+1 columns of each row are read. Cells to the right of that
                 ' diagonal are ignored.
                 For intTerm = 1 To intPos + 1
-                    If Not IsNothing(flxCluster.Rows(intPos)(intTerm)) Then
+                    If Not IsNothing(flxCluster.Rows(intPos)(intTerm)) AndAlso flxCluster.Rows(intPos)(intTerm).ToString <> "-" Then
                         ' A letter maps back to its list index by Asc minus 65, so "A" is item 0
                         ' and "C" is item 2. Example: with displays A = ID 17 and B = ID 42, grid
                         ' row 1 = "A" and row 2 = "B","A" give "17:42,17".
@@ -1178,11 +1183,13 @@ Public Class frmClusterSetup
 
         ' Only "Add" is tested. Any other value means update, including the lower-case "update"
         ' set by PopulateForm.
+        bolSaveFailed = False
         If (Mode = "Add") Then
             AddCluster()
         Else
             UpdateCluster()
         End If
+        If bolSaveFailed Then Return
 
         'Reboot UI
         FillClusterListview()
@@ -1215,6 +1222,7 @@ Public Class frmClusterSetup
                     Return
                 Case MsgBoxResult.Yes
                     btnSave_Click(sender, e)
+                    If bolChanged Then Return
             End Select
         End If
         Me.Close()
@@ -1251,9 +1259,9 @@ Public Class frmClusterSetup
     End Function
 
     Private Function IsValidForm() As Boolean
-        ' Only the name is checked. A name of only spaces passes here but is then stored as NULL
-        ' by PrepareStr.
-        If Not (txtClusterName.Text = "") Then
+        ' Only the name is checked. A name of only spaces is rejected here, as PrepareStr would
+        ' store it as NULL.
+        If Not (txtClusterName.Text.Trim = "") Then
             Return True
         Else
             MsgBox("Please enter a valid value for each field.", MsgBoxStyle.Exclamation, Me.Text)
@@ -1266,15 +1274,12 @@ Public Class frmClusterSetup
         Select Case MsgBox("Do you want to save the changes?", MsgBoxStyle.YesNoCancel, "viewMAX Director")
             Case MsgBoxResult.Cancel
                 Return False
-            ' Saves strAllocation as it was last loaded or built. Only btnSave_Click rebuilds it
-            ' from the grid, and no validation runs here. The function returns True on both Yes
-            ' and No, so the caller goes on; on No the edits are dropped.
+            ' Saves through btnSave_Click, which validates and rebuilds strAllocation from the grid.
+            ' The function returns False when that save does not complete, and True otherwise on
+            ' Yes and on No, so the caller goes on; on No the edits are dropped.
             Case MsgBoxResult.Yes
-                If (Mode = "Add") Then
-                    AddCluster()
-                Else
-                    UpdateCluster()
-                End If
+                btnSave_Click(btnSave, EventArgs.Empty)
+                If bolChanged Then Return False
         End Select
         bolChanged = False
         Return True
