@@ -57,6 +57,8 @@ Public Class frmConnectorSetup
         nudMaxThreads.Value = 5
         nudPingInterval.Value = 5
         chkIgnoreStatus.Checked = False
+        chkMonitorPort.Checked = False
+        chkMonitorMe.Checked = False
         nudTimeOut.Value = 30
         nudRetries.Value = 10
         chkNotUseProxy.Checked = False
@@ -501,6 +503,7 @@ Public Class frmConnectorSetup
         Catch excError As Exception
             Console.WriteLine(excError.ToString)
             frmMain.LogMessage("ERROR > " & excError.ToString)
+            MsgBox(excError.ToString, MsgBoxStyle.Critical, "General Error")
         End Try
     End Sub
     ''' <summary>
@@ -798,6 +801,7 @@ Public Class frmConnectorSetup
             If iAns = MsgBoxResult.Yes Then
                 ' Reuses the Save handler, including its name check and list reload.
                 btnSave_Click(sender, e)
+                If bolChanged Then Exit Sub
             End If
         End If
         Me.Close()
@@ -851,7 +855,7 @@ Public Class frmConnectorSetup
         '-----------------------------------------------------------------------------
         '   check if form input is ok
         '-----------------------------------------------------------------------------
-        If txtName.Text = "" Then
+        If txtName.Text.Trim = "" Then
             MsgBox("Please enter a valid value for each field.", MsgBoxStyle.Exclamation, Me.Text)
             Return (False)
         End If
@@ -869,6 +873,7 @@ Public Class frmConnectorSetup
         iAns = MsgBox("Do you want to save the changes?", MsgBoxStyle.YesNoCancel, "viewMAX Director")
         If iAns = MsgBoxResult.Cancel Then Return (False)
         If iAns = MsgBoxResult.Yes Then
+            If Not IsValidForm() Then Return (False)
             If Mode = "Add" Then
                 AddConnector()
             Else
