@@ -39,7 +39,7 @@ Public Class frmCustomerManagement
     Private Sub FillCustomerListview()
 
         Dim cmd As SqlCommand = Nothing
-        Dim cnt As SqlConnection
+        Dim cnt As SqlConnection = Nothing
         Dim rs As SqlDataReader = Nothing
         Dim item As ListViewItem
         Dim strCmd As String
@@ -91,6 +91,13 @@ Public Class frmCustomerManagement
 
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical, "General Error")
+        Finally
+            If Not rs Is Nothing AndAlso Not rs.IsClosed Then
+                rs.Close()
+            End If
+            If Not cnt Is Nothing Then
+                cnt.Dispose()
+            End If
         End Try
 
     End Sub
@@ -283,7 +290,7 @@ Public Class frmCustomerManagement
 
         Dim pictureBuffer As Byte() = Nothing
         Dim pictureBuffer2 As Byte() = Nothing
-        Dim cnt As SqlConnection
+        Dim cnt As SqlConnection = Nothing
         Dim cmd As SqlCommand = Nothing
 
         Dim strSQL As String
@@ -293,13 +300,13 @@ Public Class frmCustomerManagement
             ' Whatever format was picked (bmp, jpg, gif or png), the stored bytes are always PNG.
             If Not picImageLG.Image Is Nothing Then
                 picImageLG.Image.Save(picStream, System.Drawing.Imaging.ImageFormat.Png)
-                pictureBuffer = picStream.GetBuffer()
+                pictureBuffer = picStream.ToArray()
             End If
 
             picImageSM.Invalidate()
             If Not picImageSM.Image Is Nothing Then
                 picImageSM.Image.Save(picStream2, System.Drawing.Imaging.ImageFormat.Png)
-                pictureBuffer2 = picStream2.GetBuffer()
+                pictureBuffer2 = picStream2.ToArray()
             End If
 
             strSQL = "insert "
@@ -367,6 +374,13 @@ Public Class frmCustomerManagement
 
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical, "General Error")
+        Finally
+            If Not cmd Is Nothing Then
+                cmd.Dispose()
+            End If
+            If Not cnt Is Nothing Then
+                cnt.Dispose()
+            End If
         End Try
 
     End Sub
@@ -399,13 +413,13 @@ Public Class frmCustomerManagement
             picImageLG.Invalidate()
             If Not picImageLG.Image Is Nothing Then
                 picImageLG.Image.Save(picStream, System.Drawing.Imaging.ImageFormat.Png)
-                pictureBuffer = picStream.GetBuffer()
+                pictureBuffer = picStream.ToArray()
             End If
 
             picImageSM.Invalidate()
             If Not picImageSM.Image Is Nothing Then
                 picImageSM.Image.Save(picStream2, System.Drawing.Imaging.ImageFormat.Png)
-                pictureBuffer2 = picStream2.GetBuffer()
+                pictureBuffer2 = picStream2.ToArray()
             End If
 
             strSQL = "update "
@@ -481,6 +495,11 @@ Public Class frmCustomerManagement
         Catch ex As Exception
             System.Console.WriteLine(ex.ToString)
             MsgBox(ex.Message, MsgBoxStyle.Critical, "General Error")
+        Finally
+            If Not cmd Is Nothing Then
+                cmd.Dispose()
+            End If
+            cnt.Dispose()
         End Try
 
     End Sub
@@ -492,7 +511,7 @@ Public Class frmCustomerManagement
     Private Sub DeleteCustomer()
 
         Dim cmd As SqlCommand = Nothing
-        Dim cnt As SqlConnection
+        Dim cnt As SqlConnection = Nothing
         Dim intRecs As Integer
         Dim strCmd As String
 
@@ -518,6 +537,13 @@ Public Class frmCustomerManagement
 
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical, "General Error")
+        Finally
+            If Not cmd Is Nothing Then
+                cmd.Dispose()
+            End If
+            If Not cnt Is Nothing Then
+                cnt.Dispose()
+            End If
         End Try
 
     End Sub
@@ -554,7 +580,9 @@ Public Class frmCustomerManagement
 
         If OpenFileDialog1.ShowDialog() = DialogResult.OK Then
             ' The picked file is only shown here. It reaches the database when Save is pressed.
-            picImageLG.Image = Image.FromFile(OpenFileDialog1.FileName)
+            Using img As Image = Image.FromFile(OpenFileDialog1.FileName)
+                picImageLG.Image = New Bitmap(img)
+            End Using
         End If
 
     End Sub
@@ -568,7 +596,9 @@ Public Class frmCustomerManagement
         End With
 
         If OpenFileDialog1.ShowDialog() = DialogResult.OK Then
-            picImageSM.Image = Image.FromFile(OpenFileDialog1.FileName)
+            Using img As Image = Image.FromFile(OpenFileDialog1.FileName)
+                picImageSM.Image = New Bitmap(img)
+            End Using
         End If
 
     End Sub
