@@ -744,7 +744,7 @@ Partial Public Class frmDataImport
             With cmdCommand
                 ' All offsets are in minutes. Example: start 14:00, end 16:00, PublicPreStart 30
                 ' and PublicPostEnd 15 give a public window of 13:30 to 16:15.
-                .Parameters.Add(New SqlParameter("@PublicDatetime_From", SqlDbType.DateTime, 8)).Value = eviImport.DateTimeFrom.AddMinutes(0 - intPublicPreStart)
+                .Parameters.Add(New SqlParameter("@PublicDatetime_From", SqlDbType.DateTime, 8)).Value = datPublicFrom
                 .Parameters.Add(New SqlParameter("@PublicDatetime_To", SqlDbType.DateTime, 8)).Value = eviImport.DateTimeTo.AddMinutes(intPublicPostEnd)
                 .Parameters.Add(New SqlParameter("@Datetime_From", SqlDbType.DateTime, 8)).Value = eviImport.DateTimeFrom.AddMinutes(0 - intPreStart)
                 .Parameters.Add(New SqlParameter("@Datetime_To", SqlDbType.DateTime, 8)).Value = eviImport.DateTimeTo.AddMinutes(intPostEnd)
@@ -769,7 +769,7 @@ Partial Public Class frmDataImport
                     .Parameters.Add(New SqlParameter("@Icon", SqlDbType.Image)).Value = DBNull.Value
                 End If
                 If bytSmallImage IsNot Nothing Then
-                    .Parameters.Add(New SqlParameter("@PDIcon", SqlDbType.Image)).Value = bytLargeImage
+                    .Parameters.Add(New SqlParameter("@PDIcon", SqlDbType.Image)).Value = bytSmallImage
                 Else
                     .Parameters.Add(New SqlParameter("@PDIcon", SqlDbType.Image)).Value = DBNull.Value
                 End If
