@@ -209,7 +209,7 @@ Partial Public Class frmDesigner
             Dim stream As New MemoryStream
             Dim X As New XmlSerializer(intCustomColors.GetType)
             X.Serialize(stream, intCustomColors)
-            rawBytes = stream.GetBuffer
+            rawBytes = stream.ToArray
             stream.Close()
 
             strMyConnection = strDBConnection
@@ -668,7 +668,7 @@ Partial Public Class frmDesigner
                                     Else
                                         Color2 = Color.White
                                     End If
-                                    If Not (txtColor1.BackColor = txtColor2.BackColor) Then
+                                    If Not (Color1 = Color2) Then
                                         radColor2.Checked = True
                                     Else
                                         radColor2.Checked = False
@@ -717,6 +717,8 @@ Partial Public Class frmDesigner
                                     VMAXGraphicsContainer = Graphics.FromImage(objBitmap)
                                     VMAXBrush = New TextureBrush(Image.FromStream(VMAXMemoryStream1))
                                     VMAXGraphicsContainer.FillRectangle(VMAXBrush, Rect)
+                                    VMAXBrush.Dispose()
+                                    VMAXGraphicsContainer.Dispose()
                                     picEditor.SizeMode = PictureBoxSizeMode.Normal
                                     radScreenTexture.Checked = True
                                 End If
