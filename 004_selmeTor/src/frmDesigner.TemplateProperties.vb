@@ -256,8 +256,10 @@ Partial Public Class frmDesigner
             End With
 
             If OpenFileDialog1.ShowDialog() = DialogResult.OK Then
-                PictureShowSelPic.Image = Image.FromFile(OpenFileDialog1.FileName)
-                dpaTemplate(lstPictures.SelectedIndex).Image = Image.FromFile(OpenFileDialog1.FileName)
+                Dim oldImage As Image = dpaTemplate(lstPictures.SelectedIndex).Image
+                PictureShowSelPic.Image = Image.FromStream(New MemoryStream(File.ReadAllBytes(OpenFileDialog1.FileName)))
+                dpaTemplate(lstPictures.SelectedIndex).Image = PictureShowSelPic.Image
+                If oldImage IsNot Nothing AndAlso oldImage IsNot frmMain.picPlaceholder.Image Then oldImage.Dispose()
                 ' Clearing the selection means a further picture change needs a new choice from
                 ' the list.
                 lstPictures.SelectedIndex = -1
@@ -273,7 +275,7 @@ Partial Public Class frmDesigner
             dpaTemplate.Remove(lstPictures.SelectedIndex)
 
             If lstPictures.Items.Count > 0 Then
-                lstPictures.Items.RemoveAt(lstPictures.Items.Count - 1)
+                lstPictures.Items.RemoveAt(lstPictures.SelectedIndex)
             End If
 
             cseFocus.Remove() 'remove wiring
@@ -289,7 +291,7 @@ Partial Public Class frmDesigner
 #Region "Background Footer"
 
     Private Sub btnSelectTexture_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSelectTexture.Click
-        Dim graph As Graphics = Graphics.FromImage(objBitmap)
+        Dim graph As Graphics
         Dim Pic As Image
         Dim tBrush As TextureBrush
 
@@ -305,13 +307,16 @@ Partial Public Class frmDesigner
             ' Type 2 makes UpdatefromPropertyScreen redraw this texture.
             tepTemplate.BackGroundType = TemplateBackgroundTypes.TinyTexture
 
-            picScreenTexture.Image = Image.FromFile(OpenFileDialog1.FileName)
+            picScreenTexture.Image = Image.FromStream(New MemoryStream(File.ReadAllBytes(OpenFileDialog1.FileName)))
             ' picEditor must show objBitmap before the texture is drawn into it, otherwise the
             ' fill is not displayed.
             picEditor.Image = objBitmap
-            Pic = New Bitmap(OpenFileDialog1.FileName)
+            Pic = picScreenTexture.Image
+            graph = Graphics.FromImage(objBitmap)
             tBrush = New TextureBrush(Pic)
             graph.FillRectangle(tBrush, Rect)
+            tBrush.Dispose()
+            graph.Dispose()
             picEditor.SizeMode = PictureBoxSizeMode.Normal
             picEditor.Invalidate()
         End If
@@ -355,10 +360,10 @@ Partial Public Class frmDesigner
             ' Type 1 makes UpdatefromPropertyScreen show picScreenPicture again.
             tepTemplate.BackGroundType = TemplateBackgroundTypes.FullScreenBmp
 
-            picScreenPicture.Image = Image.FromFile(OpenFileDialog1.FileName)
+            picScreenPicture.Image = Image.FromStream(New MemoryStream(File.ReadAllBytes(OpenFileDialog1.FileName)))
 
             picEditor.SizeMode = PictureBoxSizeMode.StretchImage
-            picEditor.Image = Bitmap.FromFile(OpenFileDialog1.FileName)
+            picEditor.Image = picScreenPicture.Image
         End If
     End Sub
 
@@ -466,6 +471,8 @@ Partial Public Class frmDesigner
 
         Dim tempLabel As DesignLabel
 
+        If lstObjects.SelectedIndex < 0 Then Exit Sub
+
         Dim LabelCopy As Label = doaTemplate(lstObjects.SelectedIndex)
 
         tempLabel = New DesignLabel(LabelCopy.Text, LabelCopy.Left, LabelCopy.Top, _
@@ -540,7 +547,7 @@ Partial Public Class frmDesigner
     ''' </summary>
     Private Sub btnSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSave.Click
         Dim p As New frmPleaseWait
-        frmPleaseWait.StartPosition = FormStartPosition.CenterParent
+        p.StartPosition = FormStartPosition.CenterParent
         p.Show("Saving Template")         ' show wait form
         Try
             If Not IsValidForm() Then Exit Sub
@@ -569,15 +576,15 @@ Partial Public Class frmDesigner
                 AddTemplatePic(intTemplateID)
                 p.Show("Text Save")                 ' show wait form
                 AddTemplateText(intTemplateID)
+
+                ' reset changes flags
+                FormChangedComponent1.ResetDirtyFlags()
             Catch ex As Exception
                 MsgBox("Save Fail", MsgBoxStyle.Information, "Error")
             End Try
         Finally
             p.Close()
             Me.Show()
-
-            ' reset changes flags
-            FormChangedComponent1.ResetDirtyFlags()
 
         End Try
     End Sub
@@ -630,24 +637,31 @@ Partial Public Class frmDesigner
         If SelectType = 1 Then
             Dim solidBrush As New SolidBrush(color1)
             graph.FillRectangle(solidBrush, Rec)
+            solidBrush.Dispose()
         ElseIf SelectType = 2 Then ' colors left-right switched to 1-2 as from top-bottom
             Dim lgBrush As New Drawing2D.LinearGradientBrush(Rec, color1, color2, Drawing2D.LinearGradientMode.Vertical)
             graph.FillRectangle(lgBrush, Rec)
+            lgBrush.Dispose()
         ElseIf SelectType = 3 Then ' colors left-right switched to 2-1 as from top-bottom
             Dim lgBrush As New Drawing2D.LinearGradientBrush(Rec, color2, color1, Drawing2D.LinearGradientMode.Vertical)
             graph.FillRectangle(lgBrush, Rec)
+            lgBrush.Dispose()
         ElseIf SelectType = 4 Then 'ends swapped compared to original viewMAX
             Dim lgBrush As New Drawing2D.LinearGradientBrush(Rec, color1, color2, Drawing2D.LinearGradientMode.Horizontal)
             graph.FillRectangle(lgBrush, Rec)
+            lgBrush.Dispose()
         ElseIf SelectType = 5 Then 'ends swapped compared to original viewMAX
             Dim lgBrush As New Drawing2D.LinearGradientBrush(Rec, color2, color1, Drawing2D.LinearGradientMode.Horizontal)
             graph.FillRectangle(lgBrush, Rec)
+            lgBrush.Dispose()
         ElseIf SelectType = 6 Then
             Dim lgBrush As New Drawing2D.LinearGradientBrush(Rec, color1, color2, Drawing2D.LinearGradientMode.ForwardDiagonal)
             graph.FillRectangle(lgBrush, Rec)
+            lgBrush.Dispose()
         ElseIf SelectType = 7 Then
             Dim lgBrush As New Drawing2D.LinearGradientBrush(Rec, color1, color2, Drawing2D.LinearGradientMode.BackwardDiagonal)
             graph.FillRectangle(lgBrush, Rec)
+            lgBrush.Dispose()
         ElseIf SelectType = 8 Then
             Dim myBrush As Drawing2D.PathGradientBrush
             Dim colors As Color()
@@ -664,6 +678,8 @@ Partial Public Class frmDesigner
             colors(0) = color2 'c_surroundRGB
             myBrush.SurroundColors = colors
             graph.FillRectangle(myBrush, Rec)
+            myBrush.Dispose()
+            myPath.Dispose()
         ElseIf SelectType = 9 Then
             Dim myBrush As Drawing2D.PathGradientBrush
             Dim colors As Color()
@@ -679,8 +695,11 @@ Partial Public Class frmDesigner
             colors(0) = color1 'c_surroundRGB
             myBrush.SurroundColors = colors
             graph.FillRectangle(myBrush, Rec)
+            myBrush.Dispose()
+            myPath.Dispose()
         End If
 
+        graph.Dispose()
         picEditor.Invalidate()
     End Sub
 
