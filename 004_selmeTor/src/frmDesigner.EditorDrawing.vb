@@ -82,6 +82,7 @@ Partial Public Class frmDesigner
         For i As Integer = dblHorizontalStepSize To gridRect.Width Step dblHorizontalStepSize
             g.DrawLine(gridPen, i, zero, i, gridRect.Height)
         Next
+        gridPen.Dispose()
     End Sub
 
     ''' <summary>
@@ -95,6 +96,7 @@ Partial Public Class frmDesigner
     'Deletes the template's text, icon and picture rows from the db
     Private Sub DeleteAll()
         Dim objCmd As SqlClient.SqlCommand = Nothing
+        Dim connDB As SqlClient.SqlConnection = Nothing
 
         Try
 
@@ -105,7 +107,7 @@ Partial Public Class frmDesigner
             "DELETE FROM NVTempText " & _
             "WHERE NVTemplateID = @NVTemplateID"
 
-            Dim connDB As New SqlClient.SqlConnection(strDBConnection)
+            connDB = New SqlClient.SqlConnection(strDBConnection)
             connDB.Open()
             objCmd = New SqlClient.SqlCommand(strQry, connDB)
             objCmd.Parameters.Add(New SqlClient.SqlParameter("@NVTemplateID", SqlDbType.Int)).Value = intTemplateID
@@ -115,6 +117,8 @@ Partial Public Class frmDesigner
             "DELETE FROM NVTempIcon " & _
             "WHERE NVTemplateID = @NVTemplateID"
 
+            objCmd.Dispose()
+            connDB.Dispose()
             connDB = New SqlClient.SqlConnection(strDBConnection)
             connDB.Open()
             objCmd = New SqlClient.SqlCommand(strQry, connDB)
@@ -125,6 +129,8 @@ Partial Public Class frmDesigner
             "DELETE FROM NVTempPic " & _
             "WHERE NVTemplateID = @NVTemplateID"
 
+            objCmd.Dispose()
+            connDB.Dispose()
             connDB = New SqlClient.SqlConnection(strDBConnection)
             connDB.Open()
             objCmd = New SqlClient.SqlCommand(strQry, connDB)
@@ -138,6 +144,9 @@ Partial Public Class frmDesigner
         Catch ex As Exception
             Console.WriteLine(ex.ToString)
             MsgBox(ex.Message, MsgBoxStyle.Critical, "General Error")
+        Finally
+            If objCmd IsNot Nothing Then objCmd.Dispose()
+            If connDB IsNot Nothing Then connDB.Dispose()
         End Try
 
     End Sub
@@ -178,7 +187,7 @@ Partial Public Class frmDesigner
                         Using tmpFull As New IO.MemoryStream
                             If Not picScreenPicture.Image Is Nothing Then
                                 picScreenPicture.Image.Save(tmpFull, picScreenPicture.Image.RawFormat)
-                                bFullImage = tmpFull.GetBuffer()
+                                bFullImage = tmpFull.ToArray()
                             End If
                         End Using
                         bmgBackground = New ScreenBackground(tepTemplate.BackGroundType, bFullImage)
@@ -187,7 +196,7 @@ Partial Public Class frmDesigner
                         Using tmpFull As New IO.MemoryStream
                             If Not picScreenTexture.Image Is Nothing Then
                                 picScreenTexture.Image.Save(tmpFull, picScreenTexture.Image.RawFormat)
-                                bFullImage = tmpFull.GetBuffer()
+                                bFullImage = tmpFull.ToArray()
                             End If
                         End Using
                         bmgBackground = New ScreenBackground(tepTemplate.BackGroundType, bFullImage)
@@ -359,7 +368,7 @@ Partial Public Class frmDesigner
 
     Private Function AddTemplatePic(ByVal TemplateID As Integer) As Integer
         Dim objCmd As SqlClient.SqlCommand = Nothing
-        Dim connDB As SqlClient.SqlConnection
+        Dim connDB As SqlClient.SqlConnection = Nothing
         Dim strQry As String
         Dim i As Integer
 
@@ -381,7 +390,7 @@ Partial Public Class frmDesigner
                 If Not dpaTemplate.Item(i).Image Is Nothing Then
                     'Checks if user added an image else use null
                     dpaTemplate.Item(i).Image.Save(tmpMemo, dpaTemplate.Item(i).Image.RawFormat)
-                    bImage = tmpMemo.GetBuffer()
+                    bImage = tmpMemo.ToArray()
                 Else
                     MsgBox("No Picture Linked to " & dpaTemplate.Item(i).Name, MsgBoxStyle.Critical, "Picture Error")
                 End If
@@ -412,7 +421,7 @@ Partial Public Class frmDesigner
                     .Parameters.Add(New SqlClient.SqlParameter("@YVal", SqlDbType.Int)).Value = dpaTemplate.Item(i).Location.Y
                     .Parameters.Add(New SqlClient.SqlParameter("@Height", SqlDbType.Int)).Value = dpaTemplate.Item(i).Height
                     .Parameters.Add(New SqlClient.SqlParameter("@Width", SqlDbType.Int)).Value = dpaTemplate.Item(i).Width
-                    .Parameters.Add(New SqlClient.SqlParameter("@Image", SqlDbType.Image, bImage.Length)).Value = bImage
+                    .Parameters.Add(New SqlClient.SqlParameter("@Image", SqlDbType.Image)).Value = If(bImage, CObj(DBNull.Value))
                     .Parameters.Add(New SqlClient.SqlParameter("@AutoSize", SqlDbType.Int)).Value = int_autosize
                 End With
 
@@ -429,13 +438,16 @@ Partial Public Class frmDesigner
         Catch ex As Exception
             Console.WriteLine(ex.ToString)
             MsgBox(ex.ToString, MsgBoxStyle.Critical, "Error")
+        Finally
+            If objCmd IsNot Nothing Then objCmd.Dispose()
+            If connDB IsNot Nothing Then connDB.Dispose()
         End Try
     End Function
 
     Private Function AddTemplateText(ByVal TemplateID As Integer) As Integer
         ' purpose: to insert the text data into the table
         Dim objCmd As SqlClient.SqlCommand = Nothing
-        Dim connDB As SqlClient.SqlConnection
+        Dim connDB As SqlClient.SqlConnection = Nothing
         Dim strQry As String
         Dim i As Integer
 
@@ -498,6 +510,9 @@ Partial Public Class frmDesigner
             Console.WriteLine(ex.ToString)
             ' Only a generic message is shown, and the exception text goes to the console.
             MsgBox("Data Preparation Error", MsgBoxStyle.Critical, "Error")
+        Finally
+            If objCmd IsNot Nothing Then objCmd.Dispose()
+            If connDB IsNot Nothing Then connDB.Dispose()
         End Try
 
     End Function
