@@ -128,7 +128,7 @@ Partial Public Class frmDesigner
             btnDeleteObject.Enabled = True
             btnCopyObject.Enabled = True
             btnTextFormula.Enabled = True
-            If lstObjects.SelectedIndex <> intSelectedIndex Then
+            If lstObjects.SelectedIndex <> intSelectedIndex OrElse lstPictures.SelectedIndex >= 0 Then
                 intSelectedIndex = lstObjects.SelectedIndex
                 ' Entry i of lstObjects belongs to doaTemplate(i), so the list and the array must
                 ' keep the same order.
@@ -184,6 +184,7 @@ Partial Public Class frmDesigner
                 lstPictures.SelectedIndex = -1
             End If
         Else
+            intSelectedIndex = -1
             btnDeleteObject.Enabled = False
             btnCopyObject.Enabled = False
             btnTextFormula.Enabled = False
@@ -215,7 +216,7 @@ Partial Public Class frmDesigner
             panPosition.Enabled = True
             btnPictureDelete.Enabled = True
             btnPictureSelect.Enabled = True
-            If lstPictures.SelectedIndex <> intSelectedIndex Then
+            If lstPictures.SelectedIndex <> intSelectedIndex OrElse lstObjects.SelectedIndex >= 0 Then
                 intSelectedIndex = lstPictures.SelectedIndex
                 ' Only Normal, StretchImage and CenterImage have combo entries, as 0, 1 and 2. Any
                 ' other mode, such as Zoom, shows as entry 0. If the combo was on another entry,
@@ -244,6 +245,7 @@ Partial Public Class frmDesigner
         Else
             ' Only the preview is cleared. The picture in dpaTemplate keeps its image.
             PictureShowSelPic.Image = Nothing
+            intSelectedIndex = -1
             btnPictureDelete.Enabled = False
             btnPictureSelect.Enabled = False
             If lstObjects.SelectedIndex = -1 Then
@@ -508,6 +510,7 @@ Partial Public Class frmDesigner
                 tepTemplate.ScreenSizeID = CType(cboScreenSize.Items.Item(cboScreenSize.SelectedIndex), DisplayItem).ID
                 viewMAXDrawing.PictureSize(strModule, strDBConnection, tepTemplate.ScreenSizeID, objBitmap, Rect)
                 Dim g As Graphics = Graphics.FromImage(objBitmap)
+                g.Dispose()
                 ' Normal size mode together with the editor sized to Rect shows the bitmap at one
                 ' screen pixel per pixel.
                 picEditor.SizeMode = PictureBoxSizeMode.Normal
