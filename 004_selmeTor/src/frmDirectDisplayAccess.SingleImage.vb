@@ -630,7 +630,11 @@ Partial Public Class frmDirectDisplayAccess
                     Try
                         With cmdCommand
                             .Parameters.Add(New SqlParameter("@DateTime_From", SqlDbType.DateTime, 8)).Value = datStart
-                            .Parameters.Add(New SqlParameter("@DateTime_To", SqlDbType.DateTime, 8)).Value = datEnd
+                            If Not datEnd = #12:00:00 AM# Then
+                                .Parameters.Add(New SqlParameter("@DateTime_To", SqlDbType.DateTime, 8)).Value = datEnd
+                            Else
+                                .Parameters.Add(New SqlParameter("@DateTime_To", SqlDbType.DateTime, 8)).Value = System.DBNull.Value
+                            End If
                             .Parameters.Add(New SqlParameter("@Status", SqlDbType.Char)).Value = 0
                             .Parameters.Add(New SqlParameter("@ID", SqlDbType.Int)).Value = intScheduleID
                         End With
@@ -652,7 +656,11 @@ Partial Public Class frmDirectDisplayAccess
                         With cmdCommand
                             .Parameters.Add(New SqlParameter("@NVTerminalID", SqlDbType.Int)).Value = intTerminalID
                             .Parameters.Add(New SqlParameter("@DateTime_From", SqlDbType.DateTime, 8)).Value = datStart
-                            .Parameters.Add(New SqlParameter("@DateTime_To", SqlDbType.DateTime, 8)).Value = datEnd
+                            If Not datEnd = #12:00:00 AM# Then
+                                .Parameters.Add(New SqlParameter("@DateTime_To", SqlDbType.DateTime, 8)).Value = datEnd
+                            Else
+                                .Parameters.Add(New SqlParameter("@DateTime_To", SqlDbType.DateTime, 8)).Value = System.DBNull.Value
+                            End If
                             .Parameters.Add(New SqlParameter("@Status", SqlDbType.Char)).Value = 0
                         End With
                         intNewScheduleID = cmdCommand.ExecuteScalar
