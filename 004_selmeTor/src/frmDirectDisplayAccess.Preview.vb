@@ -99,6 +99,7 @@ Partial Public Class frmDirectDisplayAccess
                 End Using
 
             End Using
+            Return True
 
         Catch ex As Exception
             Console.WriteLine(ex.ToString)
@@ -176,6 +177,7 @@ Partial Public Class frmDirectDisplayAccess
                 End Using
 
             End Using
+            Return True
 
         Catch ex As Exception
             Console.WriteLine(ex.ToString)
@@ -276,7 +278,7 @@ Partial Public Class frmDirectDisplayAccess
 
         'Create new Connection
         Dim serCommand As SqlCommand = Nothing
-        Dim serConnection As SqlConnection
+        Dim serConnection As SqlConnection = Nothing
         Dim serReader As SqlDataReader = Nothing
 
         Dim strSQL As String
@@ -338,6 +340,10 @@ Partial Public Class frmDirectDisplayAccess
         Catch ex As Exception
             Console.WriteLine(ex.ToString)
             MsgBox(ex.ToString, MsgBoxStyle.Critical, "General Error")
+        Finally
+            If serReader IsNot Nothing Then serReader.Close()
+            If serCommand IsNot Nothing Then serCommand.Dispose()
+            If serConnection IsNot Nothing Then serConnection.Dispose()
         End Try
 
     End Sub
@@ -346,7 +352,7 @@ Partial Public Class frmDirectDisplayAccess
 
         'Create new Connection
         Dim serCommand As SqlCommand = Nothing
-        Dim serConnection As SqlConnection
+        Dim serConnection As SqlConnection = Nothing
         Dim serReader As SqlDataReader = Nothing
 
         Dim strSQL As String
@@ -480,6 +486,10 @@ Partial Public Class frmDirectDisplayAccess
         Catch ex As Exception
             Console.WriteLine(ex.ToString)
             MsgBox(ex.ToString, MsgBoxStyle.Critical, "General Error")
+        Finally
+            If serReader IsNot Nothing Then serReader.Close()
+            If serCommand IsNot Nothing Then serCommand.Dispose()
+            If serConnection IsNot Nothing Then serConnection.Dispose()
         End Try
 
     End Sub
