@@ -157,6 +157,8 @@ Partial Public Class frmDirectDisplayAccess
 
         Catch ex As Exception
             MsgBox(ex.ToString, MsgBoxStyle.Critical, "General Error")
+            btnSaveMovie.Visible = True
+            btnSaveMovie.Enabled = True
 
         Finally
             Me.Cursor = Cursors.Default
@@ -306,7 +308,7 @@ Partial Public Class frmDirectDisplayAccess
 
     ''' <summary>
     ''' Inserts the NVMovies row, builds the terminal parameter XML for the terminal's protocol, and
-    ''' queues an NVFTPUpload row. Errors are shown and swallowed. The return value still reflects
+    ''' queues an NVFTPUpload row. Errors are shown and passed on to the caller. The return value reflects
     ''' only the hash lookup made before the insert.
     ''' </summary>
     Private Function AddMovie(ByVal intTerminalID As Integer) As Boolean
@@ -531,7 +533,7 @@ Partial Public Class frmDirectDisplayAccess
 
         Catch ex As Exception
             Console.WriteLine(ex.ToString)
-            MsgBox(ex.Message, MsgBoxStyle.Critical, "General Error")
+            Throw
 
         End Try
 
@@ -658,9 +660,9 @@ Partial Public Class frmDirectDisplayAccess
 
                     ' movie loop
                     If chkMovieLoop.Checked Then
-                        .Looping = False
-                    Else
                         .Looping = True
+                    Else
+                        .Looping = False
                     End If
 
                     ' sound
@@ -686,10 +688,10 @@ Partial Public Class frmDirectDisplayAccess
                             .ResolutionY = labResHorizontal.Text
                             .PositionX = labMoviePositionY.Text
                             .PositionY = CInt(labResHorizontal.Text) - CInt(labMovieWidth.Text) - CInt(labMoviePositionX.Text)
-                        Case 3
+                        Case MovieRotate.vmRotate90FlipNone
                             .ResolutionX = labResVertical.Text
                             .ResolutionY = labResHorizontal.Text
-                            .PositionX = (CInt(labResVertical.Text) - CInt(labMovieWidth.Text) - CInt(labMoviePositionY.Text))
+                            .PositionX = (CInt(labResVertical.Text) - CInt(labMovieHeight.Text) - CInt(labMoviePositionY.Text))
                             .PositionY = labMoviePositionX.Text
                         Case Else
                             .ResolutionX = labResHorizontal.Text
