@@ -53,7 +53,7 @@ Partial Public Class frmDirectDisplayAccess
     Private Sub ResetInfoBoardCounter(ByVal intInfoBoardID As Integer)
         Dim cmdToExecute As SqlCommand = Nothing
         Try
-            Dim cn As New SqlConnection(strDBConnection)
+            Using cn As New SqlConnection(strDBConnection)
             cn.Open()
             Dim intRecords As Integer
             Dim strSQL As String
@@ -67,6 +67,7 @@ Partial Public Class frmDirectDisplayAccess
             cn.Close()
             cmdToExecute.Dispose()
             cn.Dispose()
+            End Using
         Catch oExcept As Exception
             Console.WriteLine(oExcept.ToString)
             MsgBox(oExcept.ToString, MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, "General Error")
@@ -211,9 +212,9 @@ Partial Public Class frmDirectDisplayAccess
             btnRemoveSequence.Enabled = False
 
             Me.seqSequence.Remove(lsvSlideShow.SelectedIndices(0))
-            ' FocusedItem is expected to be the selected item, so the list loses the same entry
+            ' The selected item is removed, so the list loses the same entry
             ' that was removed from seqSequence by SelectedIndices(0).
-            Me.lsvSlideShow.FocusedItem.Remove()
+            Me.lsvSlideShow.SelectedItems(0).Remove()
 
             If Me.lsvSlideShow.Items.Count > 0 Then
 
@@ -275,7 +276,10 @@ Partial Public Class frmDirectDisplayAccess
             Me.Cursor = Cursors.Default
             Exit Sub
         Else
-            If Not IsValidForm() Then Exit Sub
+            If Not IsValidForm() Then
+                Me.Cursor = Cursors.Default
+                Exit Sub
+            End If
         End If
 
         ' Hidden so it cannot be clicked again while the save runs.
@@ -339,6 +343,8 @@ Partial Public Class frmDirectDisplayAccess
         Catch oExcept As Exception
             Console.WriteLine(oExcept.ToString)
             MsgBox(oExcept.Message, MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, "General Error")
+            btnSaveSequence.Visible = True
+            btnSaveSequence.Enabled = True
         Finally
             Me.Cursor = Cursors.Default
         End Try
@@ -347,8 +353,8 @@ Partial Public Class frmDirectDisplayAccess
 
     ''' <summary>
     ''' Writes a new NVSequences row, an optional schedule, the NVFTPUpload row pointing at both,
-    ''' and one NVImages row per image. Errors are shown here and not rethrown, so btnSaveSequence
-    ''' carries on with the task calls after a failed insert.
+    ''' and one NVImages row per image. Errors are rethrown, so btnSaveSequence reports them
+    ''' and skips the task calls after a failed insert.
     ''' </summary>
     Private Sub AddMultiImage(ByVal intTerminalID As Integer, ByVal strParameterXML As String)
 
@@ -363,6 +369,9 @@ Partial Public Class frmDirectDisplayAccess
 
             ' CreateSequence returns -1 if its insert fails.
             intSlideshowSequenceID = CreateSequence("ID:" & intTerminalID & " - Sequence Manual Entry", intTerminalID)
+            If intSlideshowSequenceID = -1 Then
+                Throw New Exception("The sequence could not be created.")
+            End If
 
             ' -1 means no terminal schedule. A schedule row is made only when disable-signage is
             ' checked, and it spans the same dates as the upload.
@@ -438,7 +447,7 @@ Partial Public Class frmDirectDisplayAccess
 
                     End With
 
-                    arrImage = objMemoryStream.GetBuffer
+                    arrImage = objMemoryStream.ToArray
                     objMemoryStream.Close()
 
                     strSQL = "insert "
@@ -471,7 +480,7 @@ Partial Public Class frmDirectDisplayAccess
 
         Catch oExcept As Exception
             Console.WriteLine(oExcept.ToString)
-            MsgBox(oExcept.Message, MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, "General Error")
+            Throw
         End Try
 
     End Sub
@@ -608,19 +617,20 @@ Partial Public Class frmDirectDisplayAccess
 
                     End With
 
-                    arrImage = objMemoryStream.GetBuffer
+                    arrImage = objMemoryStream.ToArray
                     objMemoryStream.Close()
 
                     strSQL = "insert "
                     strSQL += "into NVImages "
-                    strSQL += "(NVTerminalID, NVSequenceID, Image, Name, SequenceOrder) "
+                    strSQL += "(NVTerminalID, NVSequenceID, Type, Image, Name, SequenceOrder) "
                     strSQL += "values "
-                    strSQL += "(@NVTerminalID, @NVSequenceID, @Image, @Name, @SequenceOrder); "
+                    strSQL += "(@NVTerminalID, @NVSequenceID, @Type, @Image, @Name, @SequenceOrder); "
                     strSQL += "select ID from NVImages where ID = @@IDENTITY "
                     Using cmdToExecute As New SqlCommand(strSQL, cn)
                         With cmdToExecute
                             .Parameters.Add(New SqlParameter("@NVTerminalID", SqlDbType.BigInt)).Value = intTerminalID
                             .Parameters.Add(New SqlParameter("@NVSequenceID", SqlDbType.BigInt)).Value = intSequenceID
+                            .Parameters.Add(New SqlParameter("@Type", SqlDbType.Int)).Value = intImageType
                             .Parameters.Add(New SqlParameter("@Image", SqlDbType.Image)).Value = arrImage
                             .Parameters.Add(New SqlParameter("@Name", SqlDbType.NVarChar)).Value = Me.seqSequence.Item(i).Name
                             .Parameters.Add(New SqlParameter("@SequenceOrder", SqlDbType.BigInt)).Value = i
