@@ -41,10 +41,10 @@ Public Class frmDisplayOverview
         panTimeGrid.Dock = DockStyle.Fill
 
         ' Set default value
-        DateSelected.Value = Now
-
         ' Retrieve require information from config table
         ReadConfig()
+
+        DateSelected.Value = Now
 
         ' Initialise the Flex Grid Control
         GridActivity.AllowEditing = False
@@ -218,12 +218,12 @@ Public Class frmDisplayOverview
             For intSlot = 0 To 23
                 Dim labelTime As New Label
                 With labelTime
-                    .Name = (fg * (intSlot + 1)).ToString
+                    .Name = ((fg - 1) * 24 + intSlot + 1).ToString
                     .Height = 20
                     .Width = intCellWidth
                     .Top = fg * .Height
                     .Left = but.Width + (intSlot * intCellWidth)
-                    .Tag = fg * (intSlot + 1) 'mapping to database id
+                    .Tag = (fg - 1) * 24 + intSlot + 1 'mapping to database id
                     .Parent = panTimeGrid
                     .Text = intSlot.ToString
                     .Font = New Font("Tahoma", 8, FontStyle.Regular)
@@ -243,6 +243,7 @@ Public Class frmDisplayOverview
         For fg = 1 To panTimeGrid.Width - intCellWidth Step intCellWidth
             e.Graphics.DrawLine(lpen, fg + intRowPadding, 15, fg + intRowPadding, panTimeGrid.Height)
         Next
+        lpen.Dispose()
         lpen = New Drawing.Pen(Color.FromArgb(63, 0, 0, 0))
 
         ' Fainter lines sit half a cell earlier, marking the half-hour within each hour.
@@ -254,6 +255,7 @@ Public Class frmDisplayOverview
             Dim dptext As Drawing.Brush
             Dim drect As RectangleF
             Dim intStringPosition As Integer
+            lpen.Dispose()
             lpen = New Drawing.Pen(Color.FromArgb(255, 0, 0, 0))
             dptext = New SolidBrush(Color.FromArgb(255, 0, 0, 0))
             intStringPosition = fg * intCellWidth + intRowPadding + 1
@@ -261,9 +263,13 @@ Public Class frmDisplayOverview
             drect = New RectangleF(intStringPosition, 0, intCellWidth, 25)
             ' Captions are zero-padded to two digits, e.g. 9 gives "09".
             e.Graphics.DrawString(Strings.Right("0" & fg.ToString, 2), f, dptext, drect, stf)
+            dptext.Dispose()
         Next
 
         collctls = panTimeGrid.Controls
+        lpen.Dispose()
+        f.Dispose()
+        g.Dispose()
     End Sub
 
     Private Sub butRoom_click(ByVal sender As Object, ByVal e As EventArgs)
