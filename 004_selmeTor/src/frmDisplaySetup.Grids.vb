@@ -320,7 +320,7 @@ Partial Public Class frmDisplaySetup
 
     ''' <summary>
     ''' Inserts a new NVTerminal row from the form, then writes its rooms and groups. Any exception
-    ''' is only logged, and the room and group writes are then skipped.
+    ''' is logged and passed on to the caller, and the room and group writes are then skipped.
     ''' </summary>
     Private Sub AddDisplay()
 
@@ -446,6 +446,7 @@ Partial Public Class frmDisplaySetup
         Catch ex As Exception
             Console.WriteLine(ex.ToString)
             frmMain.LogMessage("ERROR > " & ex.ToString())
+            Throw
         End Try
 
     End Sub
@@ -601,6 +602,7 @@ Partial Public Class frmDisplaySetup
         Catch ex As Exception
             Console.WriteLine(ex.ToString)
             frmMain.LogMessage("ERROR > " & ex.ToString())
+            Throw
         End Try
 
     End Sub

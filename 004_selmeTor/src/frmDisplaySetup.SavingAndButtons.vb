@@ -801,13 +801,18 @@ Partial Public Class frmDisplaySetup
         End If
 
         ' The comparison is case-sensitive. Any Mode other than exactly "Add", including
-        ' "update", saves as an update.
-        If Mode = "Add" Then
-            AddDisplay()
-        Else
-            UpdateDisplay()
+        ' "update", saves as an update. A failed save is shown and keeps the edits.
+        Try
+            If Mode = "Add" Then
+                AddDisplay()
+            Else
+                UpdateDisplay()
 
-        End If
+            End If
+        Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Critical, "General Error")
+            Exit Sub
+        End Try
         ' The list and combo are refreshed after either save path, and the changed flag is
         ' cleared.
         FillDisplayListview()

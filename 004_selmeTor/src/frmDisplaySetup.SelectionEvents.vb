@@ -261,19 +261,25 @@ Partial Public Class frmDisplaySetup
 
     Private Function SaveDataFirst() As Boolean
 
-        ' Yes saves through AddDisplay or UpdateDisplay depending on Mode. No drops the edits.
-        ' Either answer clears bolChanged and returns True so the caller goes on. Only Cancel
-        ' returns False.
+        ' Yes checks the form and saves through AddDisplay or UpdateDisplay depending on Mode. No
+        ' drops the edits. Either answer clears bolChanged and returns True so the caller goes on.
+        ' Cancel, a form that fails the check and a failed save return False.
         Select Case MsgBox("Do you want to save the changes?", vbYesNoCancel, "belvaRa Director")
 
             Case MsgBoxResult.Yes
 
+                If Not IsValidForm() Then Return False
                 'save changes
-                If Mode = "Add" Then
-                    AddDisplay()
-                Else
-                    UpdateDisplay()
-                End If
+                Try
+                    If Mode = "Add" Then
+                        AddDisplay()
+                    Else
+                        UpdateDisplay()
+                    End If
+                Catch ex As Exception
+                    MsgBox(ex.Message, MsgBoxStyle.Critical, "General Error")
+                    Return False
+                End Try
                 bolChanged = False
                 Return True
 
