@@ -468,7 +468,9 @@ Public Class frmEventOverview
         ' Activity : Handle selection changed in Grid
 
         If GridActivity.Rows.Count > 1 Then
+            Dim imgOld As Image = picPreview.Image
             picPreview.Image = Nothing
+            If Not imgOld Is Nothing Then imgOld.Dispose()
             panStatusLEDColor.BackColor = Color.FromKnownColor(KnownColor.Control)
 
             labEventTimeFrom.Text = ""
@@ -904,9 +906,10 @@ Public Class frmEventOverview
     Private Sub BuildDisplays()
 
         ' Activity : build displays
+        Dim frmWait As frmPleaseWait = Nothing
         Try
 
-            Dim frmWait As New frmPleaseWait
+            frmWait = New frmPleaseWait
             frmWait.StartPosition = FormStartPosition.CenterScreen
             Dim Displays As New talvaTix.belvaRaScreen.Displays(frmMain.bolLicenseValid, frmMain.strDoNotShow, frmMain.bolShowNextEvent, frmMain.intPreStart, frmMain.intPostEnd, frmMain.intQuality, frmMain.intBrightness, frmMain.viewMAXModule, frmMain.dblDefaultStartTime, frmMain.dblDefaultEndTime, strDBConnection)
 
@@ -935,6 +938,9 @@ Public Class frmEventOverview
 
         Catch Ex As Exception
             Console.WriteLine(Ex.ToString)
+            frmMain.LogMessage("ERROR > " & Ex.ToString)
+            If Not frmWait Is Nothing Then frmWait.Close()
+            MsgBox(Ex.Message, MsgBoxStyle.Critical, "General Error")
         End Try
 
     End Sub
