@@ -115,6 +115,7 @@ Public Class frmLogViewer
             End Using
         Catch ex As Exception
             Console.WriteLine(ex.ToString)
+            MessageBox.Show("The old log entries could not be deleted." & Chr(13) & Chr(10) & ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
