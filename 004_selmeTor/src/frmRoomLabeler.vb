@@ -27,6 +27,7 @@ Public Class frmRoomLabeler
     Private intResHorizontal As Integer 'resolution horizontal of last image streamed to room
     Private intResVertical As Integer 'resolution vertical of last image streamed to room
     Private intRotate As Integer 'rotate value of last image streamed to room
+    Private bolSaveFailed As Boolean = False '* set, if the last UpdateRoom did not store the data
     ''' <summary>
     ''' Field initializers run when the form is constructed, so these hold frmMain's values from
     ''' that moment.
@@ -43,7 +44,7 @@ Public Class frmRoomLabeler
 #Region " Windows Form Designer generated code "
 
     ''' <summary>
-    ''' Returns False only on Cancel. Yes saves first and No discards. Both clear btnSave so a later
+    ''' Returns False on Cancel or when saving fails. Yes saves first and No discards. Both clear btnSave so a later
     ''' close does not ask again. It does not check btnSave.Enabled itself.
     ''' </summary>
     Public Function SaveDataFirst() As Boolean
@@ -56,6 +57,7 @@ Public Class frmRoomLabeler
             Return False
         ElseIf answer = MsgBoxResult.Yes Then
             UpdateRoom()
+            If bolSaveFailed Then Return False
         End If
         btnSave.Enabled = False
         Return True
@@ -63,6 +65,7 @@ Public Class frmRoomLabeler
 
     Private Sub btnStaticImageRemove_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnStaticImageRemove.Click
         picStaticImage.Image = Nothing
+        btnSave.Enabled = True
     End Sub
 #End Region
 
@@ -151,6 +154,7 @@ Public Class frmRoomLabeler
                 Exit Sub
             ElseIf answer = MsgBoxResult.Yes Then
                 btnSave_Click(sender, e)
+                If bolSaveFailed Then Exit Sub
             End If
         End If
         Me.Close()
@@ -158,7 +162,7 @@ Public Class frmRoomLabeler
 
     Private Sub btnSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSave.Click
         UpdateRoom()
-        btnSave.Enabled = False
+        If Not bolSaveFailed Then btnSave.Enabled = False
     End Sub
 
     Private Sub btnStaticImageLoad_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnStaticImageLoad.Click
@@ -170,7 +174,11 @@ Public Class frmRoomLabeler
         End With
         If OpenFileDialog1.ShowDialog() = Windows.Forms.DialogResult.OK Then
             btnSave.Enabled = True
-            picStaticImage.Image = Image.FromFile(OpenFileDialog1.FileName)
+            Dim imgOld As Image = picStaticImage.Image
+            Using imgFile As Image = Image.FromFile(OpenFileDialog1.FileName)
+                picStaticImage.Image = New Bitmap(imgFile)
+            End Using
+            If imgOld IsNot Nothing Then imgOld.Dispose()
         End If
     End Sub
 
@@ -318,6 +326,7 @@ Handles txtStaticField1.TextChanged, txtStaticField2.TextChanged, txtStaticField
         ' Texts are saved through parameters exactly as entered, so an empty box stores an empty
         ' string, not NULL. PrepareStr is not used here.
         Dim bytArrayImage As Byte() = Nothing
+        bolSaveFailed = False
         Try
             Dim strSQL As String
 
@@ -347,7 +356,7 @@ Handles txtStaticField1.TextChanged, txtStaticField2.TextChanged, txtStaticField
                             Using mstImage As MemoryStream = New MemoryStream
                                 picStaticImage.Invalidate()
                                 picStaticImage.Image.Save(mstImage, System.Drawing.Imaging.ImageFormat.Png)
-                                bytArrayImage = mstImage.GetBuffer()
+                                bytArrayImage = mstImage.ToArray()
                                 .Parameters.Add(New SqlParameter("@StaticImage", SqlDbType.Image, bytArrayImage.Length)).Value = bytArrayImage
                             End Using
                         Else
@@ -360,6 +369,7 @@ Handles txtStaticField1.TextChanged, txtStaticField2.TextChanged, txtStaticField
                 End Using
             End Using
         Catch ex As Exception
+            bolSaveFailed = True
             Console.WriteLine(ex.ToString)
             MsgBox(ex.ToString, MsgBoxStyle.Critical, "General Error")
         End Try
@@ -540,6 +550,7 @@ Handles txtStaticField1.TextChanged, txtStaticField2.TextChanged, txtStaticField
                 Dim mstImage = New MemoryStream(bytArrayImage)
                 '* get rotate property from type sql field is string while property is integer
                 intRotate = CInt(drSQL("Rotate"))
+                Me.intRotate = intRotate
                 '* get resolution values 
                 Me.intResHorizontal = CInt(drSQL("Res_Horizontal"))
                 Me.intResVertical = CInt(drSQL("Res_Vertical"))
