@@ -6,6 +6,7 @@ Public Class frmRoomSetup
     Dim bolChanged As Boolean
     Dim HasConnected As Boolean = False
     Dim intTemplateID As Integer = 0
+    Dim bolSaveFailed As Boolean = False
     ''' <summary>
     ''' The connection string is taken from frmMain once, when the form is created.
     ''' </summary>
@@ -95,7 +96,7 @@ Public Class frmRoomSetup
         txtStaticField3.Text = ""
         txtStaticField4.Text = ""
         txtStaticField5.Text = ""
-        picStaticImage.Image = Nothing
+        SetStaticImage(Nothing)
         chkHide.Checked = False
         chkMultiOccupancy.Checked = False
 
@@ -280,7 +281,7 @@ Public Class frmRoomSetup
                                 ' The image is always stored as PNG, whatever format it was loaded
                                 ' in.
                                 picStaticImage.Image.Save(ms, System.Drawing.Imaging.ImageFormat.Png)
-                                imagebytes = ms.GetBuffer()
+                                imagebytes = ms.ToArray()
 
                                 .Parameters.Add(New SqlParameter("@StaticImage", SqlDbType.Image, imagebytes.Length)).Value = imagebytes
                             End Using
@@ -297,11 +298,13 @@ Public Class frmRoomSetup
             End Using
 
 
-            ' On failure the form is not cleared and the error goes only to the log.
+            ' On failure the form is not cleared and the error is shown.
             ClearForm()
         Catch ex As Exception
             Console.WriteLine(ex.ToString)
             LogMessage("ERROR > " + ex.ToString)
+            bolSaveFailed = True
+            MsgBox(ex.ToString, MsgBoxStyle.Critical, "General Error")
         End Try
     End Sub
 
@@ -369,7 +372,7 @@ Public Class frmRoomSetup
                             Using ms As New MemoryStream()
                                 picStaticImage.Invalidate()
                                 picStaticImage.Image.Save(ms, System.Drawing.Imaging.ImageFormat.Png)
-                                imagebytes = ms.GetBuffer()
+                                imagebytes = ms.ToArray()
 
                                 .Parameters.Add(New SqlParameter("@StaticImage", SqlDbType.Image, imagebytes.Length)).Value = imagebytes
                             End Using
@@ -386,6 +389,8 @@ Public Class frmRoomSetup
             ClearForm()
         Catch ex As Exception
             Console.WriteLine(ex.ToString)
+            bolSaveFailed = True
+            MsgBox(ex.ToString, MsgBoxStyle.Critical, "General Error")
         End Try
     End Sub
 
@@ -395,11 +400,13 @@ Public Class frmRoomSetup
 
         cmdCommand = Nothing
 
-        ' Each statement below runs on its own. If a later one fails, the earlier changes stay in
-        ' place and the error only goes to the console.
+        Dim trnDelete As SqlTransaction = Nothing
+        ' The statements below run in one transaction. If a later one fails, the earlier changes
+        ' are rolled back and the error is shown.
         Try
             cntConnection.ConnectionString = strDBConnection
             cntConnection.Open()
+            trnDelete = cntConnection.BeginTransaction()
             Dim RecordsAffected As Integer
 
             'set the room field to 0 in any terminals with the room we are deleting
@@ -411,7 +418,7 @@ Public Class frmRoomSetup
             ' throws here, and the Catch handles it.
             sqlSQL &= "where NVRoomID = " & CInt(txtBID.Text)
 
-            cmdCommand = New SqlCommand(sqlSQL, cntConnection)
+            cmdCommand = New SqlCommand(sqlSQL, cntConnection, trnDelete)
             cmdCommand.ExecuteScalar()
 
             'delele images
@@ -421,29 +428,30 @@ Public Class frmRoomSetup
             sqlSQL &= "from NVImages inner join NVInfoBoard "
             sqlSQL &= "on NVImages.NVInfoBoardID = NVInfoBoard.ID "
             sqlSQL &= "where NVInfoBoard.NVRoomID = " & CInt(txtBID.Text) & " "
-            cmdCommand = New SqlCommand(sqlSQL, cntConnection)
+            cmdCommand = New SqlCommand(sqlSQL, cntConnection, trnDelete)
             RecordsAffected = cmdCommand.ExecuteNonQuery()
 
             'delete Infoboards
             sqlSQL = "delete "
             sqlSQL &= "from NVInfoBoard "
             sqlSQL &= "where NVroomID = " & CInt(txtBID.Text)
-            cmdCommand = New SqlCommand(sqlSQL, cntConnection)
+            cmdCommand = New SqlCommand(sqlSQL, cntConnection, trnDelete)
             RecordsAffected = cmdCommand.ExecuteNonQuery()
 
             'delete from NVTermiRoom 
             sqlSQL = "delete "
             sqlSQL &= "from NVTermiRoom "
             sqlSQL &= "where NVRoomID = " & CInt(txtBID.Text)
-            cmdCommand = New SqlCommand(sqlSQL, cntConnection)
+            cmdCommand = New SqlCommand(sqlSQL, cntConnection, trnDelete)
             RecordsAffected = cmdCommand.ExecuteNonQuery()
 
             'delete form NVRoom
             sqlSQL = "delete "
             sqlSQL &= "from NVroom "
             sqlSQL &= "where ID = " & CInt(txtBID.Text)
-            cmdCommand = New SqlCommand(sqlSQL, cntConnection)
+            cmdCommand = New SqlCommand(sqlSQL, cntConnection, trnDelete)
             RecordsAffected = cmdCommand.ExecuteNonQuery()
+            trnDelete.Commit()
 
             ' Only the final NVroom delete is checked. A count of 0 means no room had this ID.
             If RecordsAffected <> 1 Then
@@ -455,6 +463,8 @@ Public Class frmRoomSetup
             cmdCommand.Dispose()
         Catch ex As Exception
             Console.WriteLine(ex.ToString)
+            If trnDelete IsNot Nothing AndAlso trnDelete.Connection IsNot Nothing Then trnDelete.Rollback()
+            MsgBox(ex.ToString, MsgBoxStyle.Critical, "General Error")
         Finally
             'cleaup objects
             If Not cmdCommand Is Nothing Then cmdCommand.Dispose()
@@ -531,14 +541,16 @@ Public Class frmRoomSetup
                 txtStaticField3.Text = drdData.Item("StaticField3").ToString
                 txtStaticField4.Text = drdData.Item("StaticField4").ToString
                 txtStaticField5.Text = drdData.Item("StaticField5").ToString
-                picStaticImage.Image = Nothing
+                SetStaticImage(Nothing)
                 If Not IsDBNull(drdData.Item("StaticImage")) Then
                     Dim bytes As Byte() = CType(drdData.Item("StaticImage"), Byte())
                     Using ms As New MemoryStream(bytes)
                         ' Image.FromStream needs its stream to stay open for the life of the
                         ' image, so the picture is copied into a new Bitmap. That lets the
                         ' MemoryStream be disposed at End Using.
-                        picStaticImage.Image = New Bitmap(System.Drawing.Image.FromStream(ms))
+                        Using img As System.Drawing.Image = System.Drawing.Image.FromStream(ms)
+                            SetStaticImage(New Bitmap(img))
+                        End Using
                         picStaticImage.Invalidate()
 
                     End Using
@@ -603,7 +615,7 @@ Public Class frmRoomSetup
     End Sub
 
     Private Sub btnNew_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnNew.Click
-        ' SaveDataFirst returns False only on Cancel.
+        ' SaveDataFirst returns False on Cancel or when the save does not succeed.
         If bolChanged AndAlso (Not SaveDataFirst()) Then Return
         ClearForm()
         EnableFields(True)
@@ -628,11 +640,13 @@ Public Class frmRoomSetup
             Exit Sub
         End If
 
+        bolSaveFailed = False
         If Mode = "Add" Then
             AddRoom()
         Else
             UpdateRoom()
         End If
+        If bolSaveFailed Then Exit Sub
 
         btnNew.Enabled = True
         FillRoomListview()
@@ -691,14 +705,17 @@ Public Class frmRoomSetup
     Public Function SaveDataFirst() As Boolean
         Dim intChoice As MsgBoxResult
         intChoice = MsgBox("Do you want to save the changes?", MsgBoxStyle.YesNoCancel, "belvaRa Director")
-        ' Cancel is the only answer that returns False, and the caller then aborts.
+        ' Cancel, or a save that does not succeed, returns False, and the caller then aborts.
         If intChoice = MsgBoxResult.Cancel Then Return False
         If intChoice = MsgBoxResult.Yes Then
+            If Not IsValidForm() Then Return False
+            bolSaveFailed = False
             If Mode = "Add" Then
                 AddRoom()
             Else
                 UpdateRoom()
             End If
+            If bolSaveFailed Then Return False
         End If
 
         ' This also runs after "No", so the unsaved edits are dropped and the caller goes on.
@@ -711,7 +728,10 @@ Public Class frmRoomSetup
             Dim intChoice As MsgBoxResult
             intChoice = MsgBox("Do you want to save the changes?", MsgBoxStyle.YesNoCancel, "belvaRa Director")
             If intChoice = MsgBoxResult.Cancel Then Exit Sub
-            If intChoice = MsgBoxResult.Yes Then Call btnSave_Click(sender, e)
+            If intChoice = MsgBoxResult.Yes Then
+                Call btnSave_Click(sender, e)
+                If bolChanged Then Exit Sub
+            End If
         End If
         Me.Close()
     End Sub
@@ -733,12 +753,20 @@ Public Class frmRoomSetup
         End With
 
         If OpenFileDialog1.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-            ' Image.FromFile keeps the file locked until the image is disposed.
-            picStaticImage.Image = System.Drawing.Image.FromFile(OpenFileDialog1.FileName)
+            ' The file is copied into a new Bitmap, so it is not kept locked.
+            Using img As System.Drawing.Image = System.Drawing.Image.FromFile(OpenFileDialog1.FileName)
+                SetStaticImage(New Bitmap(img))
+            End Using
         End If
     End Sub
 
     Private Sub btnStaticImageRemove_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnStaticImageRemove.Click
-        picStaticImage.Image = Nothing
+        SetStaticImage(Nothing)
+    End Sub
+
+    Private Sub SetStaticImage(ByVal imgNew As System.Drawing.Image)
+        Dim imgOld As System.Drawing.Image = picStaticImage.Image
+        picStaticImage.Image = imgNew
+        If imgOld IsNot Nothing Then imgOld.Dispose()
     End Sub
 End Class

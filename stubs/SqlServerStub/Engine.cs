@@ -56,6 +56,8 @@ namespace SqlServerStub
         }
 
         // ---------------- entry points ----------------
+        public void Transaction(string verb) => Exec(verb);
+
         public void RunBatch(string sql, Dictionary<string, object> vars, IResults o)
         {
             var c = new Ctx { Vars = vars, Out = o };

@@ -67,6 +67,7 @@ namespace SqlServerStub
                         case 0x10: Login(msg); break;
                         case 0x01: Batch(msg); break;
                         case 0x03: Rpc(msg); break;
+                        case 0x0E: Transaction(msg); break;
                         case 0x06: WriteDone(0xFD, 0x20, 0, 0); Flush(); break;
                         default: Console.Error.WriteLine("TDS: unknown packet type " + type); return;
                     }
@@ -269,6 +270,21 @@ namespace SqlServerStub
             try
             {
                 engine.RunBatch(sql, new Dictionary<string, object>(StringComparer.OrdinalIgnoreCase), this);
+                WriteDone(0xFD, 0, 0, 0);
+            }
+            catch (Exception e) { Fail(e, 0xFD); }
+            Flush();
+        }
+
+        // Transaction manager request of SqlConnection.BeginTransaction (5), Commit (7) and Rollback (8), run as SQLite's own transaction.
+        void Transaction(byte[] m)
+        {
+            int req = BitConverter.ToUInt16(m, SkipHeaders(m));
+            try
+            {
+                engine.Transaction(req == 5 ? "BEGIN" : req == 7 ? "COMMIT" : "ROLLBACK");
+                B(0xE3); U16(1 + 1 + 8 + 1); B(req == 5 ? 8 : req == 7 ? 9 : 10);
+                if (req == 5) { B(8); I64(1); B(0); } else { B(0); B(8); I64(1); }
                 WriteDone(0xFD, 0, 0, 0);
             }
             catch (Exception e) { Fail(e, 0xFD); }
