@@ -1,6 +1,7 @@
 Imports System.ComponentModel
 Imports System.Data.SqlClient
 Imports System.IO
+Imports System.Text.RegularExpressions
 Imports Microsoft.Win32
 
 Public Class frmStart
@@ -10,6 +11,7 @@ Public Class frmStart
     Private intStartPhase As Integer = 0
     Private intWaitTimer As Integer = 0
     Private strDBConnection As String = ""
+    Private bolUpdateFailed As Boolean = False
 
     Private WithEvents bgwCheckDB As BackgroundWorker = New BackgroundWorker()
 
@@ -54,10 +56,11 @@ Public Class frmStart
             objRegKey.Close()
 
             'read connection string and fill textboxes
-            txtServer.Text = (Strings.Left(Mid(strDBConnection, InStr(strDBConnection, "Server=", CompareMethod.Text) + 7, Len(strDBConnection)), InStr(Mid(strDBConnection, InStr(strDBConnection, "Server=", CompareMethod.Text) + 7, Len(strDBConnection)), ";", CompareMethod.Text) - 1))
-            txtDatabase.Text = (Strings.Left(Mid(strDBConnection, InStr(strDBConnection, "Database=", CompareMethod.Text) + 9, Len(strDBConnection)), InStr(Mid(strDBConnection, InStr(strDBConnection, "Database=", CompareMethod.Text) + 9, Len(strDBConnection)), ";", CompareMethod.Text) - 1))
-            txtUser.Text = (Strings.Left(Mid(strDBConnection, InStr(strDBConnection, "User ID=", CompareMethod.Text) + 8, Len(strDBConnection)), InStr(Mid(strDBConnection, InStr(strDBConnection, "User ID", CompareMethod.Text) + 8, Len(strDBConnection)), ";", CompareMethod.Text) - 1))
-            txtPassword.Text = (Strings.Left(Mid(strDBConnection, InStr(strDBConnection, "Password=", CompareMethod.Text) + 9, Len(strDBConnection)), InStr(Mid(strDBConnection, InStr(strDBConnection, "Password", CompareMethod.Text) + 9, Len(strDBConnection)), ";", CompareMethod.Text) - 1))
+            Dim objConnBuilder As New SqlConnectionStringBuilder(strDBConnection)
+            txtServer.Text = objConnBuilder.DataSource
+            txtDatabase.Text = objConnBuilder.InitialCatalog
+            txtUser.Text = objConnBuilder.UserID
+            txtPassword.Text = objConnBuilder.Password
 
         Catch ex As Exception
             Console.WriteLine(ex.ToString)
@@ -114,15 +117,19 @@ Public Class frmStart
 
                 ' Versions are compared as integers with the dots removed, e.g. "2.05" becomes
                 ' 205. An empty current version always runs the update. An empty update version
-                ' makes CInt throw, and the outer Catch then leaves the start phase unchanged.
-                If strCurrentVersion = "" OrElse CInt(Replace(strCurrentVersion, ".", "")) < CInt(Replace(strNewVersion, ".", "")) Then
+                ' otherwise skips the update.
+                If strCurrentVersion = "" OrElse (strNewVersion <> "" AndAlso CInt(Replace(strCurrentVersion, ".", "")) < CInt(Replace(strNewVersion, ".", ""))) Then
                     'update version or no version
                     txtUpdate.Text += "> updating Database structure  ."
                     timWaiting.Enabled = True
                     ExecuteUpdates(strSQLUpdate)
                     timWaiting.Enabled = False
                     txtUpdate.Text += vbCrLf
-                    txtUpdate.Text += "> database version is now: " + strNewVersion + vbCrLf
+                    If bolUpdateFailed Then
+                        txtUpdate.Text += "> database update failed" + vbCrLf
+                    Else
+                        txtUpdate.Text += "> database version is now: " + strNewVersion + vbCrLf
+                    End If
                 Else
                     'nothing changed
                     txtUpdate.Text += "> database version OK" + vbCrLf
@@ -254,6 +261,7 @@ Public Class frmStart
 
         Try
             intStartPos = InStr(strSQLUpdate, strStartString, CompareMethod.Text)
+            If intStartPos = 0 Then Return ""
             ' InStr is 1-based; for "SET [Version] = '2.05'" the text between the quotes, "2.05",
             ' is returned.
             intEndPos = InStr(intStartPos + Len(strStartString), strSQLUpdate, "'", CompareMethod.Text)
@@ -267,32 +275,34 @@ Public Class frmStart
     End Function
 
     Private Sub ExecuteUpdates(ByVal strUpdateSQL As String)
+        bolUpdateFailed = False
         Try
             Using oConnection As New SqlConnection(strDBConnection)
                 oConnection.Open()
 
-                ' GO is not T-SQL, so the script is sent batch by batch. Split is case-sensitive,
-                ' so only a lowercase "go" directly followed by CR separates batches.
-                Dim tsqlLines As String() = strUpdateSQL.Split(New String() {"go" & vbCr}, StringSplitOptions.RemoveEmptyEntries)
+                ' GO is not T-SQL, so the script is sent batch by batch. A line holding only GO,
+                ' in any case, separates batches.
+                Dim tsqlLines As String() = Regex.Split(strUpdateSQL, "^\s*go\s*$", RegexOptions.IgnoreCase Or RegexOptions.Multiline)
                 For Each line As String In tsqlLines
+                    If line.Trim() = "" Then Continue For
                     Try
                         Using oCommand As New SqlCommand(line, oConnection)
                             oCommand.CommandText = line
                             oCommand.ExecuteNonQuery()
                         End Using
                     Catch ex As Exception
-                        ' A failing batch never stops the run; it is logged only when "UPDATE"
-                        ' appears after its first character.
-                        If InStr(line, "UPDATE") > 1 Then
-                            Console.WriteLine(line)
-                            Console.WriteLine(ex.ToString)
-                        End If
+                        ' A failing batch never stops the run; it is logged and marks the
+                        ' update as failed.
+                        bolUpdateFailed = True
+                        Console.WriteLine(line)
+                        Console.WriteLine(ex.ToString)
                     End Try
                     ' Keeps the dots and the window repainting between batches.
                     Application.DoEvents()
                 Next
             End Using
         Catch ex As Exception
+            bolUpdateFailed = True
             Console.WriteLine(ex.ToString)
         End Try
     End Sub
@@ -307,7 +317,14 @@ Public Class frmStart
         panInput.Enabled = False
         ' Built in the same key order and format that Load parses, so the saved string fills the
         ' boxes again on the next start.
-        strDBConnection = "Server=" + txtServer.Text + ";Database=" + txtDatabase.Text + ";User ID=" + txtUser.Text + ";Password=" + txtPassword.Text + ";"
+        strDBConnection = "Server=" + QuoteConnValue(txtServer.Text.Trim()) + ";Database=" + QuoteConnValue(txtDatabase.Text.Trim()) + ";User ID=" + QuoteConnValue(txtUser.Text.Trim()) + ";Password=" + QuoteConnValue(txtPassword.Text) + ";"
         ExecuteStartTasks()
     End Sub
+
+    Private Function QuoteConnValue(ByVal strValue As String) As String
+        If strValue.IndexOfAny(New Char() {";"c, "="c, """"c, "'"c}) < 0 AndAlso strValue = strValue.Trim() Then
+            Return strValue
+        End If
+        Return """" + strValue.Replace("""", """""") + """"
+    End Function
 End Class
