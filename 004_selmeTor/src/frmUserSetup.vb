@@ -161,6 +161,12 @@ Public Class frmUserSetup
             ClearForm()
         Catch ex As Exception
             MsgBox(ex.ToString, MsgBoxStyle.Critical, "General Error")
+        Finally
+            If Not cmd Is Nothing Then cmd.Dispose()
+            If Not cnn Is Nothing Then
+                If cnn.State <> ConnectionState.Closed Then cnn.Close()
+                cnn.Dispose()
+            End If
         End Try
     End Sub
     Private Sub UpdateUser()
@@ -250,7 +256,7 @@ Public Class frmUserSetup
         '               entry in the listview
 
         Dim cmd As SqlCommand = Nothing
-        Dim cnn As SqlConnection
+        Dim cnn As SqlConnection = Nothing
         Dim rdr As SqlDataReader = Nothing
         Dim strSQL As String
 
@@ -315,6 +321,15 @@ Public Class frmUserSetup
             bolChanged = False
         Catch ex As Exception
             MsgBox(ex.ToString, MsgBoxStyle.Critical, "General Error")
+        Finally
+            If Not rdr Is Nothing AndAlso Not rdr.IsClosed Then
+                rdr.Close()
+            End If
+            If Not cmd Is Nothing Then cmd.Dispose()
+            If Not cnn Is Nothing Then
+                If cnn.State <> ConnectionState.Closed Then cnn.Close()
+                cnn.Dispose()
+            End If
         End Try
     End Sub
     Private Sub FindItemByID(ByVal cboCombo As ComboBox, ByVal intID As Integer)
@@ -415,7 +430,7 @@ Public Class frmUserSetup
     Private Function IsValidForm() As Boolean
         '   Purpose:    This function checks the required fields and returns a boolean
 
-        If txtUserName.Text = "" Then
+        If txtUserName.Text.Trim = "" Then
             MsgBox("Please enter a valid value for each field.", _
             MsgBoxStyle.Exclamation, Me.Text)
             Return False
@@ -451,6 +466,7 @@ Public Class frmUserSetup
         End If
 
         If ret = MsgBoxResult.Yes Then
+            If Not IsValidForm() Then Return False
             If Mode = "Add" Then
                 AddUser()
             Else
@@ -470,8 +486,9 @@ Public Class frmUserSetup
                 Exit Sub
             End If
             If ret = MsgBoxResult.Yes Then
-                ' If validation fails inside btnSave_Click, the form still closes below.
+                ' If validation fails inside btnSave_Click, the form stays open.
                 btnSave_Click(sender, e)
+                If bolChanged Then Exit Sub
             End If
         End If
         Me.Close()
@@ -482,6 +499,10 @@ Public Class frmUserSetup
         Else
             btnSave.Enabled = True
         End If
+        bolChanged = True
+    End Sub
+    Private Sub chkLocked_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkLocked.CheckedChanged
+        bolChanged = True
     End Sub
     ''' <summary>
     ''' CheckedChanged also fires when a button is unchecked, and this handler does not test
@@ -489,14 +510,17 @@ Public Class frmUserSetup
     ''' </summary>
     Private Sub radUser_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles radUser.CheckedChanged
         intUserRights = 1
+        bolChanged = True
     End Sub
 
     Private Sub radEditor_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles radEditor.CheckedChanged
         intUserRights = 3
+        bolChanged = True
     End Sub
 
     Private Sub radAdmin_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles radAdmin.CheckedChanged
         intUserRights = 7
+        bolChanged = True
     End Sub
 
     Private Sub btnGetUser_Click(sender As System.Object, e As System.EventArgs) Handles btnGetUser.Click
