@@ -52,10 +52,10 @@ Public Class ClockParameter
             End Using
 
         Catch exp As Exception
-            ' Errors are not rethrown, so the caller cannot tell a failed read from one without a
+            ' Errors are rethrown, so the caller can tell a failed read from one without a
             ' clock row.
             Console.WriteLine(exp.ToString)
-            MsgBox(exp.Message, MsgBoxStyle.Critical + MsgBoxStyle.OkOnly, "General Error")
+            Throw
         End Try
     End Sub
 
