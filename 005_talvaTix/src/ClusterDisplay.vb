@@ -49,8 +49,8 @@ Public Class ClusterDisplay
     Private Shared strAllocation As String
 
     ''' <summary>
-    ''' Set only by GetActiveTerminals when the events overflow. Inside CreateClusterDisplays a
-    ''' local of the same name hides it.
+    ''' Set by GetActiveTerminals when the events overflow, and cleared at the start of each
+    ''' CreateClusterDisplays run.
     ''' </summary>
     Private Shared strError As String
     Private Shared arrEvents As ArrayList
@@ -80,7 +80,7 @@ Public Class ClusterDisplay
                                             ByVal bolLicenseValid As Boolean, _
                                             ByVal strDoNotShow As String)
 
-        Dim strError As String = ""
+        strError = ""
 
         Dim intTerminal As Integer = -1
         Dim arrAllTerm As New ArrayList
@@ -104,6 +104,7 @@ Public Class ClusterDisplay
                 ' This must run before GetActiveTerminals. The low-occupancy template's rows per
                 ' screen replace the cluster's and so decide the page count and the page slices.
                 GetLOTemplate(belvaRaModule, strDBConnection, intLowOccupancyTemplateID)
+                GetEventsToShow(belvaRaModule, strDBConnection, intClusterID, datReference, bolAlphabetical, strDoNotShow)
                 intTemplateID = intLowOccupancyTemplateID
             End If
 
@@ -366,9 +367,9 @@ Public Class ClusterDisplay
             Dim arrTemp() As String = Split(strAllocation, ":")
             ' Allocation is split on ':' into groups, each a comma list of terminal IDs; group k
             ' (counted from 0) serves a page count of k+1. This branch is taken only when the page
-            ' count is at most the last index, so it never picks the last group. With
+            ' count is at most the number of groups. With
             ' "1:1,2:1,2,3", a count of 2 selects "1,2".
-            If Not intPageCount > arrTemp.GetUpperBound(0) Then
+            If Not intPageCount > arrTemp.GetUpperBound(0) + 1 Then
                 For intAllocation = 0 To arrTemp.GetUpperBound(0)
                     ' Only the matching group is added. With no events the page count is 0, no
                     ' index matches and the list stays empty, so every terminal gets its default
@@ -385,10 +386,10 @@ Public Class ClusterDisplay
                 Next
 
             Else ' Too many pages
-                ' This branch runs when the page count reaches or passes the number of groups. It
+                ' This branch runs when the page count passes the number of groups. It
                 ' uses the last group, caps the count at the group count and sets the text shown
-                ' for {$Error}. With "1:1,2:1,2,3" and 3 rows per screen, both 7 events (3 pages)
-                ' and 10 events (4 pages) end here with 3 pages, and events after page 3 are not
+                ' for {$Error}. With "1:1,2:1,2,3" and 3 rows per screen, 10 events (4 pages)
+                ' end here with 3 pages, and events after page 3 are not
                 ' drawn.
                 Dim arrTerminals() As String = Split(arrTemp(arrTemp.GetUpperBound(0)), ",")
                 For intPos = 0 To arrTerminals.GetUpperBound(0)
@@ -564,6 +565,7 @@ Public Class ClusterDisplay
                                 ' rectangle, and a small image (type 2) is tiled through a texture
                                 ' brush. Any other type leaves the bitmap as PictureSize made it.
                                 objGraphic.DrawImage(objBMPpic, objBmpRectangle)
+                                objBMPpic.Dispose()
 
                             ElseIf CInt(rdr("BackGroundType")) = 2 Then
                                 Dim Bitmapimage() As Byte
@@ -573,6 +575,7 @@ Public Class ClusterDisplay
                                 myBrush = New TextureBrush(Image.FromStream(strmImage))
                                 strmImage.Close()
                                 objGraphic.FillRectangle(myBrush, objBmpRectangle)
+                                myBrush.Dispose()
                             End If
 
                             'Pen quality TEXT and PICS
@@ -624,6 +627,7 @@ Public Class ClusterDisplay
                             AddClusterScreenToFTPuploader(belvaRaModule, strDBConnection, intTerminalID, intImageID, strImageName, datReference, viewMAXDrawing.ImageType.vmPublicDefaultScreen)
 
                             objGraphic.Dispose()
+                            objBmp.Dispose()
 
                         End If
 
@@ -964,6 +968,7 @@ Public Class ClusterDisplay
 
                                 Dim objBMPpic As New System.Drawing.Bitmap(New System.IO.MemoryStream(bImage))
                                 objGraphic.DrawImage(objBMPpic, objBmpRectangle)
+                                objBMPpic.Dispose()
 
                             ElseIf CInt(rdr("BackGroundType")) = 2 Then
                                 'smalimage()
@@ -971,9 +976,12 @@ Public Class ClusterDisplay
                                 Bitmapimage = CType(rdr("smallimage"), Byte())
                                 Dim strmImage As New System.IO.MemoryStream(Bitmapimage)
                                 Dim myBrush As TextureBrush
-                                myBrush = New TextureBrush(Image.FromStream(strmImage))
+                                Dim objTileImage As Image = Image.FromStream(strmImage)
+                                myBrush = New TextureBrush(objTileImage)
+                                objTileImage.Dispose()
                                 strmImage.Close()
                                 objGraphic.FillRectangle(myBrush, objBmpRectangle)
+                                myBrush.Dispose()
 
                             End If
 
@@ -1023,6 +1031,7 @@ Public Class ClusterDisplay
 
                         objGraphic.Dispose()
 
+                        objBmp.Dispose()
                         objBmp = Nothing
 
                         rdr.Close()
@@ -1033,6 +1042,9 @@ Public Class ClusterDisplay
         Catch ex As Exception
             Console.WriteLine(ex.ToString)
             viewMAXLog.WriteToLog(belvaRaModule, strDBConnection, "ERROR > " & ex.ToString)
+        Finally
+            If objGraphic IsNot Nothing Then objGraphic.Dispose()
+            If objBmp IsNot Nothing Then objBmp.Dispose()
         End Try
 
     End Sub
@@ -1423,6 +1435,7 @@ Public Class ClusterDisplay
                 intColumnCount = 1
                 intXOldPosition = CInt(BoxRectangle.X)
 
+                Dim fntText As Font = myfont
                 For intPos = 0 To arrPageEvents.Count - 1
 
                     strSQL = "select "
@@ -1452,6 +1465,7 @@ Public Class ClusterDisplay
                         Using rdr As SqlDataReader = cmd.ExecuteReader
 
                             If rdr.Read Then
+                                myfont = fntText
 
                                 Dim strNewString1 As String
                                 ' This removes '#' anywhere in the text, not only at the start.
@@ -1713,7 +1727,7 @@ Public Class ClusterDisplay
 
                 TmpBitmap.Save(ms, eInfo, ePAra2)
 
-                bJpgImage = ms.GetBuffer
+                bJpgImage = ms.ToArray
                 ms.Close()
 
                 strSQL = "insert "
