@@ -104,6 +104,9 @@ Public Class PublicDisplay
         ' terminal.
         intColumnCount = 0
         intTerminalID = TerminalID
+        bolSendDefaultScreen = False
+        intBlendingType = 0
+        intBlendingTime = 0
         strSQL = ""
 
         ' Every failure is written to the log and swallowed here. The caller gets neither an
@@ -491,6 +494,7 @@ Public Class PublicDisplay
                                 ' type draws no background here.
                                 TmpBitmap1 = New Drawing.Bitmap(New MemoryStream(bBackGroundImage))
                                 TmpGraph.DrawImage(TmpBitmap1, TmpRect)
+                                TmpBitmap1.Dispose()
 
                             ElseIf CInt(readGetTD("BackGroundType")) = 2 Then
                                 ' Texture
@@ -504,6 +508,7 @@ Public Class PublicDisplay
                                 TmpTexture = New TextureBrush(Drawing.Image.FromStream(mstrmBackGroundImage))
                                 mstrmBackGroundImage.Close()
                                 TmpGraph.FillRectangle(TmpTexture, TmpRect)
+                                TmpTexture.Dispose()
                             End If
 
                             'Get template ID
@@ -569,6 +574,7 @@ Public Class PublicDisplay
                                                          ImageType.vmAdPanels)
                             'Release memory
                             TmpGraph.Dispose()
+                            TmpBitmap.Dispose()
                         End If
                         readGetTD.Close()
                     End Using
@@ -644,6 +650,7 @@ Public Class PublicDisplay
 
                             Dim myRect As New Drawing.RectangleF(xBox, yBox, wBox, hBox)
                             Dim formatDrawString As New Drawing.StringFormat()
+                            formatDrawString.LineAlignment = Drawing.StringAlignment.Center
                             ' TextAlign holds a ContentAlignment value, and this Select takes its
                             ' horizontal part. Values outside that enum keep the default near
                             ' alignment.
@@ -675,7 +682,6 @@ Public Class PublicDisplay
                                          System.Drawing.ContentAlignment.BottomRight
                                     formatDrawString.LineAlignment = Drawing.StringAlignment.Far
                             End Select
-                            formatDrawString.LineAlignment = Drawing.StringAlignment.Center
 
                             Dim cBC As Drawing.Color = Drawing.Color.FromArgb(frjDtReaderDT("bcolor"))
                             Dim solidBrush2 As Drawing.SolidBrush = New Drawing.SolidBrush(cBC)
@@ -984,6 +990,7 @@ Public Class PublicDisplay
 
                                     TmpBitmap1 = New Drawing.Bitmap(New MemoryStream(bBackGroundImage))
                                     TmpGraph.DrawImage(TmpBitmap1, TmpRect)
+                                    TmpBitmap1.Dispose()
 
                                 ElseIf CInt(frjDtReaderTD("BackGroundType")) = 2 Then
                                     ' Texture 
@@ -995,6 +1002,7 @@ Public Class PublicDisplay
                                     TmpTexture = New TextureBrush(Drawing.Image.FromStream(mstrmBackGroundImage))
                                     mstrmBackGroundImage.Close()
                                     TmpGraph.FillRectangle(TmpTexture, TmpRect)
+                                    TmpTexture.Dispose()
 
                                 End If
 
@@ -1109,6 +1117,7 @@ Public Class PublicDisplay
 
                                 'Release memory
                                 TmpGraph.Dispose()
+                                TmpBitmap.Dispose()
                                 TmpBitmap = Nothing
 
                             Next
@@ -1200,6 +1209,7 @@ Public Class PublicDisplay
 
                                 TmpBitmap1 = New Drawing.Bitmap(New MemoryStream(bBackGroundImage))
                                 TmpGraph.DrawImage(TmpBitmap1, TmpRect)
+                                TmpBitmap1.Dispose()
 
                             ElseIf CInt(frjDtReaderTD("BackGroundType")) = 2 Then
                                 ' Texture 
@@ -1211,6 +1221,7 @@ Public Class PublicDisplay
                                 TmpTexture = New TextureBrush(Drawing.Image.FromStream(mstrmBackGroundImage))
                                 mstrmBackGroundImage.Close()
                                 TmpGraph.FillRectangle(TmpTexture, TmpRect)
+                                TmpTexture.Dispose()
 
                             End If
 
@@ -1258,6 +1269,7 @@ Public Class PublicDisplay
 
                             'Release memory
                             TmpGraph.Dispose()
+                            TmpBitmap.Dispose()
                             intReturnCode = 1
                             Return intReturnCode
                         End If
@@ -1499,6 +1511,7 @@ Public Class PublicDisplay
 
                             myRect = New Drawing.RectangleF(xBox, yBox, wBox, hBox)
                             formatDrawString = New Drawing.StringFormat()
+                            formatDrawString.LineAlignment = Drawing.StringAlignment.Center
                             Select Case CInt(frjDtReaderDT("TextAlign"))
                                 Case System.Drawing.ContentAlignment.TopLeft, _
                                         System.Drawing.ContentAlignment.MiddleLeft, _
@@ -1527,7 +1540,6 @@ Public Class PublicDisplay
                                          System.Drawing.ContentAlignment.BottomRight
                                     formatDrawString.LineAlignment = Drawing.StringAlignment.Far
                             End Select
-                            formatDrawString.LineAlignment = Drawing.StringAlignment.Center
 
                             strDefaultValue = frjDtReaderDT("DefValue").ToString()
                             ' Texts without a leading '#' are static. A '#' text becomes static as
@@ -1733,6 +1745,7 @@ Public Class PublicDisplay
                 ' Each row template text therefore starts its own grid at its own box.
                 intColumnCount = 1
                 intXOldPosition = recBox.X
+                Dim fntText As Font = myfont
 
                 For i = 0 To arrPageEvents.Count - 1
                     strSql = "select "
@@ -1764,6 +1777,7 @@ Public Class PublicDisplay
 
                                 objGraphic.FillRectangle(bruBGColor, recBox)
 
+                                myfont = fntText
                                 ' This removes every '#', not only the leading ones, so a row
                                 ' template can never show a literal '#'.
                                 strStrippedText = strThisText.Replace("#", "")
@@ -1882,6 +1896,7 @@ Public Class PublicDisplay
 
                                         objGraphic.DrawImage(Drawing_Bitmap, objTmpRect)
                                         objTmpRect = Nothing
+                                        Drawing_Bitmap.Dispose()
                                         Drawing_Bitmap = Nothing
                                         bImageData = Nothing
                                     End If
@@ -1982,6 +1997,7 @@ Public Class PublicDisplay
                 frjConnPD.Open()
                 intColumnCount = 1
                 intXOldPosition = recBox.X
+                Dim fntText As Font = myfont
 
                 For i = 0 To arrPageRooms.Count - 1
                     strSql = "select "
@@ -2003,6 +2019,7 @@ Public Class PublicDisplay
                                 ' first draws the background color
 
                                 objGraphic.FillRectangle(bruBGColor, recBox)
+                                myfont = fntText
 
                                 strStrippedText = strThisText.Replace("#", "")
 
@@ -2145,6 +2162,7 @@ Public Class PublicDisplay
 
                                                 objGraphic.DrawImage(Drawing_Bitmap, objTmpRect)
                                                 objTmpRect = Nothing
+                                                Drawing_Bitmap.Dispose()
                                                 Drawing_Bitmap = Nothing
                                                 bImageData = Nothing
                                             End If
@@ -2314,7 +2332,7 @@ Public Class PublicDisplay
 
                 TmpBitmap.Save(objMStream, jgpEncoder, myEncoderParameters)
 
-                bBuffer = objMStream.GetBuffer()
+                bBuffer = objMStream.ToArray()
                 objMStream.Close()
 
                 strSql = "insert "
@@ -2514,7 +2532,7 @@ Public Class PublicDisplay
 
                 TmpBitmap.Save(objMStream, jgpEncoder, myEncoderParameters)
 
-                bBuffer = objMStream.GetBuffer()
+                bBuffer = objMStream.ToArray()
                 objMStream.Close()
 
                 strSql = "insert "
@@ -2673,6 +2691,7 @@ Public Class PublicDisplay
 
                 'Publish Movie in Terminal Header
                 GetTerminalDetails(viewMAXModule, strDBConnection, intTerminalID)
+                intPlayerType = PublicDisplay.intPlayerType
 
                 'Publish Movie in Terminal Body
                 strSQL = "insert "
