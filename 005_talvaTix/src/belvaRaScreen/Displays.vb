@@ -104,9 +104,8 @@ Public Class Displays
                         Do While objRead.Read
                             ' A terminal whose parent ID differs from its own is rebuilt through
                             ' its parent, so all children of one parent collapse into one entry. A
-                            ' NULL NVParentTerminalID fails CInt and sends the whole method to the
-                            ' catch, so no boards are built in that run.
-                            If CInt(objRead.Item("TerminalID")) <> CInt(objRead.Item("NVParentTerminalID")) Then
+                            ' NULL NVParentTerminalID is treated as the terminal's own ID.
+                            If Not IsDBNull(objRead.Item("NVParentTerminalID")) AndAlso CInt(objRead.Item("TerminalID")) <> CInt(objRead.Item("NVParentTerminalID")) Then
                                 intTerminalID = objRead.Item("NVParentTerminalID")
                             Else
                                 intTerminalID = objRead.Item("TerminalID")
