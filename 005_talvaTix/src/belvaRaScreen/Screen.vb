@@ -149,18 +149,28 @@ Namespace belvaRaScreen
 
             ' A template ID of 0 means the room's own template, found through mEventItem.RoomID.
             ' Any other value selects that template directly.
+            Dim objImage As Bitmap
+
             If mTemplateID = 0 Then
-                AddImageToDB(GetTemplate())
+                objImage = GetTemplate()
+                AddImageToDB(objImage)
             Else
                 ' If the template step fails or finds no row, it returns Nothing. Saving that
                 ' throws inside AddImageToDB, which is logged there, and no image or upload row is
                 ' written.
-                AddImageToDB(GetTemplateByID())
+                objImage = GetTemplateByID()
+                AddImageToDB(objImage)
+            End If
+
+            If Not objImage Is Nothing Then
+                objImage.Dispose()
             End If
 
         End Sub
 
         Private Shared Sub LoadStaticImage(ByVal intTerminalID As Integer)
+
+            bytStaticImage = Nothing
 
             Try
 
@@ -187,8 +197,8 @@ Namespace belvaRaScreen
                             'Write Data
                             If dtr.Read Then
 
-                                ' A NULL or missing row leaves bytStaticImage as it was before
-                                ' this call, because the field is shared between renders.
+                                ' A NULL or missing row leaves bytStaticImage as Nothing, so no
+                                ' static image is carried over from a previous render.
                                 If Not IsDBNull(dtr("StaticImage")) Then
                                     bytStaticImage = CType(dtr("StaticImage"), Byte())
                                 End If
@@ -1100,6 +1110,7 @@ Namespace belvaRaScreen
                                             ' image area, not the full field. A {StaticImage} in
                                             ' the same field is fitted into this smaller area too.
                                             objGraphic.DrawImage(objBitmap1, objRectangle)
+                                            objBitmap1.Dispose()
 
                                         End If
 
@@ -1134,6 +1145,7 @@ Namespace belvaRaScreen
                                             End If
 
                                             objGraphic.DrawImage(objBitmap1, objRectangle)
+                                            objBitmap1.Dispose()
 
                                         End If
 
@@ -1201,6 +1213,7 @@ Namespace belvaRaScreen
                                             ' forces smaller sizes. With no events the loop does
                                             ' not run.
                                             font_size_ = font_size_ - 1
+                                            objFont.Dispose()
                                             objFont = New System.Drawing.Font(font_name_, font_size_, font_style_)
                                         Loop
 
@@ -1276,6 +1289,11 @@ Namespace belvaRaScreen
                                 ' Text is clipped to the field rectangle. For image tokens this is
                                 ' the fitted rectangle, not the full field.
                                 objGraphic.DrawString(template, objFont, objBrush1, objRectangle, objStringFormat)
+
+                                objBrush1.Dispose()
+                                objBrush2.Dispose()
+                                objFont.Dispose()
+                                objStringFormat.Dispose()
 
                             End While
 
@@ -1540,7 +1558,7 @@ Namespace belvaRaScreen
                     ici = GetEncoderInfo("image/jpeg")
 
                     TmpBitmap.Save(tempStream, ici, myEncoderParameters)
-                    Dim imgBits() As Byte = tempStream.GetBuffer
+                    Dim imgBits() As Byte = tempStream.ToArray
                     tempStream.Close()
 
                     strSQL = "insert "
@@ -2094,6 +2112,8 @@ Namespace belvaRaScreen
                                 ' The event that covers the current quarter hour is drawn in the
                                 ' field's background colour at alpha 80. The others use the
                                 ' foreground colour at alpha 50.
+                                objBackBrush.Dispose()
+
                                 If dtmStarting <= TimeValue(dtmStartTime.ToShortTimeString) And dtmEnding > TimeValue(dtmStartTime.ToShortTimeString) Then
                                     objBackBrush = New SolidBrush(Color.FromArgb(80, colBG))
                                 Else
@@ -2118,6 +2138,8 @@ Namespace belvaRaScreen
                     End Using
 
                 End Using
+
+                objBackBrush.Dispose()
 
                 'Resize the font if necessary to draw into the box
                 Do Until objTextFont.GetHeight <= intMaxHeight
@@ -2144,6 +2166,7 @@ Namespace belvaRaScreen
                     objPointTopRight = New PointF(i * CInt(intFontWidth / intTimeSlots) + intStartPosX, intHeight - CInt(intHeight / dblTopPosition) + intPosY)
 
                     objgraphic.DrawLine(objPen, objPointTopLeft, objPointTopRight)
+                    objPen.Dispose()
 
                 Next i
 
@@ -2162,6 +2185,8 @@ Namespace belvaRaScreen
                     objgraphic.DrawLine(objPen, objPointTopLeft, objPointTopRight)
 
                 Next i
+
+                objPen.Dispose()
 
             Catch f As Exception
 
