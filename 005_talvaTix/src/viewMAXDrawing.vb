@@ -98,36 +98,43 @@ Public Class viewMAXDrawing
             Dim mysolidBrush As SolidBrush
             mysolidBrush = New SolidBrush(color1)
             sender.FillRectangle(mysolidBrush, Rec)
+            mysolidBrush.Dispose()
 
         ElseIf SelectType = 2 Then  'von color 2 zu color 1
             ' Vertical mode puts the first colour at the top edge, so type 2 runs color1 at the
             ' top to color2 at the bottom and type 3 is the reverse.
             Dim myGradientBrush As LinearGradientBrush = New LinearGradientBrush(Rec, color1, color2, LinearGradientMode.Vertical)
             sender.FillRectangle(myGradientBrush, Rec)
+            myGradientBrush.Dispose()
 
         ElseIf SelectType = 3 Then  'von color 1 zu color 2
             Dim myGradientBrush As LinearGradientBrush = New LinearGradientBrush(Rec, color2, color1, LinearGradientMode.Vertical)
             sender.FillRectangle(myGradientBrush, Rec)
+            myGradientBrush.Dispose()
 
         ElseIf SelectType = 4 Then  'von color 2 zu color 1
             ' Horizontal mode runs left to right: type 4 starts with color1 on the left, type 5
             ' with color2.
             Dim myGradientBrush As LinearGradientBrush = New LinearGradientBrush(Rec, color1, color2, LinearGradientMode.Horizontal)
             sender.FillRectangle(myGradientBrush, Rec)
+            myGradientBrush.Dispose()
 
         ElseIf SelectType = 5 Then  'von color 1 zu color 2
             Dim myGradientBrush As LinearGradientBrush = New LinearGradientBrush(Rec, color2, color1, LinearGradientMode.Horizontal)
             sender.FillRectangle(myGradientBrush, Rec)
+            myGradientBrush.Dispose()
 
         ElseIf SelectType = 6 Then  'von color 2 zu color 1
             ' Types 6 and 7 both start with color1; ForwardDiagonal begins at the upper left and
             ' BackwardDiagonal at the upper right.
             Dim myGradientBrush As New LinearGradientBrush(Rec, color1, color2, LinearGradientMode.ForwardDiagonal)
             sender.FillRectangle(myGradientBrush, Rec)
+            myGradientBrush.Dispose()
 
         ElseIf SelectType = 7 Then  'von color 1 zu color 2
             Dim myGradientBrush As New LinearGradientBrush(Rec, color1, color2, LinearGradientMode.BackwardDiagonal)
             sender.FillRectangle(myGradientBrush, Rec)
+            myGradientBrush.Dispose()
 
         ElseIf SelectType = 8 Then
             ' The path is the rectangle itself, so the gradient runs from the centre out to all
@@ -139,6 +146,8 @@ Public Class viewMAXDrawing
             Dim surColors As Color() = {color2}
             myGradientBrush.SurroundColors = surColors
             sender.FillRectangle(myGradientBrush, Rec)
+            myGradientBrush.Dispose()
+            myGraphicsPath.Dispose()
 
         ElseIf SelectType = 9 Then  'von color 1 zu color 2
             Dim myGraphicsPath As New GraphicsPath()
@@ -148,6 +157,8 @@ Public Class viewMAXDrawing
             Dim surColors As Color() = {color1}
             myGradientBrush.SurroundColors = surColors
             sender.FillRectangle(myGradientBrush, Rec)
+            myGradientBrush.Dispose()
+            myGraphicsPath.Dispose()
         End If
 
     End Sub
@@ -208,6 +219,10 @@ Public Class viewMAXDrawing
             recSize.X = Int((recImage.Right - recSize.Width) / 2) + 1
             Dim sbW As SolidBrush = New SolidBrush(System.Drawing.Color.FromArgb(60, 255, 255, 255))
             objGraphic.DrawString("DEMO", fontFont, sbW, recSize, sfStringFormat)
+            sbW.Dispose()
+            sb.Dispose()
+            fontFont.Dispose()
+            sfStringFormat.Dispose()
 
         Catch myException As Exception
             viewMAXLog.WriteToLog(viewMAXModule, strDBConnection, "ERROR > " & myException.ToString)
@@ -297,7 +312,7 @@ Public Class viewMAXDrawing
             'ЬBERWACHUNG WELCHE FARBBEREICHE EINGEFЬGT WERDEN
             For intRow = 1 To intHeight - 2
                 ' Interior pixels only, so the writes to y + 1 and x ± 1 stay in bounds. Border
-                ' pixels keep their raw grey value and become white whenever it is above 0.
+                ' pixels keep their raw grey value and are thresholded when drawn.
                 For intCol = 1 To intWidth - 2
                     CalculateDithering(intRow, intCol, DitheringArray)
                 Next
@@ -306,8 +321,15 @@ Public Class viewMAXDrawing
             For intRow = 0 To intHeight - 1
                 For intCol = 0 To intWidth - 1
                     intDitheringColor = DitheringArray(intRow, intCol)
-                    ' Interior cells now hold 0 or 1 and border cells a grey value, so any value
-                    ' above 0 counts as white.
+                    ' Interior cells now hold 0 or 1 and border cells a grey value, which is
+                    ' thresholded at 128 first. Any value above 0 then counts as white.
+                    If intRow = 0 OrElse intRow = intHeight - 1 OrElse intCol = 0 OrElse intCol = intWidth - 1 Then
+                        If intDitheringColor < 128 Then
+                            intDitheringColor = 0
+                        Else
+                            intDitheringColor = 1
+                        End If
+                    End If
                     If intDitheringColor > 0 Then
                         intDitheringColor = 255
                     Else
