@@ -246,6 +246,7 @@ Public Class DefaultScreen
 	Private Shared Sub LoadStaticImage(ByVal intTerminalID As Integer)
 
 		'Load Static Screen Image
+		bytStaticImage = Nothing
 		Try
 			Dim strSQL As String
 			Using SQLConnection = New SqlClient.SqlConnection(mDBConnection)
@@ -287,7 +288,7 @@ Public Class DefaultScreen
 	Private Shared Sub GetDefaultScreenTemplate(ByVal intTemplateID As Integer, ByVal intRoomID As Integer)
 
 		Dim bmpTemplate As Bitmap = Nothing
-		Dim graTemplate As Graphics
+		Dim graTemplate As Graphics = Nothing
 		Dim rcTemplate As Rectangle
 		Dim strSQL As String
 
@@ -346,6 +347,7 @@ Public Class DefaultScreen
 								imageByte8 = SqlReader("fullimage")
 								oBit = New Bitmap(New System.IO.MemoryStream(imageByte8))
 								graTemplate.DrawImage(oBit, rcTemplate)
+								oBit.Dispose()
 							ElseIf CInt(SqlReader("BackGroundType")) = viewMAXDrawing.BackGroundColor.vmTexture Then
 								Dim myStream As IO.MemoryStream
 								Dim myBrush As System.Drawing.TextureBrush
@@ -353,9 +355,12 @@ Public Class DefaultScreen
 								' The small image is tiled over the template.
 								TemplateByte = SqlReader("smallimage")
 								myStream = New IO.MemoryStream(TemplateByte)
-								myBrush = New TextureBrush(Image.FromStream(myStream))
+								Dim imgTexture As Image = Image.FromStream(myStream)
+								myBrush = New TextureBrush(imgTexture)
+								imgTexture.Dispose()
 								myStream.Close()
 								graTemplate.FillRectangle(myBrush, rcTemplate)
+								myBrush.Dispose()
 							End If
 
 							'ADD SCREEN TEMPLATE PICTURES
@@ -414,6 +419,9 @@ Public Class DefaultScreen
 		Catch ex As Exception
 			Console.WriteLine(ex.ToString)
 			viewMAXLog.WriteToLog(mModule, mDBConnection, "ERROR > " & ex.ToString)
+		Finally
+			If graTemplate IsNot Nothing Then graTemplate.Dispose()
+			If bmpTemplate IsNot Nothing Then bmpTemplate.Dispose()
 		End Try
 
 	End Sub
@@ -624,6 +632,7 @@ Public Class DefaultScreen
 									' so a 100 px box forces a smaller size. Reaching size 0 makes
 									' the Font constructor throw, which ends the row loop.
 									intFontSize -= 1
+									fnt.Dispose()
 									fnt = New Font(strFontName, intFontSize, fsyFontStyle)
 								End While
 								' This overrides the template's vertical alignment and anchors the
@@ -663,6 +672,7 @@ Public Class DefaultScreen
 
 									'DRAW IMAGE
 									objGraphic.DrawImage(bmpTempImage, rct)
+									bmpTempImage.Dispose()
 								End If
 
 								strFormula = strFormula.Replace("{StaticImage}", "")
@@ -712,6 +722,10 @@ Public Class DefaultScreen
 								objGraphic.FillRectangle(bruBG, rct)
 								objGraphic.DrawString(strFormula, fnt, bruFG, rct, strformat)
 							End If
+							fnt.Dispose()
+							bruFG.Dispose()
+							bruBG.Dispose()
+							strformat.Dispose()
 						End While
 					End Using
 				End Using
@@ -1028,6 +1042,7 @@ Public Class DefaultScreen
 				Dim pE As New PointF(CSng(intIndex * CInt(intBarWidth / intDefaultHours) + intLeft), intHeight - CInt(intHeight / dblPixel) + intYEndTime)
 
 				objgraphic.DrawLine(p1, pS, pE)
+				p1.Dispose()
 			Next
 
 			colBar = Color.FromArgb(70, colFG)
@@ -1042,6 +1057,7 @@ Public Class DefaultScreen
 
 				objgraphic.DrawLine(py, pbS, pbE)
 			Next
+			py.Dispose()
 
 		Catch ex As Exception
 			Console.WriteLine(ex.ToString)
@@ -1306,7 +1322,7 @@ Public Class DefaultScreen
 				Info = GetEncoderInfo("image/jpeg")
 				MemBmp = New System.IO.MemoryStream
 				bmpTemp.Save(MemBmp, Info, EncoderParms)
-				imageByte = MemBmp.GetBuffer
+				imageByte = MemBmp.ToArray
 				MemBmp.Close()
 
 				'ADD TO NVIMAGES TABLE
@@ -1404,6 +1420,7 @@ Public Class DefaultScreen
 		Dim intFPS As Integer = 0
 
 		Dim intMovieID As Integer, intRotate As Integer, intNVFTPUploadID As Integer
+		intRotate = mRotate
 		Dim strSQL As String
 
 		Dim strParameterXML As String = ""
