@@ -11,7 +11,7 @@ namespace C1.Win.C1BarCode
     public enum Encoding { Automatic = 0 }
     public enum ErrorCorrectionLevel { Low = 0 }
 
-    public class C1QRCode
+    public class C1QRCode : System.ComponentModel.Component
     {
         public Encoding Encoding { get; set; }
         public Color ForeColor { get; set; } = Color.Black;

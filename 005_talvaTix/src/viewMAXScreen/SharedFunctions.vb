@@ -12,8 +12,10 @@ Class SharedFunctions
     Public Shared Sub CreateQRCode(ByRef objgraphic As Graphics, ByVal intRoomID As Integer, ByVal strText As String, _
     ByVal stfAlignment As StringAlignment, ByVal intX As Integer, ByVal intY As Integer, _
     ByVal intWidth As Integer, ByVal intHeight As Integer, ByVal colFG As Color, ByVal colBG As Color)
+        Dim bcLocal As C1QRCode = Nothing
+        Dim imgCode As Image = Nothing
         Try
-            Dim bcLocal As New C1QRCode
+            bcLocal = New C1QRCode
 
 
             With bcLocal
@@ -32,21 +34,25 @@ Class SharedFunctions
                     Console.WriteLine("There is a length Problem")
                 End If
             End With
+            imgCode = bcLocal.Image
 
             If stfAlignment = Drawing.StringAlignment.Center Then
-                ' Center puts the image's bottom-right corner at (intX+intWidth, intY+intHeight):
-                ' x 10, width 100, image 40 draws at x 70.
-                intX = intX + intWidth - bcLocal.Image.Width
-                intY = intY + intHeight - bcLocal.Image.Height
+                ' Center puts the image in the middle of the box:
+                ' x 10, width 100, image 40 draws at x 40.
+                intX = intX + (intWidth - imgCode.Width) \ 2
+                intY = intY + (intHeight - imgCode.Height) \ 2
             End If
 
             Dim pntF As New PointF(intX, intY)
             ' The image keeps its own size; intWidth and intHeight only shift it, never scale it.
-            Dim rctF As New RectangleF(pntF, bcLocal.Image.Size)
+            Dim rctF As New RectangleF(pntF, imgCode.Size)
 
-            objgraphic.DrawImage(bcLocal.Image, rctF)
+            objgraphic.DrawImage(imgCode, rctF)
         Catch ex As Exception
             Console.WriteLine(ex.ToString)
+        Finally
+            If imgCode IsNot Nothing Then imgCode.Dispose()
+            If bcLocal IsNot Nothing Then bcLocal.Dispose()
         End Try
     End Sub
 
