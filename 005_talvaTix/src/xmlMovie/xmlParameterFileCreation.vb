@@ -1,4 +1,5 @@
 Imports System.Xml
+Imports System.Security
 
 Namespace xmlMovie
 ''' <summary>
@@ -77,7 +78,7 @@ Public Class FTPParameterFile
     ''' <param name="FPS">frame per second</param>
     ''' <param name="strLocation">location of a movie</param>
     Sub New(ByVal Looping As Boolean, ByVal ResolutionX As Integer, ByVal ResolutionY As Integer, ByVal PositionX As Integer, ByVal PositionY As Integer, ByVal Rotate As Integer, ByVal Width As Integer, ByVal Height As Integer, ByVal Buffer As Integer, ByVal Sound As Boolean, ByVal FPS As Integer, ByVal strLocation As String)
-        m_Loop = Not Looping
+        m_Loop = Looping
         ' Values are stored as given, with no range checks, so zero or negative sizes, positions
         ' and rates reach the output unchanged.
         m_Position_X = PositionX
@@ -416,7 +417,7 @@ Public Class SMILParameterFile
     ''' <param name="Height">height</param>
     ''' <param name="strLocation">location of a movie</param>
     Sub New(ByVal Looping As Boolean, ByVal ResolutionX As Integer, ByVal ResolutionY As Integer, ByVal PositionX As Integer, ByVal PositionY As Integer, ByVal Width As Integer, ByVal Height As Integer, ByVal strLocation As String)
-        m_Loop = Not Looping
+        m_Loop = Looping
         m_Resolution_X = ResolutionX
         m_Resolution_Y = ResolutionY
         m_Position_X = PositionX
@@ -565,13 +566,13 @@ Public Class SMILParameterFile
         SMILFileSTR &= "</layout> "
         SMILFileSTR &= "</head> "
         SMILFileSTR &= "<body> "
-        ' A par element plays its children at the same time. repeatCount="indefinite" restarts the
-        ' image and video pair without end.
-        SMILFileSTR &= "<par repeatCount=""indefinite"">  "
+        ' A par element plays its children at the same time. When Looping is set,
+        ' repeatCount="indefinite" restarts the image and video pair without end.
+        SMILFileSTR &= "<par" & If(m_Loop, " repeatCount=""indefinite""", "") & ">  "
         ' The background image name is fixed in this text; only the video source comes from
         ' Location.
         SMILFileSTR &= "<img src=""picture.jpg"" region=""background"" /> "
-        SMILFileSTR &= "<video src=""" & m_Location & """ region=""overlay"" />  "
+        SMILFileSTR &= "<video src=""" & SecurityElement.Escape(m_Location) & """ region=""overlay"" />  "
         SMILFileSTR &= "</par> "
         SMILFileSTR &= "</body> "
         SMILFileSTR &= "</smil>"
