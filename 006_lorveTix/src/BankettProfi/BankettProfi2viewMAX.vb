@@ -260,6 +260,7 @@ Public Class BankettProfi2viewMAX
                     strSQL = "UPDATE NVInterface "
                     strSQL &= "set Status = '0' "
                     strSQL &= "where InterfaceID = @InterfaceID "
+                    strSQL &= "and Status = 'D' "
                     Using comNew As New SqlCommand(strSQL, conNew)
                         comNew.Parameters.Add(New SqlParameter("@InterfaceID", SqlDbType.VarChar)).Value = CStr(InterfaceItem.Item(I).InterfaceID)
                         comNew.ExecuteNonQuery()
@@ -317,7 +318,8 @@ Public Class BankettProfi2viewMAX
             End Using
         Catch ex As Exception
             Console.WriteLine(ex.ToString)
-            MsgBox(ex.Message, MsgBoxStyle.Critical, "General Error")
+            frmMain.LogMessage("ERROR > " & ex.ToString)
+            Throw
         End Try
     End Sub
 
