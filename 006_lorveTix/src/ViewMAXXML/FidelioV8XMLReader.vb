@@ -72,43 +72,43 @@ Namespace ViewMAXXML
                             ' GetAttribute returns Nothing when it is missing, and ToLower then
                             ' throws into the Catch. The value is trimmed and lower-cased, so "
                             ' EventID " also matches.
-                            If Trim(xmlReader.GetAttribute("name").ToLower()) = "eventid" Then
-                                ' ReadElementString returns the element's text and leaves the
-                                ' reader after its end tag, so the loop's next Read starts from
-                                ' the node after that one.
-                                currentFidelioV8Item.EventID = xmlReader.ReadElementString()
+                            currentName = Trim(xmlReader.GetAttribute("name").ToLower())
+                            If currentName = "eventid" Then
+                                ' ReadString returns the element's text and leaves the reader on
+                                ' its end tag, so the loop's next Read moves past that end tag.
+                                currentFidelioV8Item.EventID = xmlReader.ReadString()
                             End If
-                            If Trim(xmlReader.GetAttribute("name").ToLower()) = "eventname" Then
-                                currentFidelioV8Item.EventName = xmlReader.ReadElementString()
+                            If currentName = "eventname" Then
+                                currentFidelioV8Item.EventName = xmlReader.ReadString()
                             End If
-                            If Trim(xmlReader.GetAttribute("name").ToLower()) = "eventstartdate" Then
+                            If currentName = "eventstartdate" Then
                                 ' Assigning text to this DateTime property converts it using the
                                 ' current culture. Text that does not parse throws and fails the
                                 ' whole read.
-                                currentFidelioV8Item.EventStartDate = xmlReader.ReadElementString()
+                                currentFidelioV8Item.EventStartDate = xmlReader.ReadString()
                             End If
-                            If Trim(xmlReader.GetAttribute("name").ToLower()) = "eventstarttime" Then
+                            If currentName = "eventstarttime" Then
                                 ' A time-only value converts to a DateTime whose date part is the
                                 ' first day of year 1.
-                                currentFidelioV8Item.EventStartTime = xmlReader.ReadElementString()
+                                currentFidelioV8Item.EventStartTime = xmlReader.ReadString()
                             End If
-                            If Trim(xmlReader.GetAttribute("name").ToLower()) = "eventenddate" Then
-                                currentFidelioV8Item.EventEndDate = xmlReader.ReadElementString()
+                            If currentName = "eventenddate" Then
+                                currentFidelioV8Item.EventEndDate = xmlReader.ReadString()
                             End If
-                            If Trim(xmlReader.GetAttribute("name").ToLower()) = "eventendtime" Then
-                                currentFidelioV8Item.EventEndTime = xmlReader.ReadElementString()
+                            If currentName = "eventendtime" Then
+                                currentFidelioV8Item.EventEndTime = xmlReader.ReadString()
                             End If
-                            If Trim(xmlReader.GetAttribute("name").ToLower()) = "eventinfoboard" Then
-                                currentFidelioV8Item.InfoBoard = xmlReader.ReadElementString()
+                            If currentName = "eventinfoboard" Then
+                                currentFidelioV8Item.InfoBoard = xmlReader.ReadString()
                             End If
-                            If Trim(xmlReader.GetAttribute("name").ToLower()) = "eventprofilename" Then
-                                currentFidelioV8Item.ProfileName = xmlReader.ReadElementString()
+                            If currentName = "eventprofilename" Then
+                                currentFidelioV8Item.ProfileName = xmlReader.ReadString()
                             End If
-                            If Trim(xmlReader.GetAttribute("name").ToLower()) = "eventroomname" Then
-                                currentFidelioV8Item.RoomName = xmlReader.ReadElementString()
+                            If currentName = "eventroomname" Then
+                                currentFidelioV8Item.RoomName = xmlReader.ReadString()
                             End If
-                            If Trim(xmlReader.GetAttribute("name").ToLower()) = "timestamp" Then
-                                currentFidelioV8Item.TimeStamp = xmlReader.ReadElementString()
+                            If currentName = "timestamp" Then
+                                currentFidelioV8Item.TimeStamp = xmlReader.ReadString()
                             End If
 
                         End If
@@ -118,6 +118,7 @@ Namespace ViewMAXXML
                 xmlReader.Close()
                 Return (FidelioV8Items)
             Catch ex As Exception
+                xmlReader.Close()
                 frmMain.LogMessage("XML Data error - not convertable")
                 Return Nothing
             End Try
@@ -211,6 +212,7 @@ Namespace ViewMAXXML
                 xmlReader.Close()
                 Return ProtelItems
             Catch ex As Exception
+                xmlReader.Close()
 
                 Console.WriteLine(ex.ToString)
                 frmMain.LogMessage("XML Data error - not convertable")
@@ -295,6 +297,7 @@ Namespace ViewMAXXML
                 xmlReader.Close()
                 Return BankettProfiItems
             Catch ex As Exception
+                xmlReader.Close()
                 Console.WriteLine(ex.ToString)
                 frmMain.LogMessage("XML Data error - not convertable")
                 Return Nothing
