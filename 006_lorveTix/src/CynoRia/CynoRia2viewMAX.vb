@@ -312,11 +312,10 @@ Namespace CynoRia
 
                         'Now set ALL records in the A.A response to 0
                         strSQL = "UPDATE NVInterface "
-                        ' This sets the row to '0' whatever its status, so it must run after
-                        ' Transfer has published the rows at '1'. Otherwise those rows would never
-                        ' be shown.
+                        ' Only rows marked 'D' are set back to '0'. A row still at '1' keeps its
+                        ' status, so it is published again on the next Transfer.
                         strSQL = strSQL & "set Status = '0' "
-                        strSQL = strSQL & "where InterfaceID = @InterfaceID "
+                        strSQL = strSQL & "where InterfaceID = @InterfaceID and Status = 'D' "
 
                         Using sqlcmd As New SqlCommand(strSQL, conn)
                             sqlcmd.Parameters.AddWithValue("@InterfaceID", InterfaceItem.Item(i).InterfaceID)
@@ -391,7 +390,8 @@ Namespace CynoRia
 
             Catch ex As Exception
                 System.Console.WriteLine(ex.ToString)
-                MsgBox(ex.Message, MsgBoxStyle.Critical Or MsgBoxStyle.OkOnly, "General Error")
+                Call frmMain.LogMessage("ERROR > " & ex.ToString)
+                Throw
             End Try
 
         End Sub
