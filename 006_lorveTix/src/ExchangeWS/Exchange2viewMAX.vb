@@ -320,10 +320,10 @@ Namespace ExchangeWS
                     For RowID = 0 To InterfaceItem.Count - 1
                         Application.DoEvents()
                         tmpStr = "UPDATE NVInterface "
-                        ' This also sets Status to '0' on a row still marked '1', for example one
-                        ' whose Transfer failed.
+                        ' Only rows marked 'D' are set back to '0'; a row still marked '1', for
+                        ' example one whose Transfer failed, keeps its status.
                         tmpStr += "set Status = '0' "
-                        tmpStr &= "where InterfaceID = @InterfaceID "
+                        tmpStr &= "where InterfaceID = @InterfaceID and Status = 'D' "
 
                         Using dbCommand As New SqlCommand(tmpStr, dbConnection)
                             dbCommand.Parameters.Add(New SqlParameter("@InterfaceID", SqlDbType.VarChar, 200)).Value = InterfaceItem.Item(RowID).InterfaceID
@@ -351,8 +351,12 @@ Namespace ExchangeWS
                                 lorveTix.viewMAXInfoboard.viewMAXUpdate.DeleteInfoBoard(dr("InterfaceID").ToString, CInt(dr("RoomID")))
                                 ' Delete opens its own connection because dr is still open on
                                 ' dbConnection.
-                                Delete(dr("InterfaceID").ToString)
-                                nDeleted += 1
+                                Try
+                                    Delete(dr("InterfaceID").ToString)
+                                    nDeleted += 1
+                                Catch ex As Exception
+                                    frmMain.LogMessage("ERROR > " & ex.ToString)
+                                End Try
                             End While
 
                             dr.Close()
@@ -403,7 +407,7 @@ Namespace ExchangeWS
 
             Catch ex As Exception
                 Console.WriteLine(ex.ToString)
-                MsgBox(ex.Message, MsgBoxStyle.Critical, "General Error")
+                Throw
             End Try
 
         End Sub
