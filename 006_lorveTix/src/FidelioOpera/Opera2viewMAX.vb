@@ -242,9 +242,8 @@ Public Class Opera2viewMAX
 
     ''' <summary>
     ''' Removes interface rows and their board entries when their ID is no longer in the supplied
-    ''' collection. Returns True only if at least one row was deleted. This must run after pending
-    ''' rows are published, because the loop below sets any listed row to '0' whatever its current
-    ''' status.
+    ''' collection. Returns True only if at least one row was deleted. The loop below sets a listed
+    ''' row back to '0' only where it is marked 'D', so a pending '1' row stays queued.
     ''' </summary>
     Public Overloads Shared Function DeleteOld(ByVal InterfaceItem As viewMAXInterface.viewMAXInterfaceCollection) As Boolean
         Dim i As Integer = 0
@@ -270,7 +269,7 @@ Public Class Opera2viewMAX
                     Application.DoEvents()
                     strSQL = "UPDATE NVInterface "
                     strSQL &= "set Status = '0' "
-                    strSQL &= "where InterfaceID = @InterfaceID "
+                    strSQL &= "where InterfaceID = @InterfaceID and Status = 'D' "
 
                     Using Cmd As New SqlCommand(strSQL, cnConnection)
                         Cmd.Parameters.Add(New SqlParameter("@InterfaceID", SqlDbType.NVarChar)).Value = InterfaceItem(i).InterfaceID
@@ -331,9 +330,10 @@ Public Class Opera2viewMAX
 
         Catch ex As Exception
             Console.WriteLine(ex.ToString())
-            ' Unlike the other methods, a failure here shows a message box rather than writing to
-            ' the log.
-            MsgBox(ex.Message, MsgBoxStyle.Critical, "General Error")
+            ' Unlike the other methods, a failure here is logged and passed on to the caller, so
+            ' the row is not counted as deleted.
+            frmMain.LogMessage("Delete failed for InterfaceID: " & InterfaceID & ", ERROR > " & ex.ToString)
+            Throw
         End Try
     End Sub
 
