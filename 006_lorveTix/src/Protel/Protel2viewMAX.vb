@@ -270,10 +270,10 @@ Public Class Protel2viewMAX
     End Sub
 
     ''' <summary>
-    ''' Mark and sweep: every sent row ('0') is marked 'D', each InterfaceID in the current feed is
-    ''' reset to '0', and whatever is still 'D' is removed from the boards and the table. An empty
-    ''' feed therefore removes every sent booking. Transfer calls this after its loop because the
-    ''' reset sets every listed id to '0', including rows still marked '1'.
+    ''' Mark and sweep: every sent row ('0') is marked 'D', each marked InterfaceID in the current feed
+    ''' is reset to '0', and whatever is still 'D' is removed from the boards and the table. An empty
+    ''' feed therefore removes every sent booking. Transfer calls this after its loop; the reset only
+    ''' touches rows marked 'D', so rows still marked '1' stay queued for the next Transfer.
     ''' </summary>
     Public Shared Function DeleteOld(ByVal InterfaceItem As lorveTix.viewMAXInterface.viewMAXInterfaceCollection) As Boolean
         Dim I As Integer
@@ -300,7 +300,7 @@ Public Class Protel2viewMAX
                     ' kept from deletion.
                     strSQL = "UPDATE NVInterface "
                     strSQL += "set Status = '0' "
-                    strSQL = strSQL & "where InterfaceID = @InterfaceID "
+                    strSQL = strSQL & "where InterfaceID = @InterfaceID and Status = 'D' "
 
                     Using cmdUpd As SqlCommand = New SqlCommand(strSQL, connProtel)
                         cmdUpd.Parameters.AddWithValue("@InterfaceID", InterfaceItem(I).InterfaceID)
@@ -371,7 +371,8 @@ Public Class Protel2viewMAX
 
         Catch ex As Exception
             Console.WriteLine(ex.ToString())
-            MsgBox(ex.Message, MsgBoxStyle.Critical, "General Error")
+            frmMain.LogMessage("ERROR > " & ex.ToString)
+            Throw
         End Try
     End Sub
 
