@@ -69,8 +69,8 @@ Namespace viewMAXInfoboard
             strDoNotShow = frmMain.strDoNotShow
             ' A booking is hidden when Notes1 or Notes2 begins with the do-not-show marker. Or
             ' evaluates both sides, so both columns must exist in the reader.
-            If Left(InterfaceData("Notes1").ToString, Len(strDoNotShow)) = strDoNotShow _
-                Or Left(InterfaceData("Notes2").ToString, Len(strDoNotShow)) = strDoNotShow Then
+            If strDoNotShow <> "" AndAlso (Left(InterfaceData("Notes1").ToString, Len(strDoNotShow)) = strDoNotShow _
+                Or Left(InterfaceData("Notes2").ToString, Len(strDoNotShow)) = strDoNotShow) Then
                 frmMain.LogMessage("InterfaceID: " & Right(InterfaceData("InterfaceID").ToString, 10) & " - should not visible")
             Else
                 'Check Overlapping
@@ -87,6 +87,9 @@ Namespace viewMAXInfoboard
                 'Ende Check Overlapping
 
                 intInfoID = AddInfoBoard(InterfaceData)
+                If intInfoID = -1 Then
+                    Exit Sub
+                End If
 
                 Try
                     'Update Room for Listener
@@ -384,7 +387,7 @@ Namespace viewMAXInfoboard
                         End With
 
                         ' intInfoID here is the shared field, not a local. If the insert
-                        ' throws, the ID left from an earlier call is returned.
+                        ' throws, -1 is returned.
                         intInfoID = cmdInsert.ExecuteScalar()
                     End Using
 
@@ -392,6 +395,7 @@ Namespace viewMAXInfoboard
 
             Catch objException As Exception
 
+                intInfoID = -1
                 Console.WriteLine(objException.ToString)
                 frmMain.LogMessage("ERROR > " & objException.ToString)
             End Try
