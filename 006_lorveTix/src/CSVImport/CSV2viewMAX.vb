@@ -260,10 +260,10 @@ Public Class CSV2viewMAX
                     Application.DoEvents()
                     SQLString = "UPDATE NVInterface "
                     SQLString = SQLString & "set Status = '0' "
-                    SQLString = SQLString & "where InterfaceID = @InterfaceID "
+                    SQLString = SQLString & "where InterfaceID = @InterfaceID and Status = 'D' "
                     Using rcmd As New SqlCommand(SQLString, SQLcnt)
-                        ' Sets '0' for the listed ID whatever its current status. Duplicate IDs
-                        ' just repeat the update.
+                        ' Sets '0' for the listed ID only where it is marked 'D'; a row still at '1'
+                        ' stays queued. Duplicate IDs just repeat the update.
                         rcmd.Parameters.Add(New SqlParameter("@InterfaceID", SqlDbType.VarChar, 300)).Value = InterfaceItem.Item(counter).InterfaceID
                         rcmd.ExecuteNonQuery()
                     End Using
@@ -324,7 +324,8 @@ Public Class CSV2viewMAX
 
         Catch ex As Exception
             Console.WriteLine(ex.ToString)
-            MsgBox(ex.Message, MsgBoxStyle.Critical, "General Error")
+            frmMain.LogMessage("ERROR > " & ex.ToString)
+            Throw
         End Try
     End Sub
 

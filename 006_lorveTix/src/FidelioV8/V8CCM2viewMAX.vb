@@ -245,9 +245,8 @@ Public Class V8CCM2viewMAX
 
     ''' <summary>
     ''' Removes interface rows and their board entries when their ID is no longer in the supplied
-    ''' collection. Returns True only if at least one row was deleted. This must run after pending
-    ''' rows are published, because the loop below sets any listed row to '0' whatever its current
-    ''' status.
+    ''' collection. Returns True only if at least one row was deleted. The loop below sets a listed
+    ''' row back to '0' only where it is marked 'D', so a pending '1' row stays queued.
     ''' </summary>
     Public Overloads Shared Function DeleteOld(ByVal InterfaceItem As viewMAXInterface.viewMAXInterfaceCollection) As Boolean
         Dim i As Integer = 0
@@ -273,7 +272,7 @@ Public Class V8CCM2viewMAX
                     Application.DoEvents()
                     strSQL = "UPDATE NVInterface "
                     strSQL &= "set Status = '0' "
-                    strSQL &= "where InterfaceID = @InterfaceID "
+                    strSQL &= "where InterfaceID = @InterfaceID and Status = 'D' "
 
                     Using Cmd As New SqlCommand(strSQL, cnConnection)
                         Cmd.Parameters.Add(New SqlParameter("@InterfaceID", SqlDbType.NVarChar)).Value = InterfaceItem(i).InterfaceID
@@ -335,6 +334,7 @@ Public Class V8CCM2viewMAX
         Catch ex As Exception
             Console.WriteLine(ex.ToString())
             frmMain.LogMessage("ERROR > " & ex.ToString)
+            Throw
         End Try
     End Sub
 

@@ -348,7 +348,7 @@ Namespace MicrosoftExcel
 
                         strSQL = "UPDATE NVInterface "
                         strSQL += "set Status = '0' "
-                        strSQL += "where InterfaceID = @InterfaceID "
+                        strSQL += "where InterfaceID = @InterfaceID and Status = 'D' "
 
                         Using SqlCommand As New SqlClient.SqlCommand(strSQL, SqlConnection)
 
@@ -442,9 +442,10 @@ Namespace MicrosoftExcel
             Catch ex As Exception
 
                 Console.WriteLine(ex.ToString)
-                ' Unlike the other methods, an error here shows a modal message box. That message
-                ' box halts the DeleteOld loop until it is closed.
-                MsgBox(ex.Message, MsgBoxStyle.Critical, "General Error")
+                ' Unlike the other methods, an error here is logged and passed on to DeleteOld, so
+                ' the row is not counted as deleted.
+                frmMain.LogMessage("ERROR > " & ex.ToString)
+                Throw
 
             End Try
 
