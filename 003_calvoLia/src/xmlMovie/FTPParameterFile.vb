@@ -26,9 +26,7 @@ Public Class FTPParameterFile
 
     End Sub
     Sub New(ByVal Looping As Boolean, ByVal ResolutionX As Integer, ByVal ResolutionY As Integer, ByVal PositionX As Integer, ByVal PositionY As Integer, ByVal Rotate As Integer, ByVal Width As Integer, ByVal Height As Integer, ByVal Buffer As Integer, ByVal Sound As Boolean, ByVal FPS As Integer, ByVal strLocation As String)
-        ' The argument is stored negated: passing True keeps False, so Create writes
-        ' <loop>0</loop>. The Looping setter stores its value unchanged.
-        m_Loop = Not (Looping)
+        m_Loop = Looping
         m_Position_X = PositionX
         m_Position_Y = PositionY
         m_Resolution_X = ResolutionX
