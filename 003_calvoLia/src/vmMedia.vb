@@ -72,6 +72,7 @@ Public Class vmMedia
                 WriteImageToDisk(bmpImage, strFileName)
             End If
             bmpImage.Save(msReturn, iciByte, eprGeneral_Parameter)
+            bmpImage.Dispose()
         Catch exError As Exception
             Console.WriteLine(exError.ToString)
             frmMain.UpdateLog("Task #C" & intTaskID.ToString & " [" & strConnectorName & "] : " & exError.ToString)
