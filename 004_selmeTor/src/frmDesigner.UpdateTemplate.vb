@@ -35,7 +35,7 @@ Partial Public Class frmDesigner
                     Using ms = New MemoryStream
                         If Not picScreenPicture.Image Is Nothing Then
                             picScreenPicture.Image.Save(ms, picScreenPicture.Image.RawFormat)
-                            images = ms.GetBuffer()
+                            images = ms.ToArray()
                         End If
                     End Using
                     sbgTemplate = New ScreenBackground(tepTemplate.BackGroundType, images)
@@ -43,7 +43,7 @@ Partial Public Class frmDesigner
                     Using ms = New MemoryStream
                         If Not picScreenTexture.Image Is Nothing Then
                             picScreenTexture.Image.Save(ms, picScreenTexture.Image.RawFormat)
-                            images = ms.GetBuffer()
+                            images = ms.ToArray()
                         End If
                     End Using
                     sbgTemplate = New ScreenBackground(tepTemplate.BackGroundType, images)
@@ -270,7 +270,7 @@ Partial Public Class frmDesigner
                             Dim arrImage As Byte() = Nothing
                             If Not dpcItem.Image Is Nothing Then
                                 dpcItem.Image.Save(ms, dpcItem.Image.RawFormat)
-                                arrImage = ms.GetBuffer()
+                                arrImage = ms.ToArray()
                             End If
                             .WriteStartElement("Image")
                             .WriteBase64(arrImage, 0, arrImage.Length)

@@ -327,7 +327,7 @@ Partial Public Class frmDirectDisplayAccess
                     bmpPicture = viewMAXDrawing.ConvertToBitmap(bmpPicture, frmMain.intBrightness)
                 End If
                 bmpPicture.Save(Stream, Imaging.ImageFormat.Png)
-                bytContent = Stream.GetBuffer
+                bytContent = Stream.ToArray
             End If
             Stream.Close()
             Stream = Nothing

@@ -250,7 +250,7 @@ Public Class frmEmployees
             If Not Me.picImage.Image Is Nothing Then
                 'convert large image to byte array and do not resize
                 Me.picImage.Image.Save(objStreamLarge, System.Drawing.Imaging.ImageFormat.Jpeg)
-                arImageLarge = objStreamLarge.GetBuffer()
+                arImageLarge = objStreamLarge.ToArray()
             End If
 
             sqlstr = "insert "
@@ -330,7 +330,7 @@ Public Class frmEmployees
             If Not Me.picImage.Image Is Nothing Then
                 'convert large image to byte array and do not resize
                 Me.picImage.Image.Save(objStreamLarge, System.Drawing.Imaging.ImageFormat.Jpeg)
-                arImageLarge = objStreamLarge.GetBuffer()
+                arImageLarge = objStreamLarge.ToArray()
             End If
 
             sqlstr = "update "

@@ -983,7 +983,7 @@ Public Class frmEventDetails
                                 ' The logo is re-encoded as PNG, whatever format it was loaded
                                 ' from.
                                 picRoomLogoPreview.Image.Save(stream, Imaging.ImageFormat.Png)
-                                imageArray = stream.GetBuffer()
+                                imageArray = stream.ToArray()
                                 .Parameters.Add(New SqlClient.SqlParameter("@Icon", SqlDbType.Image, imageArray.Length)).Value = imageArray
                             End Using
                         Else
@@ -994,7 +994,7 @@ Public Class frmEventDetails
                             Using stream As New System.IO.MemoryStream()
                                 picPDLogoPreview.Invalidate()
                                 picPDLogoPreview.Image.Save(stream, Imaging.ImageFormat.Png)
-                                PDimageArray = stream.GetBuffer()
+                                PDimageArray = stream.ToArray()
                                 .Parameters.Add(New SqlClient.SqlParameter("@PDIcon", SqlDbType.Image, PDimageArray.Length)).Value = PDimageArray
                             End Using
                         Else
@@ -1116,7 +1116,7 @@ Public Class frmEventDetails
                             Using stream As New System.IO.MemoryStream()
                                 picRoomLogoPreview.Invalidate()
                                 picRoomLogoPreview.Image.Save(stream, Imaging.ImageFormat.Png)
-                                imageArray = stream.GetBuffer()
+                                imageArray = stream.ToArray()
                                 .Parameters.Add(New SqlClient.SqlParameter("@Icon", SqlDbType.Image, imageArray.Length)).Value = imageArray
                             End Using
                         Else
@@ -1127,7 +1127,7 @@ Public Class frmEventDetails
                             Using stream As New System.IO.MemoryStream()
                                 picPDLogoPreview.Invalidate()
                                 picPDLogoPreview.Image.Save(stream, Imaging.ImageFormat.Png)
-                                PDimageArray = stream.GetBuffer()
+                                PDimageArray = stream.ToArray()
                                 .Parameters.Add(New SqlClient.SqlParameter("@PDIcon", SqlDbType.Image, PDimageArray.Length)).Value = PDimageArray
                             End Using
                         Else

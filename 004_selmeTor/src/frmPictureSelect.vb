@@ -100,7 +100,7 @@ Public Class frmPictureSelect
             ' ValidateData then rejects the save too. The picture is always re-encoded as JPEG,
             ' whatever format it was loaded from.
             PictBPrev.Image.Save(bmpMemStr, ImageFormat.Jpeg)
-            byBitmap = bmpMemStr.GetBuffer()
+            byBitmap = bmpMemStr.ToArray()
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical, " Error")
         Finally
@@ -335,7 +335,7 @@ Public Class frmPictureSelect
 
         Try
             PictBPrev.Image.Save(bmpMemStr, PictBPrev.Image.RawFormat)
-            byBitmap = bmpMemStr.GetBuffer()
+            byBitmap = bmpMemStr.ToArray()
         Catch ex As Exception
             Console.WriteLine(ex.ToString)
             MsgBox(ex.Message, MsgBoxStyle.Critical, " Error")

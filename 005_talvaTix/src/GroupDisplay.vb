@@ -1618,7 +1618,7 @@ Public Class GroupDisplay
                 TmpBitmap.Save(BackImage, myImageCodecInfo, myEncoderParameters)
 
                 Dim rawData As Byte()
-                rawData = BackImage.GetBuffer()
+                rawData = BackImage.ToArray()
 
                 BackImage.Close()
 
@@ -1814,7 +1814,7 @@ Public Class GroupDisplay
                 TmpBitmap.Save(BackImage, myImageCodecInfo, myEncoderParameters)
 
                 Dim rawData As Byte()
-                rawData = BackImage.GetBuffer()
+                rawData = BackImage.ToArray()
 
                 BackImage.Close()
 
