@@ -550,6 +550,7 @@ Public Class frmCombiSetup
                 Exit Sub
             ElseIf Response = MsgBoxResult.Yes Then
                 btnSave_Click(sender, e)
+                If bolChanged Then Exit Sub
             End If
         End If
         Me.Close()
@@ -599,7 +600,7 @@ Public Class frmCombiSetup
     End Function
 
     Private Function IsValidForm() As Boolean
-        If txtCombiName.Text = "" Then
+        If txtCombiName.Text.Trim = "" Then
             MsgBox("Please enter a valid value for each field.", MsgBoxStyle.Exclamation, Me.Text)
             Return False
         End If

@@ -163,7 +163,7 @@ Partial Public Class frmDisplaySetup
 
     Private Function IsValidForm() As Boolean
 
-        If txtBName.Text = "" Or _
+        If txtBName.Text.Trim = "" Or _
            Not IsNumeric(txtResHorizontal.Text) Or _
            Not IsNumeric(txtResVertical.Text) Or _
            Not IsNumeric(txtHTMLReload.Text) Then
@@ -616,6 +616,7 @@ Partial Public Class frmDisplaySetup
                 Case MsgBoxResult.Yes
                     'save changes
                     btnSave_Click(sender, e)
+                    If bolChanged Then e.Cancel = True
             End Select
         End If
 

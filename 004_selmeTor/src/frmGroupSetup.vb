@@ -717,7 +717,10 @@ Public Class frmGroupSetup
             If intAnswer = MsgBoxResult.Cancel Then Exit Sub
             ' Yes goes through btnSave_Click, so the form is validated and the list reloaded
             ' before closing.
-            If intAnswer = MsgBoxResult.Yes Then btnSave_Click(sender, e)
+            If intAnswer = MsgBoxResult.Yes Then
+                btnSave_Click(sender, e)
+                If bolChanged Then Exit Sub
+            End If
         End If
 
         Me.Close()
