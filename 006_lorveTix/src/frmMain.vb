@@ -898,7 +898,13 @@ Public Class frmMain
         Dim oleCommand As OleDb.OleDbCommand = Nothing
         Dim oleReader As OleDb.OleDbDataReader = Nothing
 
-        strConnectionString = "Provider=OraOLEDB.Oracle;data source=" & strDatabase & ";User ID=" & strIFCUser & ";password=" & strIFCPassword & ";OLEDB.NET=True;"
+        Dim objConnectionBuilder As New Common.DbConnectionStringBuilder()
+        objConnectionBuilder("Provider") = "OraOLEDB.Oracle"
+        objConnectionBuilder("data source") = strDatabase
+        objConnectionBuilder("User ID") = strIFCUser
+        objConnectionBuilder("password") = strIFCPassword
+        objConnectionBuilder("OLEDB.NET") = "True"
+        strConnectionString = objConnectionBuilder.ConnectionString
 
         strSQLQuery = "select "
         strSQLQuery = strSQLQuery & "M_OID, RZ_OID, ET_OID, M_MERKERTYP, M_BEMERKUNG, "
