@@ -618,6 +618,7 @@ Public Class frmCombiSetup
         If Response = MsgBoxResult.Cancel Then
             Return False
         ElseIf Response = MsgBoxResult.Yes Then
+            If Not IsValidForm() Then Return False
             If Mode = "Add" Then
                 AddCombi()
             Else

@@ -687,7 +687,7 @@ Public Class frmGroupSetup
     End Function
 
     ''' <summary>
-    ''' Returns False only for Cancel. Yes saves and No discards. Either way the caller may go on.
+    ''' Returns False for Cancel and for a form that fails its check. Yes saves and No discards.
     ''' </summary>
     Public Function SaveDataFirst() As Boolean
 
@@ -696,6 +696,7 @@ Public Class frmGroupSetup
 
         If intAnswer = MsgBoxResult.Yes Then
 
+            If Not IsValidForm() Then Return False
             If Mode = "Add" Then
                 AddGroup()
             Else
