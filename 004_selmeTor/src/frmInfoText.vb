@@ -705,7 +705,7 @@ Public Class frmInfoText
     ''' </summary>
     Private Sub BuildDisplays()
         ' creates public display
-        Dim frmPleaseWait As frmPleaseWait
+        Dim frmPleaseWait As frmPleaseWait = Nothing
         Dim objViewMAXDisplay As belvaRaScreen.Displays
         Try
             frmPleaseWait = New frmPleaseWait
@@ -737,6 +737,9 @@ Public Class frmInfoText
             Me.Show()
         Catch ex As Exception
             System.Console.WriteLine(ex.ToString)
+            frmMain.LogMessage("ERROR > " & ex.ToString)
+            If Not frmPleaseWait Is Nothing Then frmPleaseWait.Close()
+            MsgBox(ex.Message, MsgBoxStyle.Critical, "General Error")
         End Try
     End Sub
 
