@@ -60,6 +60,9 @@ Public Class GroupDisplay
         ' rethrown.
         Dim bolSortAlphabetical As Boolean = False
         intTerminalID = TerminalID
+        bolSendDefaultScreen = False
+        intBlendingType = 0
+        intBlendingTime = 0
         Dim cmd As SqlCommand
         Dim strSQL As String = ""
 
