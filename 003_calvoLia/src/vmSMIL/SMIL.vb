@@ -193,7 +193,7 @@ Namespace vmSMIL
                 strSMIL += "<par repeatCount=""indefinite""> "
                 ' In the single-image case no dur is set and mDuration is not used.
                 strSMIL += "<img src=""picture.jpg"" /> "
-                strSMIL += "<video src=""" + mMovieLocation + """ region=""overlay"" /> "
+                strSMIL += "<video src=""" + System.Security.SecurityElement.Escape(mMovieLocation) + """ region=""overlay"" /> "
                 strSMIL += "</par> "
             Else
 
@@ -212,7 +212,7 @@ Namespace vmSMIL
 
                 ' 5.4 Second loop for movie dimention
                 strSMIL += "<par repeatCount=""indefinite""> "
-                strSMIL += "<video src=""" + mMovieLocation + """ region=""overlay"" /> "
+                strSMIL += "<video src=""" + System.Security.SecurityElement.Escape(mMovieLocation) + """ region=""overlay"" /> "
                 strSMIL += "</par> "
                 strSMIL += "</par> "
             End If
