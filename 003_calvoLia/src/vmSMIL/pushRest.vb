@@ -191,7 +191,10 @@ Namespace vmSMIL
                     memStream.Close()
 
                     Dim strPostResponse As String
-                    strPostResponse = New StreamReader(Request.GetResponse().GetResponseStream()).ReadToEnd()
+                    Response = Request.GetResponse()
+                    Using Response
+                        strPostResponse = New StreamReader(Response.GetResponseStream()).ReadToEnd()
+                    End Using
 
                     blnResult = True
                     frmMain.UpdateLog("Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : File: " & """" & strFileName & """" & " / ID:" & """" & " ..." & Left(GetJSONValue("id", strPostResponse), 5) & """" & " transfer successfull")
