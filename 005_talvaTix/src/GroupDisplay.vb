@@ -517,6 +517,7 @@ Public Class GroupDisplay
                             rawData = CType(rcdset.Item("fullimage"), Byte())
                             TempBitmap = New Bitmap(New MemoryStream(rawData))
                             imgScreenGraphic.DrawImage(TempBitmap, rectBitmap)
+                            TempBitmap.Dispose()
 
                         ElseIf CInt(rcdset.Item("BackGroundType")) = 2 Then
 
@@ -528,6 +529,7 @@ Public Class GroupDisplay
                             Dim bruTexture As New TextureBrush(Image.FromStream(backImage))
                             backImage.Close()
                             imgScreenGraphic.FillRectangle(bruTexture, rectBitmap)
+                            bruTexture.Dispose()
 
                         End If
 
@@ -579,6 +581,7 @@ Public Class GroupDisplay
                         AddSingleScreenToFTPuploader(belvaRaModule, strDBConnection, intImageID, strImageName, datReference, viewMAXDrawing.ImageType.vmPublicDefaultScreen)
 
                         imgScreenGraphic.Dispose()
+                        TmpBitmap.Dispose()
 
                     End If
 
@@ -831,6 +834,7 @@ Public Class GroupDisplay
                                 rawData = CType(rcdset.Item("fullimage"), Byte())
                                 TempBitmap = New Bitmap(New MemoryStream(rawData))
                                 imgScreenGraphic.DrawImage(TempBitmap, rectBitmap)
+                                TempBitmap.Dispose()
 
                             ElseIf CInt(rcdset.Item("BackGroundType")) = 2 Then
 
@@ -842,6 +846,7 @@ Public Class GroupDisplay
                                 Dim bruTexture As New TextureBrush(Image.FromStream(backImage))
                                 backImage.Close()
                                 imgScreenGraphic.FillRectangle(bruTexture, rectBitmap)
+                                bruTexture.Dispose()
 
                             End If
 
@@ -915,6 +920,7 @@ Public Class GroupDisplay
                             ' The Graphics object is disposed after every page, since each
                             ' page creates a new one.
                             imgScreenGraphic.Dispose()
+                            TmpBitmap.Dispose()
                             TmpBitmap = Nothing
 
                         Next intCurrentPage
@@ -999,6 +1005,7 @@ Public Class GroupDisplay
                             rawData = CType(rcdset.Item("fullimage"), Byte())
                             TempBitmap = New Bitmap(New MemoryStream(rawData))
                             imgScreenGraphic.DrawImage(TempBitmap, rectBitmap)
+                            TempBitmap.Dispose()
 
                         ElseIf CInt(rcdset.Item("BackGroundType")) = 2 Then
 
@@ -1010,6 +1017,7 @@ Public Class GroupDisplay
                             Dim bruTexture As New TextureBrush(Image.FromStream(backImage))
                             backImage.Close()
                             imgScreenGraphic.FillRectangle(bruTexture, rectBitmap)
+                            bruTexture.Dispose()
 
                         End If
 
@@ -1044,6 +1052,7 @@ Public Class GroupDisplay
                         intImageID = AddMultiImage(belvaRaModule, strDBConnection, intSequenceID, TmpBitmap, strImageName, 1)
 
                         imgScreenGraphic.Dispose()
+                        TmpBitmap.Dispose()
                         ' intAdd is set only after the image is stored, so the caller shifts
                         ' the page orders only when the start image exists.
                         intAdd = 1
