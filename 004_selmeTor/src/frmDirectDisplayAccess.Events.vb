@@ -188,6 +188,7 @@ Partial Public Class frmDirectDisplayAccess
                 ' caught below. Only the rescaled result of CalculateImage goes to the preview.
                 bitPicture = CType(Image.FromFile(OpenFileDialog1.FileName), Bitmap)
                 picImage.Image = CalculateImage(bitPicture)
+                bitPicture.Dispose()
                 ' When CalculateImage fails it returns Nothing, and Save and Remove stay disabled.
                 If picImage.Image IsNot Nothing Then
                     btnSaveImage.Enabled = True

@@ -114,6 +114,7 @@ Partial Public Class frmDirectDisplayAccess
                 itmImage = CType(System.Drawing.Image.FromFile(strFileName), System.Drawing.Bitmap)
                 itmSequenceItem.Name = strImageName
                 itmSequenceItem.Bitmap = CalculateImage(itmImage)
+                itmImage.Dispose()
                 Me.seqSequence.Add(itmSequenceItem)
 
                 itmListItem = New ListViewItem
@@ -172,6 +173,7 @@ Partial Public Class frmDirectDisplayAccess
                 itmImage = CType(System.Drawing.Image.FromFile(strFileName), System.Drawing.Bitmap)
                 itmSequenceItem.Name = strImageName
                 itmSequenceItem.Bitmap = CalculateImage(itmImage)
+                itmImage.Dispose()
                 ' SelectedIndices(0) is read before the list changes, so seqSequence and
                 ' lsvSlideShow both insert at the same index, before the selected image.
                 Me.seqSequence.Insert(lsvSlideShow.SelectedIndices(0), itmSequenceItem)

@@ -217,6 +217,7 @@ Partial Public Class frmDirectDisplayAccess
                             Dim Slide As New viewMAXSequence.SequenceItems
                             Slide.Name = strSlideShowName & Counter.ToString & ".jpg"
                             Slide.Bitmap = CalculateImage(bitTemp)
+                            bitTemp.Dispose()
                             seqSequence.Add(Slide)
                             Dim lvItem As New ListViewItem
                             With lvItem
