@@ -1,3 +1,4 @@
+Imports System.Drawing
 Imports talvaTix
 Imports talvaTix.viewMAXDrawing
 Imports Xunit
@@ -60,7 +61,7 @@ Public Class ListScreenTests
              "values (@p0, 'Movie', '#{$Movie(http://media/clip.mp4)}', 40, 200, 640, 360, -1, -1, 10, 'DejaVu Sans', 'Regular', 1)", intTemplate)
         Dim intFtp As Integer = Terminal("Bar", 1, intTemplate, 0, 0)       ' protocol FTP
         Dim intSmil As Integer = Terminal("Spa", 1, intTemplate, 0, 1)      ' protocol SMIL (ad)
-        Exec("update NVTerminal set SendDef = 0")
+        Exec("update NVTerminal set SendDef = 0, PlayerType = 2")
 
         Displays()
         belvaRaScreen.Displays.UpdatePublicDisplays(0)
@@ -68,12 +69,13 @@ Public Class ListScreenTests
         For Each intTerminal As Integer In {intFtp, intSmil}
             Dim movie As Object() = Uploads(intTerminal).Single(Function(r) CInt(r(1)) = ImageType.vmMovieSys)
             Assert.InRange(CDate(movie(3)), datNow.AddMinutes(-1), Now)
-            Assert.Equal({"http://media/clip.mp4", "40", "200", "640", "360"},
-                         Rows("select URL, X, Y, Width, Height from NVMovies where ID = @p0", movie(8))(0).Select(Function(v) v.ToString()).ToArray())
+            Assert.Equal({"http://media/clip.mp4", "40", "200", "640", "360", "2"},
+                         Rows("select URL, X, Y, Width, Height, PlayerType from NVMovies where ID = @p0", movie(8))(0).Select(Function(v) v.ToString()).ToArray())
             If intTerminal = intFtp Then
                 Dim xml As New Xml.XmlDocument()
                 xml.LoadXml(movie(7).ToString())
                 Assert.Equal("http://media/clip.mp4", xml.SelectSingleNode("/parameter/source").InnerText)
+                Assert.Equal("1", xml.SelectSingleNode("/parameter/loop").InnerText)
             Else
                 Assert.Contains("<region regionName=""overlay"" left=""40"" top=""200"" width=""640"" height=""360"" z-index=""2"" />", movie(7).ToString())
                 Assert.Contains("<video src=""http://media/clip.mp4"" region=""overlay"" />", movie(7).ToString())
@@ -107,8 +109,13 @@ Public Class ListScreenTests
         Dim rooms() As Integer = EventRooms()
         Dim intDefault As Integer = Template("{$Today}")
         Dim terminals() As Integer = Enumerable.Range(0, 3).Select(Function(i) Terminal("Stair " & i, 3, 0, intDefault)).ToArray()
+        Dim intPages As Integer = Template("{RoomName} {BigDisplayText1}", 1)
+        Dim rectError As New Rectangle(20, 400, 760, 100)
+        Exec("insert into NVTempText (NVTemplateID, Name, DefValue, XVal, YVal, Width, Height, bcolor, fcolor, fontsize, fontname, fontstyle, TextAlign) " &
+             "values (@p0, 'Error', '#{$Error}', @p1, @p2, @p3, @p4, @p5, @p6, 28, 'DejaVu Sans', 'Bold', 1)",
+             intPages, rectError.X, rectError.Y, rectError.Width, rectError.Height, White, Black)
         Dim intCluster As Integer = Insert("insert into NVClusters (Name, Allocation, NVTemplateID) values ('Stairs', @p0, @p1)",
-                                           terminals(0) & ":" & terminals(0) & "," & terminals(1), Template("{RoomName} {BigDisplayText1}", 1))
+                                           terminals(0) & ":" & terminals(0) & "," & terminals(1), intPages)
         For Each intTerminal As Integer In terminals
             Exec("insert into NVClusterTerminals (NVClusterID, NVTerminalID) values (@p0, @p1)", intCluster, intTerminal)
         Next
@@ -120,13 +127,14 @@ Public Class ListScreenTests
         belvaRaScreen.Displays.UpdateClusterDisplays(0)
 
         ' Two pages for the two terminals of the second allocation, the default screen on the third, and default
-        ' screens on all once the events have ended.
+        ' screens on all once the events have ended. Two pages fit two terminals, so no overflow error is shown.
         For i As Integer = 0 To 2
             Dim jobs As List(Of Object()) = Uploads(terminals(i))
             Assert.Equal({If(i < 2, ImageType.vmPublicScreen, ImageType.vmPublicDefaultScreen), ImageType.vmPublicDefaultScreen},
                          jobs.Select(Function(r) CType(r(1), ImageType)).ToArray())
             Assert.Equal(datNow.AddMinutes(60).ToString("s"), CDate(jobs(1)(3)).ToString("s"))
             AssertScreen(jobs(0)(4))
+            Assert.Equal(0, Ink(Picture(jobs(0)(4)), rectError))
         Next
     End Sub
 End Class

@@ -16,6 +16,8 @@ Public Class RoomScreenTests
         Dim intTemplate As Integer = Template("{$RoomDisplayText1}", 0, intNext)
         Dim intRoom As Integer
         Dim intTerminal As Integer = Terminal("A", 0, intTemplate, Template("{RoomName}"), 0, intRoom)
+        ' A terminal without a parent ID in another changed room does not stop the boards of the others.
+        Exec("update NVTerminal set NVParentTerminalID = NULL where ID = @p0", Terminal("A2", 0, intTemplate))
         Dim intCurrent As Integer = Board(intRoom, intTemplate, "Board meeting", datNow.AddMinutes(-30), datNow.AddMinutes(60))
         Dim intLater As Integer = Board(intRoom, intTemplate, "Lunch", datNow.AddMinutes(30), datNow.AddMinutes(90))
 
@@ -33,6 +35,28 @@ Public Class RoomScreenTests
         AssertScreen(jobs(0)(4))
         AssertScreen(jobs(2)(4))
         AssertScreen(jobs(4)(4))
+    End Sub
+
+    <Fact>
+    Public Sub RoomBoardDrawsOnlyItsOwnRoomsStaticImage()
+        Dim intTemplate As Integer = Template("{StaticImage}")
+        Dim rooms(1) As Integer
+        Dim terminals() As Integer = {Terminal("D", 0, intTemplate, 0, 0, rooms(0)), Terminal("E", 0, intTemplate, 0, 0, rooms(1))}
+        Using bmp As New Bitmap(76, 10), g As Graphics = Graphics.FromImage(bmp), ms As New IO.MemoryStream()
+            g.Clear(Color.Black)
+            bmp.Save(ms, Imaging.ImageFormat.Png)
+            Exec("update NVRoom set StaticImage = @p0 where ID = @p1", ms.ToArray(), rooms(0))
+        End Using
+        For Each intRoom As Integer In rooms
+            Board(intRoom, intTemplate, "Meeting", datNow.AddMinutes(-30), datNow.AddMinutes(60))
+        Next
+
+        Displays()
+        belvaRaScreen.Displays.UpdateRoomBoards()
+
+        ' Room D's image fills its field; room E has none, so its field stays blank.
+        Assert.True(Ink(Picture(Uploads(terminals(0))(0)(4)), New Rectangle(20, 20, 760, 100)) > 1000, "no static image drawn")
+        Assert.Equal(0, Ink(Picture(Uploads(terminals(1))(0)(4)), New Rectangle(20, 20, 760, 100)))
     End Sub
 
     <Fact>
