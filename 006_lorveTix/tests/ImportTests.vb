@@ -47,8 +47,9 @@ Public Class ImportTests
         Return If(round = 1, "Alpha", "Alpha 2")
     End Function
 
-    <Fact>
-    Public Sub Suite8PostsRequestXmlToTheHotelSystem()
+    ''' <summary>With or without the trailing pax column, after which the last field is timestamp.</summary>
+    <Theory, InlineData(True), InlineData(False)>
+    Public Sub Suite8PostsRequestXmlToTheHotelSystem(ByVal bolPax As Boolean)
         Dim data As String = Path.Combine(Work, "suite8.txt")
         Dim listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
         listener.Start() : Dim strUrl As String = "http://localhost:" & CType(listener.LocalEndpoint, Net.IPEndPoint).Port & "/ccm/" : listener.Stop()
@@ -62,7 +63,7 @@ Public Class ImportTests
                           If round = 1 Then lines.Add($"102;Lunch;{Day};08:00;{Day};23:59;Foyer;Beta;Room B;{Day} 07:00;12")
                           lines.Add($"0;Rejected;{Day};08:00;{Day};23:59;Foyer;Gamma;Room B;{Day} 07:00;12")
                           lines.Add($"104;Yesterday;{Yesterday};08:00;{Yesterday};23:59;Foyer;Delta;Room B;{Day} 07:00;12")
-                          File.WriteAllLines(data, lines)
+                          File.WriteAllLines(data, lines.Select(Function(l) If(bolPax, l, l.Substring(0, l.LastIndexOf(";"c)))))
                       End Sub)
         Finally
             server.Stop()
@@ -96,6 +97,18 @@ Public Class ImportTests
                   End Sub)
     End Sub
 
+    <Fact>
+    Public Sub CsvEmptyDoNotShowMarkerHidesNothing()
+        Dim strAddress As String = Nothing, strFile As String = InputFile("bookings.csv", False, strAddress)
+        NewDatabase("R1", "R2", 5, strAddress, "0:InterfaceID,1:RoomName,2:Notes1,3:DateFrom,4:TimeFrom,5:DateTo,6:TimeTo", AscW(";"c))
+        Exec("update NVConfig set IFCDoNotShow = ''")
+        File.WriteAllLines(strFile, {$"A-1;R1;Alpha;{Day};08:00;{Day};23:59", $"B-2;R2;Beta;{Day};08:00;{Day};23:59"})
+        Using f As frmMain = Start()
+            Poll(f)
+            Assert.Equal("Alpha|Beta", Boards())
+        End Using
+    End Sub
+
     Private Shared Sub WriteXml(ByVal strFile As String, ByVal round As Integer, ByVal time As Func(Of String, String))
         Dim d As String = Format(Today, "yyyyMMdd"), y As String = Format(Today.AddDays(-1), "yyyyMMdd")
         Dim rows As New List(Of String) From {$"<row Eventid=""101"" EventName=""{Text(round)}"" Company=""{Text(round)}"" BookName=""Smith"" DoorCard=""7"" StartDate=""{d}"" StartTime=""{time("08:00")}"" EndDate=""{d}"" EndTime=""{time("23:59")}"" Roomname=""R1"" />"}
@@ -116,6 +129,19 @@ Public Class ImportTests
         Dim strAddress As String = Nothing, strFile As String = InputFile("bankett.xml", bolFtp, strAddress)
         NewDatabase("R1", "R2", 8, strAddress)
         TwoRounds(Sub(round) WriteXml(strFile, round, Function(t) t & ":00"))
+    End Sub
+
+    <Fact>
+    Public Sub BankettProfiKeepsARowStillWaitingToBePublished()
+        NewDatabase("R1", "R2", 8, "")
+        Using f As frmMain = Start()
+            ' Its Transfer failed, so the row is still at '1' while the feed lists its ID.
+            Exec("insert into NVInterface (InterfaceID, RoomID, Status) values ('101', @p0, '1')", Room1)
+            Dim items As New viewMAXInterface.viewMAXInterfaceCollection
+            items.Add(New viewMAXInterface.viewMAXInterfaceItems With {.InterfaceID = "101"})
+            BankettProfi.BankettProfi2viewMAX.DeleteOld(items)
+            Assert.Equal("1", Scalar("select Status from NVInterface where InterfaceID = '101'"))
+        End Using
     End Sub
 
     <Fact>
