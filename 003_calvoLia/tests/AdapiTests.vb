@@ -76,6 +76,13 @@ Public Class AdapiTests
     End Sub
 
     <Fact>
+    Public Sub MissingLocalMovieFailsTheJob()
+        Sql(cs, "insert into NVMovies (Name, Local, PhysicalPath, X, Y, Width, Height, FileHash) values ('gone.mp4', 1, @p0, 10, 20, 320, 240, 'h')", Path.Combine(strFolder, "gone.mp4"))
+        Assert.Equal("N,1", Run(AddJob(cs, 9, intTerminal, intMovie:=1, strXML:="<smil>stale</smil>")))
+        Assert.DoesNotContain("stale", If(File.Exists(OnPlayer("index.smil")), File.ReadAllText(OnPlayer("index.smil")), ""))
+    End Sub
+
+    <Fact>
     Public Sub UnreachablePlayerFailsTheJob()
         Sql(cs, "update NVTerminal set IP_Add = '127.0.0.4:1'")
         Sql(cs, "insert into NVImages (Name, Image) values ('p', @p0)", Jpeg(Color.Red))

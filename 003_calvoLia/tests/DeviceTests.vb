@@ -39,6 +39,23 @@ Public Class DeviceTests
     End Sub
 
     <Fact>
+    Public Sub LabelReplyStartingWithTheTransactionIsASuccess()
+        Dim intTerminal As Integer = AddTerminal(cs, 5, "LBL7")
+        Sql(cs, "insert into NVImages (Name, Image) values ('p', @p0)", Jpeg(Color.Black))
+        Using l As New HttpListener
+            l.Prefixes.Add("http://localhost:8001/service/")
+            l.Start()
+            l.BeginGetContext(Sub(ar)
+                                  Dim ctx As HttpListenerContext = l.EndGetContext(ar)
+                                  Dim b() As Byte = System.Text.Encoding.UTF8.GetBytes("<Transaction id=""1""/>")
+                                  ctx.Response.OutputStream.Write(b, 0, b.Length)
+                                  ctx.Response.Close()
+                              End Sub, Nothing)
+            Assert.Equal("S,0", Run(AddJob(cs, 0, intTerminal, intImage:=1)))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub DeviceCheckPingsAndProbesTerminals()
         Sql(cs, "insert into NVTerminal (Name, IP_Add, Protocol, Status, NVParentTerminalID) values ('ftp', '127.0.0.1', 0, 0, 1)")
         Sql(cs, "insert into NVTerminal (Name, IP_Add, Protocol, Status, NVParentTerminalID) values ('rest up', '127.0.0.1', 4, 0, 2)")
