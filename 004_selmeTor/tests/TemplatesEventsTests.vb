@@ -271,6 +271,35 @@ Public Class TemplatesEventsTests
         Assert.Equal({"0", "1"}, Rows("select BackGroundType, GradientType from NVTemplate").Single().Select(Function(o) o.ToString()))
     End Sub
 
+    <Fact>
+    Public Sub DesignerPictureResizedByItsLeftHandleAndDeletedFromTheList()
+        Dim frm As frmTemplateSelect = Open(Of frmTemplateSelect)()
+        Dim recPicture As Rectangle
+        Dim lstNames As List(Of String) = Nothing
+        queForms.Enqueue(Sub(d)
+                             Dim des As frmDesigner = CType(d, frmDesigner)
+                             For i As Integer = 1 To 3
+                                 Press(des.btnPictureAdd)
+                             Next
+                             ' The first picture (at 50, 200 wide) clicked, which selects it in the list and shows its handles; its
+                             ' left handle dragged 30 px to the left.
+                             Dim pic As PictureBox = des.picEditor.Controls.OfType(Of PictureBox).Single(Function(c) c.Name = "Picture (1)")
+                             Run(pic, "OnClick", EventArgs.Empty)
+                             Dim lblHandle As Label = des.picEditor.Controls.OfType(Of Label).Single(Function(l) l.Visible AndAlso l.Cursor Is Cursors.SizeWE AndAlso l.Left < pic.Left)
+                             Run(lblHandle, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 0, 4, 0))
+                             Run(lblHandle, "OnMouseMove", New MouseEventArgs(MouseButtons.Left, 0, -30, 4, 0))
+                             Run(lblHandle, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, -30, 4, 0))
+                             recPicture = pic.Bounds
+                             ' Then the first picture deleted: the list loses its entry, not the last one.
+                             Press(des.btnPictureDelete)
+                             lstNames = des.lstPictures.Items.Cast(Of Object).Select(Function(o) o.ToString()).ToList()
+                             Press(des.btnExit)
+                         End Sub)
+        Press(frm.btnAdd)
+        Assert.Equal({20, 250}, {recPicture.Left, recPicture.Right})
+        Assert.Equal({"Picture (2)", "Picture (3)"}, lstNames)
+    End Sub
+
 #End Region
 
 #Region " Events "
@@ -554,6 +583,12 @@ Public Class TemplatesEventsTests
             Assert.Equal(New Size(400, 300), bmp.Size)
             Assert.True(bmp.GetPixel(200, 110).B > 200 AndAlso bmp.GetPixel(200, 110).R < 50, "the second slide is the blue one")
         End Using
+
+        ' The task selected and saved again: its images are written anew, with the slideshow type (12) as on adding.
+        frm.lsvTasks.Items(0).Selected = True
+        Application.DoEvents()
+        Press(frm.btnSaveSequence)
+        Assert.Equal({"12", "12"}, Rows("select Type from NVImages where NVSequenceID = (select NVSequenceID from NVFTPUpload where NVTerminalID = @p0)", intTerminal).Select(Function(r) r(0).ToString()))
     End Sub
 
     <Fact>

@@ -51,6 +51,9 @@ Public Class UploadTests
         Dim cs As String = db.NewDatabase()
         Sql(cs, "insert NVRoom (Name, InterfaceID, Hide, DispOrder) values ('Hall', 'H1', 0, 1)")
         Sql(cs, "update NVConfig set IFCType = 5, IFCSeparationChar = 59, IFCDataSchema = '0:InterfaceID,1:RoomName,2:DateTimeFrom,3:DateTimeTo,4:Notes1'")
+        ' Next-day publishing at 18:00, and a customer named as the event's Notes1 with a large and a small image.
+        Sql(cs, "update NVConfig set EventNextDayPublishEnabled = 1, EventNextDayPublishTime = '18:00'")
+        Sql(cs, "insert NVCustomers (Name, PublicDisplay, Image_large, Image_small) values ('Board meeting', 'Board', @p0, @p1)", New Byte() {1, 1, 1}, New Byte() {2})
         Dim strFile As String = IO.Path.Combine(IO.Path.GetTempPath(), "import-" & Guid.NewGuid.ToString("N") & ".csv")
         Dim d As Date = Now.Date.AddDays(1)
         IO.File.WriteAllLines(strFile, {"7;H1;" & d.ToString("yyyy-MM-dd") & " 10:00;" & d.ToString("yyyy-MM-dd") & " 11:00;Board meeting",
@@ -62,9 +65,10 @@ Public Class UploadTests
         Dim ov As frmEventOverview = OpenForms().OfType(Of frmEventOverview).Single
         Dim strResult As String = Nothing
         Dim lstDialogs As New List(Of String)
-        Dim bolDone As Boolean
+        Dim bolOpened, bolDone As Boolean
         Dim t As New Timer With {.Interval = 200}
-        ' Each button is pressed by a posted call, so that this tick ends before a dialog runs its own loop.
+        ' Each button is pressed by a posted call, so that this tick ends before a dialog runs its own loop. The file is
+        ' opened once (the load pumps messages, so ticks run during it) and Import pressed once the load enabled it.
         AddHandler t.Tick, Sub()
                                Dim imp As frmDataImport = OpenForms().OfType(Of frmDataImport).SingleOrDefault
                                Dim dlg As Form = OpenForms().FirstOrDefault(Function(f) f.Modal AndAlso Not TypeOf f Is frmDataImport)
@@ -75,9 +79,10 @@ Public Class UploadTests
                                    all.OfType(Of ComboBox).First(Function(c) c.GetType Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = strFile
                                    all.OfType(Of Button).First(Function(b) b.Text.Replace("&", "") = "Open").PerformClick()
                                ElseIf imp IsNot Nothing AndAlso imp.Visible Then
-                                   If imp.lsvEvents.Items.Count = 0 Then
+                                   If Not bolOpened Then
+                                       bolOpened = True
                                        imp.BeginInvoke(New Action(AddressOf imp.btnOpenFile.PerformClick))
-                                   ElseIf strResult Is Nothing Then
+                                   ElseIf strResult Is Nothing AndAlso imp.btnImport.Enabled Then
                                        strResult = imp.labValidEvents.Text & " of " & imp.labTotalRows.Text
                                        imp.BeginInvoke(New Action(Sub()
                                                                       imp.btnImport.PerformClick()
@@ -98,5 +103,8 @@ Public Class UploadTests
         Assert.Contains("Event import successful", String.Join(" ", lstDialogs))
         Assert.Equal(1, Sql(cs, "select count(1) from NVInfoBoard"))
         Assert.Equal(d.AddHours(10), Sql(cs, "select EventDtTime_From from NVInfoBoard where NVRoomID = 1"))
+        ' A tomorrow's event is public from today's publish time; the small icon column holds the small image.
+        Assert.Equal(Now.Date.AddHours(18), Sql(cs, "select PublicDatetime_From from NVInfoBoard"))
+        Assert.Equal(New Byte() {2}, Sql(cs, "select PDIcon from NVInfoBoard"))
     End Sub
 End Class
