@@ -169,6 +169,11 @@ Public Class SetupFormsTests
         SelectItem(f.lsvUsers, strID)
         Click(f.btnDelete)
         Assert.Equal(0, Sql(cs, "select count(*) from NVUsers"))
+        ' A typed name counts as a change: Refresh asks to save it, and Yes saves it.
+        Click(f.btnNew)
+        f.txtUserName.Text = "guest"
+        Assert.Equal("Do you want to save the changes?", String.Join(" / ", Answer(Sub() f.btnRefresh.PerformClick(), DialogResult.Yes)))
+        Assert.Equal("guest|1", Row("select Name, Rights from NVUsers"))
     End Sub
 
     ' ---------------------------------------------------------------- rooms, groups, clusters, combinations
@@ -278,6 +283,13 @@ Public Class SetupFormsTests
         SelectItem(f.lsvClusters, strID)
         Assert.Equal("B||A|B", String.Join("|", f.flxCluster(0, 1), f.flxCluster(0, 2), f.flxCluster(1, 1), f.flxCluster(1, 2)))
         Assert.Equal("True|C", f.flxRooms.Cols("Check")(0).ToString & "|" & f.flxRooms.Cols("Marker")(0).ToString)
+        ' A stored display that is no longer in the list shows "-" and is saved as 0.
+        Sql(cs, "update NVClusters set Allocation = @p0", intB & ":" & intA & ",9999")
+        SelectItem(f.lsvClusters, strID)
+        Assert.Equal("-", f.flxCluster(1, 2))
+        Click(f.btnSave)
+        Assert.Equal(intB & ":" & intA & ",0", Row("select Allocation from NVClusters"))
+        SelectItem(f.lsvClusters, strID)
         Click(f.btnDelete)
         Assert.Equal("0|0|0", Row("select (select count(*) from NVClusters), (select count(*) from NVClusterTerminals), (select count(*) from NVClusterRooms)"))
     End Sub
@@ -320,6 +332,8 @@ Public Class SetupFormsTests
         f.nudTimeOut.Value = 45
         f.chkWebServerEnabled.Checked = True
         f.txtWebServerPort.Text = "8040"
+        f.chkMonitorPort.Checked = True
+        f.chkMonitorMe.Checked = True
         f.cboDisplays.SelectedIndex = 0
         Click(f.btnAddDisplay)
         Click(f.btnSave)
@@ -334,6 +348,7 @@ Public Class SetupFormsTests
         Assert.Equal(1, Sql(cs, "select count(*) from NVConnectors"))
         ' A new default takes over; then the old one can go and its displays fall back to 0.
         Click(f.btnNew)
+        Assert.False(f.chkMonitorPort.Checked Or f.chkMonitorMe.Checked)
         f.txtName.Text = "Backup"
         f.chkDefault.Checked = True
         f.cboDisplays.SelectedIndex = 1

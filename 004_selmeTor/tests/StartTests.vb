@@ -1,3 +1,4 @@
+Imports System.Data.SqlClient
 Imports System.IO
 Imports System.Windows.Forms
 Imports Xunit
@@ -55,9 +56,11 @@ Public Class StartTests
         Assert.Equal("127.0.0.1,1", f.txtServer.Text)
         f.txtServer.Text = "127.0.0.1," & db.Srv.Port
         f.txtDatabase.Text = cs.Split(";"c)(1).Substring(9)
+        ' A password may hold ";" and "=": the login works and the stored value reads back.
+        f.txtPassword.Text = "pa;ss=1"
         f.btnCheckDB.PerformClick()
         Assert.True(WaitFor(Function() f.IsDisposed))
-        Assert.Equal(cs, GetConnectString())
+        Assert.Equal(New SqlConnectionStringBuilder(cs) With {.Password = "pa;ss=1"}.ConnectionString, New SqlConnectionStringBuilder(GetConnectString()).ConnectionString)
         Assert.Equal("2.05", Sql(cs, "select Version from NVConfig"))
         Global.selmeTor.My.MyProject.Forms.frmMain.Close()
     End Sub
