@@ -800,19 +800,8 @@ Partial Public Class frmDisplaySetup
             Exit Sub
         End If
 
-        ' The comparison is case-sensitive. Any Mode other than exactly "Add", including
-        ' "update", saves as an update. A failed save is shown and keeps the edits.
-        Try
-            If Mode = "Add" Then
-                AddDisplay()
-            Else
-                UpdateDisplay()
-
-            End If
-        Catch ex As Exception
-            MsgBox(ex.Message, MsgBoxStyle.Critical, "General Error")
-            Exit Sub
-        End Try
+        ' A failed save is shown and keeps the edits.
+        If Not SaveDisplay() Then Exit Sub
         ' The list and combo are refreshed after either save path, and the changed flag is
         ' cleared.
         FillDisplayListview()
@@ -820,6 +809,26 @@ Partial Public Class frmDisplaySetup
         bolChanged = False
 
     End Sub
+
+    ''' <summary>
+    ''' Saves the form through AddDisplay or UpdateDisplay. The comparison is case-sensitive: any
+    ''' Mode other than exactly "Add", including "update", saves as an update. A failed save is
+    ''' shown and gives False.
+    ''' </summary>
+    Private Function SaveDisplay() As Boolean
+        Try
+            If Mode = "Add" Then
+                AddDisplay()
+            Else
+                UpdateDisplay()
+
+            End If
+            Return True
+        Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Critical, "General Error")
+            Return False
+        End Try
+    End Function
 
     Private Sub btnRefresh_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnRefresh.Click
         If bolChanged Then

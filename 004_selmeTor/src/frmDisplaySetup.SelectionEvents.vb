@@ -261,25 +261,16 @@ Partial Public Class frmDisplaySetup
 
     Private Function SaveDataFirst() As Boolean
 
-        ' Yes checks the form and saves through AddDisplay or UpdateDisplay depending on Mode. No
-        ' drops the edits. Either answer clears bolChanged and returns True so the caller goes on.
-        ' Cancel, a form that fails the check and a failed save return False.
+        ' Yes checks the form and saves it through SaveDisplay. No drops the edits. Either answer
+        ' clears bolChanged and returns True so the caller goes on. Cancel, a form that fails the
+        ' check and a failed save return False.
         Select Case MsgBox("Do you want to save the changes?", vbYesNoCancel, "belvaRa Director")
 
             Case MsgBoxResult.Yes
 
                 If Not IsValidForm() Then Return False
                 'save changes
-                Try
-                    If Mode = "Add" Then
-                        AddDisplay()
-                    Else
-                        UpdateDisplay()
-                    End If
-                Catch ex As Exception
-                    MsgBox(ex.Message, MsgBoxStyle.Critical, "General Error")
-                    Return False
-                End Try
+                If Not SaveDisplay() Then Return False
                 bolChanged = False
                 Return True
 
