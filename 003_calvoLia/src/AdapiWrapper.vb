@@ -77,7 +77,7 @@ Public Class AdapiWrapper
 
             response = request.GetResponse()
             reader = New StreamReader(response.GetResponseStream())
-            chrResponse = New Char(3) {}
+            chrResponse = New Char(2) {}
             intRead = reader.Read(chrResponse, 0, 3)
             ' Frees the connection: two per host are open at a time, so a response left open blocks later calls.
             response.Close()
@@ -88,7 +88,7 @@ Public Class AdapiWrapper
             Console.WriteLine(ex.ToString())
         End Try
 
-        If Not bSuccess Then
+        If bSuccess Then
             Return strObjectId
         End If
         Return ""

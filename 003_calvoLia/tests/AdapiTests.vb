@@ -11,10 +11,11 @@ Public Class AdapiTests
     Private ReadOnly intTerminal As Integer
     Private ReadOnly strFolder As String = Path.Combine(Path.GetTempPath(), "calvoLia-adapi-" & Guid.NewGuid.ToString("N"))
     Private ReadOnly player As SmilPlayer.AdapiPlayer
+    Private ReadOnly intPort As Integer
 
     Public Sub New(ByVal fixture As DbFixture)
         Dim l As New TcpListener(IPAddress.Loopback, 0)
-        l.Start() : Dim intPort As Integer = CType(l.LocalEndpoint, IPEndPoint).Port : l.Stop()
+        l.Start() : intPort = CType(l.LocalEndpoint, IPEndPoint).Port : l.Stop()
         cs = fixture.NewDatabase()
         intTerminal = AddTerminal(cs, 1, "127.0.0.3:" & intPort)
         player = New SmilPlayer.AdapiPlayer("127.0.0.3", intPort, strFolder)
@@ -45,6 +46,12 @@ Public Class AdapiTests
         Assert.True(New Bitmap(OnPlayer("picture.jpg")).GetPixel(4, 4).R > 200)
         Assert.Contains("picture.jpg", File.ReadAllText(OnPlayer("index.smil")))
         Assert.Equal("display:0 file:///user-data/index.smil", File.ReadAllText(Path.Combine(strFolder, "play.txt")))
+
+        ' PushSmil answers the object id once the player has taken the file ("200").
+        Dim adapi As New AdapiWrapper("http://127.0.0.3:" & intPort, New NetworkCredential())
+        adapi.Session.Login()
+        Assert.NotEqual("", adapi.PushSmil("file:///user-data/extra.smil", "<smil/>"))
+        Assert.Equal("<smil/>", File.ReadAllText(OnPlayer("extra.smil")))
 
         Sql(cs, "insert into NVSequences (ImageCount, Interval, NVTerminalID) values (2, 8, @p0)", intTerminal)
         Sql(cs, "insert into NVImages (Name, Image, NVSequenceID, SequenceOrder) values ('a', @p0, 1, 1)", Jpeg(Color.Blue))
