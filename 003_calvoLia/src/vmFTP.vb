@@ -99,7 +99,9 @@ Public Class vmFTP
                             ' empty one, only parameter.xml and names ending in .jpg, .gif, .bmp
                             ' or .png (case-sensitive) are deleted.
                             If Not strPath = "" Or strLine.EndsWith(".jpg") Or strLine.EndsWith(".gif") Or strLine.EndsWith(".bmp") Or strLine.EndsWith(".png") Or strLine = "parameter.xml" Then
-                                reqDelFile = CType(WebRequest.Create("ftp://" & mHost & "/" & strLine), FtpWebRequest)
+                                ' A server may list "movie1.mp4" or "movie/movie1.mp4"; either way the
+                                ' file is deleted in strPath.
+                                reqDelFile = CType(WebRequest.Create("ftp://" & mHost & strPath & "/" & Path.GetFileName(strLine)), FtpWebRequest)
                                 With reqDelFile
                                     If mNotUseProxy Then
                                         .Proxy = Nothing
