@@ -77,5 +77,7 @@ Public Class RestTests
         Sql(cs, "insert into NVImages (Name, Image) values ('p', @p0)", Jpeg(Color.Red))
         Assert.Equal("N,1", Run(AddJob(cs, 0, intTerminal, intImage:=1)))
         Assert.Equal(3, Sql(cs, "select Status from NVTerminal where ID = @p0", intTerminal))
+        ' An index that does not reach the player is a failed upload.
+        Assert.False(New calvoLia.vmSMIL.pushRest("c", 1, "127.0.0.4", New Net.NetworkCredential(), 5, "t", True, False, cs).UploadIndex("<smil/>"))
     End Sub
 End Class

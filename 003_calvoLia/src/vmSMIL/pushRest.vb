@@ -122,7 +122,7 @@ Namespace vmSMIL
             Dim blnResult As Boolean = True
 
             Try
-                UploadFile("index.smil", "viewMAX Index", System.Text.Encoding.UTF8.GetBytes(strSMIL), 1)
+                blnResult = UploadFile("index.smil", "viewMAX Index", System.Text.Encoding.UTF8.GetBytes(strSMIL), 1)
             Catch ex As Exception
                 blnResult = False
                 frmMain.UpdateLog("Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : " & ex.ToString)
