@@ -37,8 +37,6 @@ namespace CALDEZO.Bounce
         /// </summary>
         public Bounce( string app_name , UInt32 update_config )
         {
-            // On any failure this constructor still returns normally. Interfaces that come after
-            // the failing step stay null, so the accessors below can return null.
             try
             {
                 // Each construction adds another handler to the process-wide event, and that
@@ -59,8 +57,10 @@ namespace CALDEZO.Bounce
                 _productInterface = new ProductInterface( this );
                 _systemInterface = new SystemInterface();
             }
-            catch
+            catch (Exception exc)
             {
+                Console.WriteLine( "Bounce Constructor-> {0}" , exc.Message );
+                throw;
             }
         }
 
@@ -69,8 +69,6 @@ namespace CALDEZO.Bounce
         /// </summary>
         public Bounce( string app_name , string db_con_string , UInt32 update_config )
         {
-            // Unlike the first constructor, this one passes construction failures on to the
-            // caller.
             try
             {
                 Database _database = new Database();
