@@ -801,7 +801,8 @@ Public Class frmEventDetails
     ''' <summary>
     ''' The steps run in order: validate, write the row, flag the rooms as Changed, then reload the
     ''' day's event list. The Finally block runs on every exit after validation, including the early
-    ''' Return False paths. So the buttons are always re-enabled and Mode becomes "edit".
+    ''' Return False paths, so the buttons are always re-enabled. Mode becomes "edit" only once the
+    ''' event is stored, so a failed insert is tried again as an insert.
     ''' </summary>
     Private Function SaveEvent() As Boolean
 
@@ -896,6 +897,7 @@ Public Class frmEventDetails
             ' the form is refilled from the row as stored.
             FillDailyEventsCombo()
 
+            Mode = "edit"
             Return True
 
         Catch ex As Exception
@@ -908,7 +910,6 @@ Public Class frmEventDetails
             frmPleaseWait.Close()
             panButtons.Enabled = True
             panButtons.Cursor = Cursors.Default
-            Mode = "edit"
             Me.Show()
 
         End Try
