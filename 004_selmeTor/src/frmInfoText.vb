@@ -302,11 +302,14 @@ Public Class frmInfoText
         If strMode = "Add" Then
             DBInsertInfoText(datStartDate, datEndDate)
         Else
-            ' An edit is a delete followed by a fresh insert, so the saved text gets a new ID.
-            ' Only the displays checked now receive schedule rows; terminals hidden from
-            ' clbDisplays lose theirs.
-            DeleteInfoText(intInfoTextID)
-            DBInsertInfoText(datStartDate, datEndDate)
+            ' An edit is a fresh insert followed by a delete of the old text, so the saved text
+            ' gets a new ID, and the old text stays when the insert fails. Only the displays
+            ' checked now receive schedule rows; terminals hidden from clbDisplays lose theirs.
+            Dim intOldInfoTextID As Integer = intInfoTextID
+            If DBInsertInfoText(datStartDate, datEndDate) Then
+                DeleteInfoText(intOldInfoTextID)
+                FillInfoTextSchedule(dtpSelectDate.Value)
+            End If
         End If
         ' After a change the screens no longer match the data. PDupdated(False) highlights the
         ' build button; UpdateConfig(1) in BuildDisplays is the counterpart after a rebuild.
@@ -448,7 +451,7 @@ Public Class frmInfoText
         End Try
     End Sub
 
-    Private Sub DBInsertInfoText(ByVal datStartDate As Date, ByVal datEndDate As Date)
+    Private Function DBInsertInfoText(ByVal datStartDate As Date, ByVal datEndDate As Date) As Boolean
         Dim sqlConn As New SqlConnection
         Dim sqlCmd As SqlCommand = Nothing
         Dim intiCount As Integer
@@ -506,6 +509,7 @@ Public Class frmInfoText
             Next
 
             belvaRaScreen.Displays.UpdateInfoText(1)
+            DBInsertInfoText = True
 
         Catch ex As Exception
             System.Console.WriteLine(ex.ToString)
@@ -521,7 +525,7 @@ Public Class frmInfoText
                 sqlConn.Dispose()
             End If
         End Try
-    End Sub
+    End Function
 
     Private Sub DeleteInfoText(ByVal intInfoTextID As Integer)
         Dim sqlConn As New SqlConnection
