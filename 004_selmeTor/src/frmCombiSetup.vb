@@ -13,6 +13,7 @@ Public Class frmCombiSetup
     Private bolChanged As Boolean = False
     Private HasConnected As Boolean = False
     Private Mode As String = "Update"
+    Private bolSaveFailed As Boolean = False
     Private intRoomID As Integer = 0
     ''' <summary>
     ''' Stays 0 until a combination is picked or added. It keys PopulateForm, FillRoomListview and
@@ -281,6 +282,8 @@ Public Class frmCombiSetup
         Catch Ex As Exception
             Console.WriteLine(Ex.ToString)
             frmMain.LogMessage("ERROR > " & Ex.ToString)
+            bolSaveFailed = True
+            MsgBox(Ex.ToString, MsgBoxStyle.Critical, "General Error")
         Finally
             If Not Command Is Nothing Then
                 Command.Dispose()
@@ -324,6 +327,7 @@ Public Class frmCombiSetup
             Conn.Dispose()
         Catch Ex As Exception
             Console.WriteLine(Ex.ToString)
+            bolSaveFailed = True
             MsgBox(Ex.ToString, MsgBoxStyle.Critical, "General Error")
         End Try
 
@@ -518,11 +522,13 @@ Public Class frmCombiSetup
         End If
         If lsvRooms.Items.Count = 1 Then
         End If
+        bolSaveFailed = False
         If Mode = "Add" Then
             AddCombi()
         Else
             UpdateCombi()
         End If
+        If bolSaveFailed Then Exit Sub
         FillCombiListview()
         bolChanged = False
     End Sub
@@ -608,8 +614,8 @@ Public Class frmCombiSetup
     End Function
 
     ''' <summary>
-    ''' Yes saves, No discards, Cancel aborts. Returns False only on Cancel, and clears bolChanged
-    ''' otherwise.
+    ''' Yes saves, No discards, Cancel aborts. Returns False on Cancel or when the save fails its
+    ''' check or the database, and clears bolChanged otherwise.
     ''' </summary>
     Private Function SaveDataFirst() As Boolean
         Dim Response As MsgBoxResult
@@ -619,11 +625,13 @@ Public Class frmCombiSetup
             Return False
         ElseIf Response = MsgBoxResult.Yes Then
             If Not IsValidForm() Then Return False
+            bolSaveFailed = False
             If Mode = "Add" Then
                 AddCombi()
             Else
                 UpdateCombi()
             End If
+            If bolSaveFailed Then Return False
         End If
         bolChanged = False
         Return True
