@@ -182,10 +182,10 @@ Partial Public Class frmDesigner
     ''' </summary>
     Private Function CreateXML(ByVal tepTemplate As TemplateParameter, ByVal sbgTemplate As ScreenBackground, ByVal doaLabels As DesignObjectArray, ByVal dpaPictures As DesignPictureArray) As Byte()
         Try
-            Dim MyStringBuilder As New System.Text.StringBuilder
+            Dim MyStream As New MemoryStream
             Dim MyXmlWriterSettings As New System.Xml.XmlWriterSettings
             MyXmlWriterSettings.Encoding = System.Text.Encoding.UTF8
-            Dim MyXmlWriter As XmlWriter = System.Xml.XmlWriter.Create(MyStringBuilder, MyXmlWriterSettings)
+            Dim MyXmlWriter As XmlWriter = System.Xml.XmlWriter.Create(MyStream, MyXmlWriterSettings)
             With MyXmlWriter
                 Dim myFieldInfo As System.Reflection.FieldInfo
                 .WriteStartDocument()
@@ -334,12 +334,12 @@ Partial Public Class frmDesigner
                 .WriteEndElement()
                 .WriteEndDocument()
 
-                ' The writer buffers its output. Flush and Close must run before the StringBuilder
-                ' is read, or the closing tags may be missing from the returned bytes.
+                ' The writer buffers its output. Flush and Close must run before the stream is
+                ' read, or the closing tags may be missing from the returned bytes.
                 .Flush()
                 .Close()
 
-                Return System.Text.Encoding.UTF8.GetBytes(MyStringBuilder.ToString)
+                Return MyStream.ToArray()
 
             End With
         Catch ex As Exception
