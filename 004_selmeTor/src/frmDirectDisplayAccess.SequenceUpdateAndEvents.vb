@@ -198,12 +198,12 @@ Partial Public Class frmDirectDisplayAccess
                 Dim strSlideShowPrefix As String
                 Dim strSlideShowName As String
                 strFullPath = OpenFileDialog1.FileName
-                ' "C:\shows\promo3.jpg" gives path "C:\shows\", prefix "promo3" and name "promo".
-                ' Only the last character is dropped.
+                ' "C:\shows\promo12.jpg" gives path "C:\shows\", prefix "promo12" and name "promo".
+                ' All trailing digits are dropped.
                 strSlideShowPath = Microsoft.VisualBasic.Left(strFullPath, InStrRev(strFullPath, "\"))
                 strSlideShowPrefix = Microsoft.VisualBasic.Right(strFullPath, Len(strFullPath) - InStrRev(strFullPath, "\"))
                 strSlideShowPrefix = Microsoft.VisualBasic.Left(strSlideShowPrefix, InStr(strSlideShowPrefix, ".") - 1)
-                strSlideShowName = Microsoft.VisualBasic.Left(strSlideShowPrefix, Len(strSlideShowPrefix) - 1)
+                strSlideShowName = strSlideShowPrefix.TrimEnd("0123456789".ToCharArray)
                 Dim Counter As Integer
 
                 If IsNumeric(Microsoft.VisualBasic.Right(strSlideShowPrefix, 1)) Then
