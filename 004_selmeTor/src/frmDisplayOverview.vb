@@ -178,9 +178,10 @@ Public Class frmDisplayOverview
         ' gives 542 / 24 = 22.58, rounded to 23 on assignment.
         intCellWidth = Int(panTimeGrid.Width - intRowPadding) / 24
 
-        ' Drawing goes straight onto the panel's surface. panTimeGrid_Paint does not repeat it, so
-        ' it lasts only until the panel next repaints.
-        g = panTimeGrid.CreateGraphics()
+        ' Drawing goes onto the panel's background image, which the panel paints again on every
+        ' repaint.
+        panTimeGrid.BackgroundImage = New Bitmap(panTimeGrid.Width, panTimeGrid.Height)
+        g = Graphics.FromImage(panTimeGrid.BackgroundImage)
         m = New Rectangle(0, 0, panTimeGrid.Width, panTimeGrid.Height)
         e = New PaintEventArgs(g, m)
 
