@@ -201,6 +201,9 @@ Public Class TemplatesEventsTests
         Dim row As Object() = Rows("select ID, Name, PicSize, TextDetails, XMLCode from NVTemplate").Single()
         Assert.Equal({"Lobby", "1"}, {row(1).ToString(), row(2).ToString()})
         Assert.False(IsDBNull(row(3)) OrElse IsDBNull(row(4)))
+        ' The stored XML reads in the encoding that it declares.
+        Dim xml As New Xml.XmlDocument()
+        xml.Load(New MemoryStream(CType(row(4), Byte())))
         Assert.Equal("#RoomName", Scalar("select DefValue from NVTempText where NVTemplateID = @p0", row(0)))
         Assert.Equal({"Lobby"}, frm.lsvTemplates.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(1).Text))
 
@@ -470,6 +473,12 @@ Public Class TemplatesEventsTests
 
         Press(frm.btnCommit)
         Assert.Equal({"0", "1"}, Rows("select InfoTextUpdated, BigDisplayUpdated from NVConfig").Single().Select(Function(o) o.ToString()))
+
+        ' An edit stores the new text, then drops the old one with its schedule.
+        frm.lsvInfoTextTasks.Items(0).Selected = True
+        frm.txtInfoText1.Text = "Lunch inside"
+        Press(frm.btnSave)
+        Assert.Equal({"Lunch inside", "1"}, Rows("select InfoText1, (select count(*) from NVInfoTextSchedule) from NVInfoText").Single().Select(Function(o) o.ToString()))
     End Sub
 
 #End Region
@@ -502,6 +511,13 @@ Public Class TemplatesEventsTests
         Press(frm.btnDisable)
         Assert.Empty(Rows("select ID from NVTerminalSchedule"))
         Assert.Null(g.GetCellRange(intRow, 21).UserData)
+
+        ' The hour captions above the time grid stay after the panel repaints.
+        frm.panTimeGrid.Refresh()
+        Using bmp As New Bitmap(frm.panTimeGrid.Width, frm.panTimeGrid.Height)
+            frm.panTimeGrid.DrawToBitmap(bmp, New Rectangle(Point.Empty, bmp.Size))
+            Assert.Contains(Enumerable.Range(151, bmp.Width - 160), Function(x) Enumerable.Range(2, 14).Any(Function(y) bmp.GetPixel(x, y).GetBrightness() < 0.3))
+        End Using
     End Sub
 
 #End Region
@@ -589,6 +605,18 @@ Public Class TemplatesEventsTests
         Application.DoEvents()
         Press(frm.btnSaveSequence)
         Assert.Equal({"12", "12"}, Rows("select Type from NVImages where NVSequenceID = (select NVSequenceID from NVFTPUpload where NVTerminalID = @p0)", intTerminal).Select(Function(r) r(0).ToString()))
+
+        ' A series picked by its twelfth slide loads the whole series, promo1 and promo12.
+        Dim strShow As String = Path.Combine(Path.GetTempPath(), "vmxshow" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(strShow)
+        For Each strName As String In {"promo1.jpg", "promo12.jpg"}
+            File.Copy(Photo(200, 100, Color.Green), Path.Combine(strShow, strName))
+        Next
+        Press(frm.btnNew)
+        Dim intSlides As Integer = frm.lsvSlideShow.Items.Count
+        lstFiles.Add(Path.Combine(strShow, "promo12.jpg"))
+        Press(frm.btnLoadSlides)
+        Assert.Equal(intSlides + 2, frm.lsvSlideShow.Items.Count)
     End Sub
 
     <Fact>
