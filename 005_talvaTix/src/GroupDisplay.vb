@@ -1394,7 +1394,7 @@ Public Class GroupDisplay
                         Else
                             ' The returned Graphics replaces objGraphic for the remaining
                             ' fields.
-                            objGraphic = WriteEventDetails(belvaRaModule, strDBConnection, objGraphic, strDraw, myfont, fcolor, BoxRectangle, drawFormat, datReference)
+                            objGraphic = WriteEventDetails(belvaRaModule, strDBConnection, objGraphic, strDraw, myfont, fcolor, BoxRectangle, drawFormat, datReference, intCurrentPage)
                         End If
 
                     End While
@@ -1415,10 +1415,11 @@ Public Class GroupDisplay
     End Function
 
     ''' <summary>
-    ''' Draws strDefaultValue once for each item in belvaRaGroupItems, filling in the item's
-    ''' tokens. Rows start at BoxRectangle and move down according to the group and row spacing.
+    ''' Draws strDefaultValue once for each item of page intCurrentPage (1-based, intMaxRows items a
+    ''' page) in belvaRaGroupItems, filling in the item's tokens. Rows start at BoxRectangle and move
+    ''' down according to the group and row spacing.
     ''' </summary>
-    Private Shared Function WriteEventDetails(ByVal belvaRaModule As String, ByVal strDBConnection As String, ByVal objGraphic As Graphics, ByVal strDefaultValue As String, ByVal myfont As Font, ByVal BrushCol As Brush, ByVal BoxRectangle As RectangleF, ByVal drawFormat As StringFormat, ByVal datReference As DateTime) As Graphics
+    Private Shared Function WriteEventDetails(ByVal belvaRaModule As String, ByVal strDBConnection As String, ByVal objGraphic As Graphics, ByVal strDefaultValue As String, ByVal myfont As Font, ByVal BrushCol As Brush, ByVal BoxRectangle As RectangleF, ByVal drawFormat As StringFormat, ByVal datReference As DateTime, ByVal intCurrentPage As Integer) As Graphics
 
         Dim intCounter As Integer = 0
         Dim intGroupID As Integer = -1
@@ -1429,7 +1430,7 @@ Public Class GroupDisplay
 
             strString = strDefaultValue
 
-            For intCounter = 0 To belvaRaGroupItems.Count - 1
+            For intCounter = (intCurrentPage - 1) * intMaxRows To System.Math.Min(intCurrentPage * intMaxRows, belvaRaGroupItems.Count) - 1
 
                 Dim strRowDisplayText As String
                 ' Every '#' is removed, not only the leading one. For example, "Room #3"

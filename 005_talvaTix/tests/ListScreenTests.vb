@@ -86,9 +86,11 @@ Public Class ListScreenTests
     Public Sub GroupDisplayListsEachGroupWithItsEventsOrDefaultText()
         Dim rooms() As Integer = EventRooms()
         Dim intTerminal As Integer = Terminal("Hall", 4, Template("{RoomName} {GroupDisplayText1}"), Template("{$Today}"))
+        Dim intPaged As Integer = Terminal("Gallery", 4, Template("{RoomName} {GroupDisplayText1}", 1), Template("{$Today}"))
         For i As Integer = 0 To 1
             Dim intGroup As Integer = Insert("insert into NVGroups (Name, DisplayName, DefaultText, GroupOrder) values (@p0, @p0, 'Free', @p1)", "Wing " & i, i)
             Exec("insert into NVTerminalGroups (NVTerminalID, NVGroupID) values (@p0, @p1)", intTerminal, intGroup)
+            Exec("insert into NVTerminalGroups (NVTerminalID, NVGroupID) values (@p0, @p1)", intPaged, intGroup)
             If i = 0 Then Exec("insert into NVGroupsRooms (NVGroupID, NVRoomID) values (@p0, @p1)", intGroup, rooms(0))
         Next
 
@@ -102,6 +104,11 @@ Public Class ListScreenTests
         Assert.Equal(datNow.AddMinutes(60).ToString("s"), CDate(jobs(1)(3)).ToString("s"))
         AssertScreen(jobs(0)(4))
         AssertScreen(jobs(1)(4))
+
+        ' One row per page: each page shows its own group.
+        Dim pages As List(Of Object()) = Rows("select Image from NVImages where NVSequenceID = @p0 order by SequenceOrder", Uploads(intPaged)(0)(6))
+        Assert.Equal(2, pages.Count)
+        Assert.NotEqual(CType(pages(0)(0), Byte()), CType(pages(1)(0), Byte()))
     End Sub
 
     <Fact>
