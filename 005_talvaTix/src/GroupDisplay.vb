@@ -119,6 +119,7 @@ Public Class GroupDisplay
             ' intRotate and intStartTemplateID.
             GetTemplate(belvaRaModule, strDBConnection, intTerminalID, bolLicenseValid)
             GetAllGroups(belvaRaModule, strDBConnection, intTerminalID, datReference, strDoNotShow)
+            GetInfoText(belvaRaModule, strDBConnection, datReference, intTerminalID)
 
             ' GetAllGroups counts the items in intRowCount. It holds at least one item per
             ' assigned group, because groups without events get a default-text item.

@@ -87,10 +87,16 @@ Public Class ListScreenTests
         Dim rooms() As Integer = EventRooms()
         Dim intTerminal As Integer = Terminal("Hall", 4, Template("{RoomName} {GroupDisplayText1}"), Template("{$Today}"))
         Dim intPaged As Integer = Terminal("Gallery", 4, Template("{RoomName} {GroupDisplayText1}", 1), Template("{$Today}"))
+        ' A template field holding only the info text placeholder, on a terminal with a published info text.
+        Dim intInfo As Integer = Terminal("Foyer", 4, Template("{$InfoText1}"), Template("{$Today}"))
+        Exec("update NVTerminal set AllowInfoText = 1 where ID = @p0", intInfo)
+        Exec("insert into NVInfoTextSchedule (NVTerminalID, NVInfoTextID, DateTime_From, DateTime_To, Published) values (@p0, @p1, @p2, @p3, 1)",
+             intInfo, Insert("insert into NVInfoText (InfoText1) values ('Welcome')"), datNow.AddHours(-1), datNow.AddHours(2))
         For i As Integer = 0 To 1
             Dim intGroup As Integer = Insert("insert into NVGroups (Name, DisplayName, DefaultText, GroupOrder) values (@p0, @p0, 'Free', @p1)", "Wing " & i, i)
             Exec("insert into NVTerminalGroups (NVTerminalID, NVGroupID) values (@p0, @p1)", intTerminal, intGroup)
             Exec("insert into NVTerminalGroups (NVTerminalID, NVGroupID) values (@p0, @p1)", intPaged, intGroup)
+            Exec("insert into NVTerminalGroups (NVTerminalID, NVGroupID) values (@p0, @p1)", intInfo, intGroup)
             If i = 0 Then Exec("insert into NVGroupsRooms (NVGroupID, NVRoomID) values (@p0, @p1)", intGroup, rooms(0))
         Next
 
@@ -109,6 +115,7 @@ Public Class ListScreenTests
         Dim pages As List(Of Object()) = Rows("select Image from NVImages where NVSequenceID = @p0 order by SequenceOrder", Uploads(intPaged)(0)(6))
         Assert.Equal(2, pages.Count)
         Assert.NotEqual(CType(pages(0)(0), Byte()), CType(pages(1)(0), Byte()))
+        AssertScreen(Uploads(intInfo)(0)(4))
     End Sub
 
     <Fact>
