@@ -59,9 +59,14 @@ Public Class TaskTests
         Dim intLater As Integer = Job(intT1, 1, datNow.AddMinutes(200))
         Exec("insert into NVTerminalSchedule (NVTerminalID, DateTime_From, DateTime_To, Status) values (@p0, @p1, @p2, '0')", intT1, datNow.AddMinutes(100), datNow.AddMinutes(180))
         Dim intManual2 As Integer = Job(intT2, 3, datNow.AddMinutes(-1), datNow.AddMinutes(30))
+        ' Started two days ago at a later time of day than intManual; a future task whose start text (style 113) sorts before now's.
+        Dim intEarlier As Integer = Job(intT1, 1, datNow.Date.AddDays(-2).AddHours(23).AddMinutes(59).AddSeconds(59))
+        Dim datFuture As Date = Enumerable.Range(1, 400).Select(Function(i) datNow.Date.AddDays(i)).First(
+            Function(d) String.CompareOrdinal(d.ToString("dd MMM yyyy", Globalization.CultureInfo.InvariantCulture), datNow.ToString("dd MMM yyyy", Globalization.CultureInfo.InvariantCulture)) < 0)
+        Dim intFuture As Integer = Job(intT1, 1, datFuture)
 
         EventDBTask.PauseAllTasks(ModuleName, cs, intT1)
-        Assert.Equal({"EX", "PA", "PA", "N", "N"}, {Status(intEvent), Status(intManual), Status(intOldEnd), Status(intPaused), Status(intLater)})
+        Assert.Equal({"EX", "PA", "PA", "N", "N", "N"}, {Status(intEvent), Status(intManual), Status(intOldEnd), Status(intPaused), Status(intLater), Status(intFuture)})
         EventDBTask.DeleteEndScreens(ModuleName, cs, intT1)
         Assert.Equal({0, 0}, {Count("NVFTPUpload where ID", intOldEnd), Count("NVImages where ID", intOldImage)})
 
@@ -78,6 +83,7 @@ Public Class TaskTests
 
         ' The last started task shows, earlier ones expire, a future one in a paused schedule window is paused.
         EventDBTask.TaskStatus(ModuleName, cs, intT1)
-        Assert.Equal({"EX", "N", "N", "PA", "N"}, {Status(intEvent), Status(intManual), Status(CInt(copy(0))), Status(intPaused), Status(intLater)})
+        Assert.Equal({"EX", "N", "N", "PA", "N", "EX", "N"}, {Status(intEvent), Status(intManual), Status(CInt(copy(0))), Status(intPaused), Status(intLater),
+                                                  Status(intEarlier), Status(intFuture)})
     End Sub
 End Class

@@ -186,7 +186,7 @@ Namespace viewMAXEvent
                     strSQL = "select ID "
                     strSQL = strSQL & "from NVFTPUpload "
                     strSQL = strSQL & "where NVTerminalID = " & intTerminalID & " "
-                    strSQL = strSQL & "and CONVERT(varchar,DateTime_From,113) <= CONVERT(varchar,getdate(),113) "
+                    strSQL = strSQL & "and DateTime_From <= getdate() "
                     strSQL = strSQL & "and Status <> 'EX' "
                     ' SQL Server ignores trailing blanks when comparing strings, so 'S ' also
                     ' matches a stored 'S'.
@@ -222,8 +222,8 @@ Namespace viewMAXEvent
                     strSQL = "select ID, CONVERT(varchar,DateTime_From,108) StartTime "
                     strSQL = strSQL & "from NVFTPUpload "
                     strSQL = strSQL & "where NVTerminalID = " & intTerminalID & " "
-                    strSQL = strSQL & "and CONVERT(varchar,DateTime_From,113) <= CONVERT(varchar,getdate(),113) "
-                    strSQL = strSQL & "order by StartTime desc "
+                    strSQL = strSQL & "and DateTime_From <= getdate() "
+                    strSQL = strSQL & "order by DateTime_From desc "
                     Using command As New SqlClient.SqlCommand(strSQL, cn)
                         Using dr As SqlClient.SqlDataReader = command.ExecuteReader()
                             ' Only the first row read gets 'N '; every later row gets 'EX '. With
@@ -242,7 +242,7 @@ Namespace viewMAXEvent
                     strSQL = "select ID "
                     strSQL = strSQL & "from NVFTPUpload "
                     strSQL = strSQL & "where NVTerminalID = " & intTerminalID & " "
-                    strSQL = strSQL & "and CONVERT(varchar,DateTime_From,113) > CONVERT(varchar,getdate(),113) "
+                    strSQL = strSQL & "and DateTime_From > getdate() "
                     strSQL = strSQL & "order by DateTime_From desc "
                     Using command As New SqlClient.SqlCommand(strSQL, cn)
                         Using dr As SqlClient.SqlDataReader = command.ExecuteReader()
