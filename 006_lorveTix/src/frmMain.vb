@@ -2437,7 +2437,7 @@ Public Class frmMain
                             End If
                         Else
                             ' A NULL time falls back to the configured default start hour.
-                            strTimeFrom = Format(TimeValue(CStr(dblDefaultStartTime) & ":00:00"), "HH:mm:ss")
+                            strTimeFrom = Format(Date.MinValue.AddHours(dblDefaultStartTime), "HH:mm:ss")
                         End If
                     Case "TimeTo"
                         If Not (IsDBNull(InterfaceData.Item(intColumn))) Then
@@ -2447,7 +2447,7 @@ Public Class frmMain
                                 strTimeTo = Trim(InterfaceData.Item(intColumn).ToString)
                             End If
                         Else
-                            strTimeTo = Format(TimeValue(CStr(dblDefaultEndTime) & ":00:00"), "HH:mm:ss")
+                            strTimeTo = Format(Date.MinValue.AddHours(dblDefaultEndTime), "HH:mm:ss")
                         End If
                     Case "FirstDayTimeFrom"
                         If IsDate(InterfaceData.Item(intColumn)) Then
@@ -2791,10 +2791,9 @@ Public Class frmMain
 
             '# Check for all day events
             If appEvent.IsAllDayEvent Then
-                ' Only whole hours are used here. dblDefaultStartTime and dblDefaultEndTime are
-                ' built into an "H:00:00" string.
-                datStart = CDate(Now.ToShortDateString & " " & CStr(dblDefaultStartTime) & ":00:00")
-                datEnd = CDate(Now.ToShortDateString & " " & CStr(dblDefaultEndTime) & ":00:00")
+                ' dblDefaultStartTime and dblDefaultEndTime are hours of today, 7.5 being 07:30.
+                datStart = Now.Date.AddHours(dblDefaultStartTime)
+                datEnd = Now.Date.AddHours(dblDefaultEndTime)
             Else
                 datStart = appEvent.Start()
                 datEnd = appEvent.End()

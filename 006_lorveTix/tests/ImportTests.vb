@@ -169,8 +169,8 @@ Public Class ImportTests
     <Fact>
     Public Sub ExchangeRoomMailboxes()
         NewDatabase("room1@hotel.test", "room2@hotel.test", 9, New Uri(Work & "/").AbsoluteUri)
-        ' An all-day booking runs for the default hours, which end on a whole hour: after 23:00 it is over.
-        Exec("update NVConfig set EventDefaultStartTime = '00:00:00', EventDefaultEndTime = '23:00:00'")
+        ' An all-day booking runs for the default hours, from half past midnight to 23:00: after 23:00 it is over.
+        Exec("update NVConfig set EventDefaultStartTime = '00:30:00', EventDefaultEndTime = '23:00:00'")
         Dim bolLate As Boolean = Now.Hour >= 23
         Dim d As String = Format(Today, "yyyyMMdd")
         TwoRounds(Sub(round)
@@ -181,6 +181,20 @@ Public Class ImportTests
                       If round = 1 Then room2.Add($"UID:beta|DTSTAMP:{d}T000001|DTSTART;VALUE=DATE:{d}|DTEND;VALUE=DATE:{Format(Today.AddDays(1), "yyyyMMdd")}|SUMMARY:Board|CLASS:PRIVATE")
                       WriteCalendar("room2@hotel.test", room2.ToArray)
                   End Sub, If(bolLate, "Alpha", "Alpha|Private meeting"),
-                  Sub() Assert.Equal(If(bolLate, Nothing, New Object() {Today, Today.AddHours(23)}), Rows("select DateTimeFrom, DateTimeTo from NVInterface where Notes1 = 'Private meeting'").SingleOrDefault()))
+                  Sub() Assert.Equal(If(bolLate, Nothing, New Object() {Today.AddMinutes(30), Today.AddHours(23)}), Rows("select DateTimeFrom, DateTimeTo from NVInterface where Notes1 = 'Private meeting'").SingleOrDefault()))
+    End Sub
+
+    <Fact>
+    Public Sub ExcelRowKeepsItsNotesAsTextAndBlankNotesAsNull()
+        NewDatabase("R1", "R2", 3, "")
+        frmMain.strDBConnection = ConnectionString
+        Dim item As New viewMAXInterface.viewMAXInterfaceItems With {.InterfaceID = "X1", .DateCreated = Now, .DateTimeFrom = Now, .DateTimeTo = Now.AddHours(1), .RoomID = Room1,
+            .RoomName = "Room 1", .CustomerName = "", .DisplayText = "Gala", .Notes1 = " VIP ", .Notes2 = "", .Notes3 = Nothing, .MD5Hash = "h", .TimeStamp = "1"}
+        MicrosoftExcel.Excel2viewMAX.Insert(item)
+        Assert.Equal("VIP", Scalar("select Notes1 from NVInterface where Notes2 is null and Notes3 is null"))
+        item.Notes1 = ""
+        item.Notes2 = "Late"
+        MicrosoftExcel.Excel2viewMAX.Update(item)
+        Assert.Equal("Late", Scalar("select Notes2 from NVInterface where Notes1 is null"))
     End Sub
 End Class

@@ -520,20 +520,20 @@ Namespace MicrosoftExcel
 #Region " PrepareStr "
 
         ''' <summary>
-        ''' Wraps the trimmed text in single quotes. For example, "  Room A " gives "'Room A'".
-        ''' Blank text gives the four-character text NULL, and so does Nothing, because Trim on
-        ''' Nothing throws and the catch returns NULL.
+        ''' Gives the trimmed text for a parameter. For example, "  Room A " gives "Room A".
+        ''' Blank text gives a database NULL, and so does Nothing, because Trim on Nothing throws
+        ''' and the catch returns NULL.
         ''' </summary>
-        Public Shared Function PrepareStr(ByVal strValue As String) As String
+        Public Shared Function PrepareStr(ByVal strValue As String) As Object
 
             Try
                 If strValue.Trim = "" Then
-                    Return "NULL"
+                    Return DBNull.Value
                 Else
-                    Return "'" & strValue.Trim & "'"
+                    Return strValue.Trim
                 End If
             Catch
-                Return "NULL"
+                Return DBNull.Value
             End Try
 
         End Function
