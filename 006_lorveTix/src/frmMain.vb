@@ -3012,7 +3012,7 @@ Public Class frmMain
 
     Private Sub timProgress_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles timProgress.Tick
         ' The bar stops at 0 until the next polling cycle resets it to 100.
-        If pgrPolling.Value >= 0 Then
+        If pgrPolling.Value >= 10 Then
             pgrPolling.Value = pgrPolling.Value - 10
         End If
     End Sub

@@ -15,6 +15,10 @@ Public Class StartTests
             Assert.False(frmMain.bolLicenseValid)
             Assert.Equal(120000, Ctl(Of Timer)(f, "timPolling").Interval)
             Assert.True(Ctl(Of Timer)(f, "timProgress").Enabled)
+            ' A progress tick with the bar at 0 leaves it there.
+            Ctl(Of ToolStripProgressBar)(f, "pgrPolling").Value = 0
+            f.GetType.GetMethod("timProgress_Tick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(f, {Nothing, EventArgs.Empty})
+            Assert.Equal(0, Ctl(Of ToolStripProgressBar)(f, "pgrPolling").Value)
             Assert.Equal(Today.ToShortDateString, Ctl(Of ToolStripLabel)(f, "labDate").Text)
             Assert.Equal(1, Scalar("select count(*) from NVLog where LogModule = 'viewMAX Interface' and LogDetails like '%Starting Interface%'"))
         End Using
