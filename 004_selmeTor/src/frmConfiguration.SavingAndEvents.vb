@@ -3,7 +3,7 @@ Imports System.Data.SqlClient
 Partial Public Class frmConfiguration
     Inherits System.Windows.Forms.Form
 
-    Private Sub SaveConfig()
+    Private Function SaveConfig() As Boolean
 
         ' The PIN written to the database is read from frmMain.strPIN, so this must run before the
         ' command parameters are filled. IsValidForm has already required both boxes to match, so
@@ -210,14 +210,16 @@ Partial Public Class frmConfiguration
                     Command.ExecuteNonQuery()
                 End Using
             End Using
+            Return True
 
         Catch ex As Exception
             Console.WriteLine(ex.ToString)
 
             frmMain.LogMessage("ERROR > " & ex.ToString)
+            MsgBox(ex.Message, MsgBoxStyle.Critical, "General Error")
         End Try
 
-    End Sub
+    End Function
 
     ''' <summary>
     ''' Selects the first item whose DisplayItem.ID equals intID, or clears the selection (-1) when
@@ -329,10 +331,10 @@ Partial Public Class frmConfiguration
 
     Private Sub btnSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSave.Click
 
-        ' SaveConfig reports no outcome, so the frmMain fields below are set and the form closes
-        ' whether or not the database write went through.
+        ' A failed database write keeps the form open with the edits, and the frmMain fields
+        ' below unchanged.
         If IsValidForm() Then
-            SaveConfig()
+            If Not SaveConfig() Then Exit Sub
             frmMain.strDoNotShow = txtIFCDoNotShow.Text
             frmMain.strHTTPPhysicalPath = txtHTTPPhysicalPath.Text
             frmMain.strHTTPDefaultURL = txtHTTPdefaultURL.Text
