@@ -153,7 +153,7 @@ Partial Public Class frmDesigner
 
     Private Sub AddAllTemplate()
         ' AddTemplate returns 0 when its insert throws, so a failed save leaves the form holding 0
-        ' as its template ID.
+        ' as its template ID, and btnSave_Click stops there.
         intTemplateID = AddTemplate()
     End Sub
 
@@ -164,8 +164,8 @@ Partial Public Class frmDesigner
     End Sub
 
     ''' <summary>
-    ''' Inserts one NVTemplate row and returns its new id. Errors are only logged, never shown, and
-    ''' the result then stays 0.
+    ''' Inserts one NVTemplate row and returns its new id. Errors are logged and shown, and the
+    ''' result then stays 0.
     ''' </summary>
     Private Function AddTemplate() As Integer
         ' Purpose: Insert template information
@@ -360,6 +360,7 @@ Partial Public Class frmDesigner
         Catch ex As Exception
             Console.WriteLine(ex.ToString)
             frmMain.LogMessage("ERROR > " & ex.ToString)
+            MsgBox(ex.Message, MsgBoxStyle.Critical, "General Error")
         End Try
 
         Return result

@@ -567,6 +567,7 @@ Partial Public Class frmDesigner
                     EditAllTemplate(intTemplateID)
                 Else
                     AddAllTemplate()
+                    If intTemplateID = 0 Then Exit Sub
                     ' Switching to "Update" makes the next save edit this template instead of
                     ' adding another one.
                     Mode = "Update"

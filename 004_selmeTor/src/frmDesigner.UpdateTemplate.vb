@@ -173,6 +173,7 @@ Partial Public Class frmDesigner
         Catch ex As Exception
             Console.WriteLine(ex.ToString)
             frmMain.LogMessage("ERROR > " & ex.ToString)
+            MsgBox(ex.Message, MsgBoxStyle.Critical, "General Error")
         End Try
     End Sub
     ''' <summary>

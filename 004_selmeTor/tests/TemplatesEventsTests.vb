@@ -296,11 +296,17 @@ Public Class TemplatesEventsTests
                              ' Then the first picture deleted: the list loses its entry, not the last one.
                              Press(des.btnPictureDelete)
                              lstNames = des.lstPictures.Items.Cast(Of Object).Select(Function(o) o.ToString()).ToList()
+                             ' A picture background with no picture loaded: the failed save is shown, and nothing is saved.
+                             des.txtName.Text = "Bare"
+                             des.radScreenImage.Checked = True
+                             Press(des.btnSave)
                              Press(des.btnExit)
                          End Sub)
         Press(frm.btnAdd)
         Assert.Equal({20, 250}, {recPicture.Left, recPicture.Right})
         Assert.Equal({"Picture (2)", "Picture (3)"}, lstNames)
+        Assert.Contains(lstDialogs, Function(s) s.StartsWith("General Error"))
+        Assert.Equal(0, CInt(Scalar("select count(*) from NVTempPic")))
     End Sub
 
 #End Region
