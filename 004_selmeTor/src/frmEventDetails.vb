@@ -243,7 +243,7 @@ Public Class frmEventDetails
                             If Not IsDBNull(readerNVInfo("TemplateID")) Then
                                 intTemplateID = CType(readerNVInfo("TemplateID"), Integer)
                             Else
-                                intTemplateID = 0
+                                intTemplateID = -1
                             End If
 
                             'date and time from/to

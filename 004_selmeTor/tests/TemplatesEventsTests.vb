@@ -395,6 +395,9 @@ Public Class TemplatesEventsTests
         Dim intID As Integer = Insert("insert into NVInfoBoard (NVRoomID, NVTemplateID, Datetime_From, Datetime_To, EventDtTime_From, EventDtTime_To, " &
                                       "PublicDatetime_From, PublicDatetime_To, RoomDisplayText) values (@p0, @p3, @p1, @p2, @p1, @p2, @p1, @p2, 'Draft')",
                                       intRoom, Today.AddHours(10), Today.AddHours(11), intTemplate)
+        Dim intBare As Integer = Insert("insert into NVInfoBoard (NVRoomID, Datetime_From, Datetime_To, EventDtTime_From, EventDtTime_To, " &
+                                        "PublicDatetime_From, PublicDatetime_To, RoomDisplayText) values (@p0, @p1, @p2, @p1, @p2, @p1, @p2, 'Bare')",
+                                        intRoom, Today.AddHours(17), Today.AddHours(18))
         Dim frm As frmEventOverview = Open(Of frmEventOverview)()
         ' Double-clicked booking: its text and start edited, saved.
         DoubleClickCell(frm, "Forum", 10, Sub(d)
@@ -423,9 +426,19 @@ Public Class TemplatesEventsTests
                          End Sub)
         Press(frm.btnCopy)
         Assert.Equal({intRoom.ToString(), Today.AddHours(14).ToString(), Today.AddHours(15).ToString(), "Budget review"},
-                     sel(Rows("select NVRoomID, EventDtTime_From, EventDtTime_To, RoomDisplayText from NVInfoBoard where ID <> @p0", intID).Single()))
+                     sel(Rows("select NVRoomID, EventDtTime_From, EventDtTime_To, RoomDisplayText from NVInfoBoard where ID <> @p0 and ID <> @p1", intID, intBare).Single()))
         Assert.Equal(Today.AddHours(9), CDate(Scalar("select EventDtTime_From from NVInfoBoard where ID = @p0", intID)))
-        Assert.Equal({"Event Details", "Event Details"}, lstDialogs)
+
+        ' A booking without a template opens with "--- none ---" selected and saves.
+        DoubleClickCell(frm, "Forum", 17, Sub(d)
+                                                Dim det As frmEventDetails = CType(d, frmEventDetails)
+                                                Assert.Equal(0, det.cboTemplateSelect.SelectedIndex)
+                                                det.txtRDText1.Text = "Bare 2"
+                                                Press(det.btnSave)
+                                                det.Close()
+                                            End Sub)
+        Assert.Equal("Bare 2", Scalar("select RoomDisplayText from NVInfoBoard where ID = @p0", intBare))
+        Assert.Equal({"Event Details", "Event Details", "Event Details"}, lstDialogs)
     End Sub
 
     ''' <summary>The import itself is tested in UploadTests; here its licence rule.</summary>
