@@ -152,7 +152,6 @@ Public Class AdapiWrapper
                 End While
 
                 response = CType(request.GetResponse(), HttpWebResponse)
-                response.Close()
                 status = response.StatusCode
                 bOk = (status = HttpStatusCode.OK)
                 If Not bOk Then
@@ -162,6 +161,7 @@ Public Class AdapiWrapper
                     bRetry = False
                     stream.Close()
                 End If
+                response.Close()
             End While
             PushObject = strResult
         Catch ex As Exception
