@@ -708,7 +708,7 @@ Namespace vmSMIL
                 Dim ID As String
                 Dim arrFields() As String
                 Dim element As String
-                strCodes = Mid(strResponse, InStr(strResponse, "[{", CompareMethod.Text) + 2, InStr(strResponse, "}]", CompareMethod.Text) - InStr(strResponse, "[{", CompareMethod.Text) + 2)
+                strCodes = Mid(strResponse, InStr(strResponse, "[{", CompareMethod.Text) + 2, InStr(strResponse, "}]", CompareMethod.Text) - InStr(strResponse, "[{", CompareMethod.Text) - 2)
 
                 FileArray = Split(strCodes, "},{")
 
