@@ -837,9 +837,12 @@ Public Class frmMain
 
             Else
                 If bolDBStatus = False Then
-                    ' The window is brought up so the offline state is visible.
-                    Me.Show()
-                    WindowState = FormWindowState.Normal
+                    ' The window is brought up so the offline state is visible, on the window's
+                    ' own thread.
+                    Me.Invoke(New MethodInvoker(Sub()
+                                                    Me.Show()
+                                                    WindowState = FormWindowState.Normal
+                                                End Sub))
                     WriteLog(Color.Orange, "[" & strConnectorName & "] " & "Database offline")
                 End If
             End If
