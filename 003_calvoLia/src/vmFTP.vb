@@ -281,7 +281,7 @@ Public Class vmFTP
 
                             .Credentials = mCredential
                             .Method = WebRequestMethods.Ftp.UploadFile
-                            .UsePassive = True
+                            .UsePassive = mPassiveMode
                             .UseBinary = True
                             .KeepAlive = True
                             .Timeout = frmMain.intUploadTimeOut * 1000
@@ -568,7 +568,7 @@ Public Class vmFTP
 
                             .Credentials = mCredential
                             .Method = WebRequestMethods.Ftp.UploadFile
-                            .UsePassive = True
+                            .UsePassive = mPassiveMode
                             .UseBinary = True
 
                             .KeepAlive = False

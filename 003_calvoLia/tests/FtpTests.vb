@@ -14,6 +14,11 @@ Public Class FtpFixture
     Private ReadOnly proc As Process
 
     Public Sub New()
+        Me.New(True)
+    End Sub
+
+    ''' <param name="bolPassive">False: the server refuses passive mode, as where it is blocked.</param>
+    Protected Sub New(ByVal bolPassive As Boolean)
         Dim l As New TcpListener(IPAddress.Loopback, 0)
         l.Start() : Port = CType(l.LocalEndpoint, IPEndPoint).Port : l.Stop()
         Directory.CreateDirectory(Path.Combine(Folder, "root"))
@@ -23,7 +28,7 @@ Public Class FtpFixture
             "listen=YES", "listen_address=127.0.0.1", "listen_port=" & Port, "background=NO", "anonymous_enable=NO",
             "local_enable=YES", "pam_service_name=runuser", "chroot_local_user=YES", "allow_writeable_chroot=YES",
             "local_root=" & Path.Combine(Folder, "root"), "write_enable=YES", "local_umask=022",
-            "pasv_enable=YES", "pasv_address=127.0.0.1", "seccomp_sandbox=NO", "secure_chroot_dir=" & Path.Combine(Folder, "empty")}) & vbLf)
+            "pasv_enable=" & If(bolPassive, "YES", "NO"), "pasv_address=127.0.0.1", "seccomp_sandbox=NO", "secure_chroot_dir=" & Path.Combine(Folder, "empty")}) & vbLf)
         proc = Process.Start(New ProcessStartInfo("/usr/sbin/vsftpd", Path.Combine(Folder, "vsftpd.conf")) With {.UseShellExecute = False})
         For i As Integer = 1 To 50
             Try
@@ -141,5 +146,37 @@ Public Class FtpTests
             Assert.Equal("SF,2", WaitJob(cs, intJob))
             Assert.Contains("Task #C" & intJob & " [Lobby] : failed (2)", Text(f, "txtLog"))
         End Using
+    End Sub
+End Class
+
+Public Class ActiveFtpFixture
+    Inherits FtpFixture
+    Public Sub New()
+        MyBase.New(False)
+    End Sub
+End Class
+
+''' <summary>An FTP terminal whose connector is set to active mode, on a server that refuses passive mode.</summary>
+Public Class ActiveFtpTests
+    Implements IClassFixture(Of ActiveFtpFixture)
+    Private ReadOnly ftp As ActiveFtpFixture
+
+    Public Sub New(ByVal fixture As ActiveFtpFixture)
+        ftp = fixture
+    End Sub
+
+    <Fact>
+    Public Sub SequenceSendsItsParameterFileInActiveMode()
+        Dim cs As String = ftp.NewDatabase()
+        Dim intTerminal As Integer = AddTerminal(cs, 0, "127.0.0.1:" & ftp.Port)
+        Sql(cs, "update NVConnectors set NoFTPPassiveMode = 1")
+        Sql(cs, "insert into NVSequences (ImageCount, Interval, NVTerminalID) values (1, 8, @p0)", intTerminal)
+        Sql(cs, "insert into NVImages (Name, Image, NVSequenceID, SequenceOrder) values ('a', @p0, 1, 1)", Jpeg(Color.Green))
+        Dim intJob As Integer = AddJob(cs, 6, intTerminal, intSequence:=1, strXML:="<parameter interval=""8"" />")
+        Using f = StartForm(cs)
+            Tick(f)
+            Assert.Equal("S,0", WaitJob(cs, intJob))
+        End Using
+        Assert.Equal("<parameter interval=""8"" />", File.ReadAllText(Path.Combine(ftp.Root, "parameter.xml")))
     End Sub
 End Class
