@@ -537,13 +537,13 @@ Public Class ComChannel
 
 
                                             Dim uploadFiles As vmSMIL.General.sUploadFileList = smil.UploadSequence(intImageRes, intTerminalRes)
-                                            ' When the upload returns no files, bolTaskFail is
-                                            ' left False, so no index is uploaded but LaunchSMIL
-                                            ' below still runs and the task can end as complete.
-                                            ' The SMIL ad case sets a failure instead.
+                                            ' An empty file list from the upload counts as a
+                                            ' failure and no index is sent, as in the SMIL ad case.
                                             If uploadFiles.ListOfFiles <> "" Then
                                                 strIndex = vmSMIL.General.CreateMultiImageIndex(intImageRes, intTerminalRes, uploadFiles.ListOfFiles, uploadFiles.Duration, intLEDLevel, lngStatusLEDColor)
                                                 bolTaskFail = Not smil.UploadIndex(strIndex)
+                                            Else
+                                                bolTaskFail = True
                                             End If
 
                                             If bolTaskFail = False Then
@@ -832,15 +832,16 @@ Public Class ComChannel
 
             End Using
         Catch ex As Exception
-            ' Logging here does not change bolTaskFail; the Finally block still writes a result
-            ' for the job and terminal.
+            ' An exception fails the job; the Finally block writes that result for the job and
+            ' terminal.
             Console.WriteLine(ex.ToString)
             WriteToLog("viewMAX Connector", ex.ToString)
+            bolTaskFail = True
         Finally
             ' This decides the recorded result for every path through the Try: no job row, a
-            ' skipped terminal, a task type or protocol that sends nothing, and an exception
-            ' raised before any step set bolTaskFail. In all of those bolTaskFail is still False,
-            ' so the job is marked 'S' and the terminal set to connected. When no row was read,
+            ' skipped terminal, or a task type or protocol that sends nothing. In all of those
+            ' bolTaskFail is still False, so the job is marked 'S' and the terminal set to
+            ' connected. When no row was read,
             ' intTerminalID is still -1 and the status update targets ID -1.
             If bolTaskFail = False Then
                 SetTerminalStatus(intTerminalID, TerminalStatus.vmConnected)

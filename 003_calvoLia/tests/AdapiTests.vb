@@ -80,6 +80,11 @@ Public Class AdapiTests
         Assert.Empty(Directory.GetFiles(Path.Combine(strFolder, "user-data")))
         Assert.False(File.Exists(strMovie))
         Assert.Equal(0, Sql(cs, "select count(*) from NVMovies"))
+
+        ' A movie from the network is named by its URL.
+        Sql(cs, "insert into NVMovies (Name, Local, URL, X, Y, Width, Height, FileHash) values ('', 0, 'http://media.test/clip2.mp4', 10, 20, 320, 240, 'h2')")
+        Assert.Equal("S,0", Run(AddJob(cs, 9, intTerminal, intMovie:=2)))
+        Assert.Contains("http://media.test/clip2.mp4", File.ReadAllText(OnPlayer("index.smil")))
     End Sub
 
     <Fact>
@@ -95,5 +100,8 @@ Public Class AdapiTests
         Sql(cs, "insert into NVImages (Name, Image) values ('p', @p0)", Jpeg(Color.Red))
         Assert.Equal("N,1", Run(AddJob(cs, 0, intTerminal, intImage:=1)))
         Assert.Equal(3, Sql(cs, "select Status from NVTerminal where ID = @p0", intTerminal))
+        ' A terminal row that cannot be read fails the job too.
+        Sql(cs, "update NVTerminal set Rotate = NULL, Status = 2")
+        Assert.Equal("N,1", Run(AddJob(cs, 0, intTerminal, intImage:=1)))
     End Sub
 End Class

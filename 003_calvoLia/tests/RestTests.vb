@@ -69,11 +69,23 @@ Public Class RestTests
         Assert.False(File.Exists(strMovie))
         Assert.True(File.Exists(Path.Combine(strFolder, "app-exec.json")))
         Assert.Equal(0, Sql(cs, "select count(*) from NVMovies"))
+
+        ' A movie from the network is named by its URL.
+        Sql(cs, "insert into NVMovies (Name, Local, URL, X, Y, Width, Height, FileHash) values ('', 0, 'http://media.test/clip2.mp4', 10, 20, 320, 240, 'h2')")
+        Assert.Equal("S,0", Run(AddJob(cs, 9, intTerminal, intMovie:=2)))
+        Assert.Contains("http://media.test/clip2.mp4", File.ReadAllText(OnPlayer("index.smil")))
     End Sub
 
     <Fact>
-    Public Sub UnreachablePlayerFailsTheJob()
-        Sql(cs, "update NVTerminal set IP_Add = '127.0.0.4'")
+    Public Sub MissingImageOrUnreachablePlayerFailsTheJob()
+        ' A sequence with an image missing sends no index.
+        Sql(cs, "insert into NVSequences (ImageCount, Interval, NVTerminalID) values (2, 8, @p0)", intTerminal)
+        Sql(cs, "insert into NVImages (Name, Image, NVSequenceID, SequenceOrder) values ('a', @p0, 1, 1)", Jpeg(Color.Blue))
+        Sql(cs, "insert into NVImages (Name, NVSequenceID, SequenceOrder) values ('b', 1, 2)")
+        Assert.Equal("N,1", Run(AddJob(cs, 6, intTerminal, intSequence:=1)))
+        Assert.False(File.Exists(OnPlayer("index.smil")))
+
+        Sql(cs, "update NVTerminal set IP_Add = '127.0.0.4', Status = 2")
         Sql(cs, "insert into NVImages (Name, Image) values ('p', @p0)", Jpeg(Color.Red))
         Assert.Equal("N,1", Run(AddJob(cs, 0, intTerminal, intImage:=1)))
         Assert.Equal(3, Sql(cs, "select Status from NVTerminal where ID = @p0", intTerminal))

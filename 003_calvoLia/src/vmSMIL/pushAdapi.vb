@@ -401,8 +401,9 @@ Public Class pushAdapi
                         End While
 
                         ' The list is comma-separated with the last comma trimmed, e.g.
-                        ' "picture01.jpg,picture02.jpg". It is returned even when the loop stopped
-                        ' early on an error. Only an exception gives Nothing.
+                        ' "picture01.jpg,picture02.jpg". It is empty when the loop stopped early on
+                        ' an error. Only an exception gives Nothing.
+                        If blnImageUploadError Then strImageList = ""
                         sFileList = New sUploadFileList(strImageList.TrimEnd(","c), lSeqDuration)
 
                     End Using
@@ -567,6 +568,7 @@ Public Class pushAdapi
                             lMovieID = rdReader("MovieID")
                             strMovieURL = rdReader("MovieURL").ToString
                             strMovieName = rdReader("MovieName").ToString
+                            If Not clocal Then strMovieName = strMovieURL
                             lMovieX = rdReader("MoviePositionX")
                             lMovieY = rdReader("MoviePositionY")
                             lMovieWidth = rdReader("MovieWidth")
@@ -592,7 +594,7 @@ Public Class pushAdapi
                             Try
 
                             ' Only local movies are pushed to the player. For other movies the
-                            ' SMIL is still built, naming the movie by strMovieName.
+                            ' SMIL is still built, naming the movie by its URL.
                             If clocal Then
                                 If System.IO.File.Exists(strMoviePath) Then
                                     frmMain.UpdateLog("Task #C" & mTaskID.ToString & " [" & mConnectorName & "] : Movie " & strMovieName & " upload started - " & strTerminalName & ": ")

@@ -295,6 +295,7 @@ Namespace vmSMIL
                                 End If
 
                             End While
+                            If blnError Then strFileList = ""
 
                             UploadSequence = New General.sUploadFileList(strFileList.TrimEnd(CChar(",")), intSequenceDuration)
 
@@ -364,6 +365,7 @@ Namespace vmSMIL
                                 intMovieID = dt1.Item("MovieID")
                                 strMovieURL = dt1.Item("MovieURL").ToString
                                 strMovieName = dt1.Item("MovieName").ToString
+                                If Not blnLocal Then strMovieName = strMovieURL
                                 intMovieX = dt1.Item("MoviePositionX")
                                 intMovieY = dt1.Item("MoviePositionY")
                                 intMovieWidth = dt1.Item("MovieWidth")
