@@ -710,7 +710,8 @@ Namespace vmSMIL
                 Dim ID As String
                 Dim arrFields() As String
                 Dim element As String
-                strCodes = Mid(strResponse, InStr(strResponse, "[{", CompareMethod.Text) + 2, InStr(strResponse, "}]", CompareMethod.Text) - InStr(strResponse, "[{", CompareMethod.Text) - 2)
+                ' The records lie between "[{" and "}]"; an empty list gives an empty text.
+                strCodes = Mid(strResponse, InStr(strResponse, "[{", CompareMethod.Text) + 2, Math.Max(0, InStr(strResponse, "}]", CompareMethod.Text) - InStr(strResponse, "[{", CompareMethod.Text) - 2))
 
                 FileArray = Split(strCodes, "},{")
 
