@@ -841,8 +841,8 @@ Public Class ComChannel
             ' This decides the recorded result for every path through the Try: no job row, a
             ' skipped terminal, or a task type or protocol that sends nothing. In all of those
             ' bolTaskFail is still False, so the job is marked 'S' and the terminal set to
-            ' connected. When no row was read,
-            ' intTerminalID is still -1 and the status update targets ID -1.
+            ' connected. When no row was read, intTerminalID is still -1 and the status update
+            ' targets ID -1.
             If bolTaskFail = False Then
                 SetTerminalStatus(intTerminalID, TerminalStatus.vmConnected)
                 JobComplete()
