@@ -26,13 +26,6 @@ Public Class AdapiTests
         Directory.Delete(strFolder, True)
     End Sub
 
-    Private Function Run(ByVal intJob As Integer) As String
-        Using f = StartForm(cs)
-            Tick(f)
-            Return WaitJob(cs, intJob)
-        End Using
-    End Function
-
     Private Function OnPlayer(ByVal strFile As String) As String
         Return Path.Combine(strFolder, "user-data", strFile)
     End Function
@@ -41,7 +34,7 @@ Public Class AdapiTests
     Public Sub PictureThenSequenceArePushedAndPlayed()
         File.WriteAllText(OnPlayer("stale.jpg"), "x")
         Sql(cs, "insert into NVImages (Name, Image) values ('p', @p0)", Jpeg(Color.Red))
-        Assert.Equal("S,0", Run(AddJob(cs, 0, intTerminal, intImage:=1)))
+        Assert.Equal("S,0", RunJob(cs, AddJob(cs, 0, intTerminal, intImage:=1)))
         Assert.False(File.Exists(OnPlayer("stale.jpg")))
         Assert.True(New Bitmap(OnPlayer("picture.jpg")).GetPixel(4, 4).R > 200)
         Assert.Contains("picture.jpg", File.ReadAllText(OnPlayer("index.smil")))
@@ -56,7 +49,7 @@ Public Class AdapiTests
         Sql(cs, "insert into NVSequences (ImageCount, Interval, NVTerminalID) values (2, 8, @p0)", intTerminal)
         Sql(cs, "insert into NVImages (Name, Image, NVSequenceID, SequenceOrder) values ('a', @p0, 1, 1)", Jpeg(Color.Blue))
         Sql(cs, "insert into NVImages (Name, Image, NVSequenceID, SequenceOrder) values ('b', @p0, 1, 2)", Jpeg(Color.Lime))
-        Assert.Equal("S,0", Run(AddJob(cs, 5, intTerminal, intSequence:=1)))
+        Assert.Equal("S,0", RunJob(cs, AddJob(cs, 5, intTerminal, intSequence:=1)))
         Assert.False(File.Exists(OnPlayer("picture.jpg")))
         Dim strIndex As String = File.ReadAllText(OnPlayer("index.smil"))
         Assert.Contains("picture01.jpg", strIndex)
@@ -67,30 +60,30 @@ Public Class AdapiTests
     <Fact>
     Public Sub MovieThenStopMovie()
         Sql(cs, "insert into NVImages (Name, Image) values ('p', @p0)", Jpeg(Color.Red))
-        Assert.Equal("S,0", Run(AddJob(cs, 0, intTerminal, intImage:=1)))
+        Assert.Equal("S,0", RunJob(cs, AddJob(cs, 0, intTerminal, intImage:=1)))
         Dim strMovie As String = Path.Combine(strFolder, "clip.mp4")
         File.WriteAllBytes(strMovie, {5, 6, 7})
         Sql(cs, "insert into NVMovies (Name, Local, PhysicalPath, X, Y, Width, Height, FileHash) values ('clip.mp4', 1, @p0, 10, 20, 320, 240, 'h')", strMovie)
-        Assert.Equal("S,0", Run(AddJob(cs, 9, intTerminal, intMovie:=1)))
+        Assert.Equal("S,0", RunJob(cs, AddJob(cs, 9, intTerminal, intMovie:=1)))
         Assert.Equal(New Byte() {5, 6, 7}, File.ReadAllBytes(OnPlayer("clip.mp4")))
         Assert.True(File.Exists(OnPlayer("picture.jpg")))
         Assert.Contains("clip.mp4", File.ReadAllText(OnPlayer("index.smil")))
 
-        Assert.Equal("gone", Run(AddJob(cs, 11, intTerminal, intMovie:=1)))
+        Assert.Equal("gone", RunJob(cs, AddJob(cs, 11, intTerminal, intMovie:=1)))
         Assert.Empty(Directory.GetFiles(Path.Combine(strFolder, "user-data")))
         Assert.False(File.Exists(strMovie))
         Assert.Equal(0, Sql(cs, "select count(*) from NVMovies"))
 
         ' A movie from the network is named by its URL.
         Sql(cs, "insert into NVMovies (Name, Local, URL, X, Y, Width, Height, FileHash) values ('', 0, 'http://media.test/clip2.mp4', 10, 20, 320, 240, 'h2')")
-        Assert.Equal("S,0", Run(AddJob(cs, 9, intTerminal, intMovie:=2)))
+        Assert.Equal("S,0", RunJob(cs, AddJob(cs, 9, intTerminal, intMovie:=2)))
         Assert.Contains("http://media.test/clip2.mp4", File.ReadAllText(OnPlayer("index.smil")))
     End Sub
 
     <Fact>
     Public Sub MissingLocalMovieFailsTheJob()
         Sql(cs, "insert into NVMovies (Name, Local, PhysicalPath, X, Y, Width, Height, FileHash) values ('gone.mp4', 1, @p0, 10, 20, 320, 240, 'h')", Path.Combine(strFolder, "gone.mp4"))
-        Assert.Equal("N,1", Run(AddJob(cs, 9, intTerminal, intMovie:=1, strXML:="<smil>stale</smil>")))
+        Assert.Equal("N,1", RunJob(cs, AddJob(cs, 9, intTerminal, intMovie:=1, strXML:="<smil>stale</smil>")))
         Assert.DoesNotContain("stale", If(File.Exists(OnPlayer("index.smil")), File.ReadAllText(OnPlayer("index.smil")), ""))
     End Sub
 
@@ -98,10 +91,10 @@ Public Class AdapiTests
     Public Sub UnreachablePlayerFailsTheJob()
         Sql(cs, "update NVTerminal set IP_Add = '127.0.0.4:1'")
         Sql(cs, "insert into NVImages (Name, Image) values ('p', @p0)", Jpeg(Color.Red))
-        Assert.Equal("N,1", Run(AddJob(cs, 0, intTerminal, intImage:=1)))
+        Assert.Equal("N,1", RunJob(cs, AddJob(cs, 0, intTerminal, intImage:=1)))
         Assert.Equal(3, Sql(cs, "select Status from NVTerminal where ID = @p0", intTerminal))
         ' A terminal row that cannot be read fails the job too.
         Sql(cs, "update NVTerminal set Rotate = NULL, Status = 2")
-        Assert.Equal("N,1", Run(AddJob(cs, 0, intTerminal, intImage:=1)))
+        Assert.Equal("N,1", RunJob(cs, AddJob(cs, 0, intTerminal, intImage:=1)))
     End Sub
 End Class

@@ -13,23 +13,16 @@ Public Class DeviceTests
         cs = fixture.NewDatabase()
     End Sub
 
-    Private Function Run(ByVal intJob As Integer) As String
-        Using f = StartForm(cs)
-            Tick(f)
-            Return WaitJob(cs, intJob)
-        End Using
-    End Function
-
     <Fact>
     Public Sub LabelPictureGoesToTheLabelServer()
         Dim strFolder As String = Path.Combine(Path.GetTempPath(), "calvoLia-labels-" & Guid.NewGuid.ToString("N"))
         Dim intTerminal As Integer = AddTerminal(cs, 5, "LBL42")
         Sql(cs, "insert into NVImages (Name, Image) values ('p', @p0)", Jpeg(Color.Black))
-        Assert.Equal("N,1", Run(AddJob(cs, 0, intTerminal, intImage:=1)))
+        Assert.Equal("N,1", RunJob(cs, AddJob(cs, 0, intTerminal, intImage:=1)))
         Assert.Equal(3, Sql(cs, "select Status from NVTerminal where ID = @p0", intTerminal))
         Sql(cs, "delete from NVFTPUpload update NVTerminal set Status = 2")
         Using New LabelServer.Server(8001, strFolder)
-            Assert.Equal("S,0", Run(AddJob(cs, 0, intTerminal, intImage:=1)))
+            Assert.Equal("S,0", RunJob(cs, AddJob(cs, 0, intTerminal, intImage:=1)))
         End Using
         Using bmp As New Bitmap(Path.Combine(strFolder, "LBL42_0.png"))
             Assert.Equal(8, bmp.Width)
@@ -51,7 +44,7 @@ Public Class DeviceTests
                                   ctx.Response.OutputStream.Write(b, 0, b.Length)
                                   ctx.Response.Close()
                               End Sub, Nothing)
-            Assert.Equal("S,0", Run(AddJob(cs, 0, intTerminal, intImage:=1)))
+            Assert.Equal("S,0", RunJob(cs, AddJob(cs, 0, intTerminal, intImage:=1)))
         End Using
     End Sub
 

@@ -21,13 +21,6 @@ Public Class FolderTests
         Directory.Delete(strExport, True)
     End Sub
 
-    Private Function Run(ByVal intJob As Integer) As String
-        Using f = StartForm(cs)
-            Tick(f)
-            Return WaitJob(cs, intJob)
-        End Using
-    End Function
-
     Private Function Folder(ByVal strFile As String) As String
         Return Path.Combine(strExport, "7", strFile)
     End Function
@@ -38,14 +31,14 @@ Public Class FolderTests
         Directory.CreateDirectory(Path.Combine(strExport, "7"))
         File.WriteAllText(Folder("old.jpg"), "x")
         Sql(cs, "insert into NVImages (Name, Image) values ('p', @p0)", Jpeg(Color.Red))
-        Assert.Equal("S,0", Run(AddJob(cs, 0, intTerminal, intImage:=1)))
+        Assert.Equal("S,0", RunJob(cs, AddJob(cs, 0, intTerminal, intImage:=1)))
         Assert.False(File.Exists(Folder("old.jpg")))
         Assert.True(New Bitmap(Folder("picture.jpg")).GetPixel(4, 4).R > 200)
 
         Sql(cs, "insert into NVSequences (ImageCount, Interval, NVTerminalID) values (2, 8, @p0)", intTerminal)
         Sql(cs, "insert into NVImages (Name, Image, NVSequenceID, SequenceOrder) values ('a', @p0, 1, 1)", Jpeg(Color.Blue))
         Sql(cs, "insert into NVImages (Name, Image, NVSequenceID, SequenceOrder) values ('b', @p0, 1, 2)", Jpeg(Color.Lime))
-        Assert.Equal("S,0", Run(AddJob(cs, 5, intTerminal, intSequence:=1)))
+        Assert.Equal("S,0", RunJob(cs, AddJob(cs, 5, intTerminal, intSequence:=1)))
         Assert.True(New Bitmap(Folder("picture01.jpg")).GetPixel(4, 4).B > 200)
         Assert.True(File.Exists(Folder("picture02.jpg")))
         Assert.False(File.Exists(Folder("picture.jpg")))
@@ -55,7 +48,7 @@ Public Class FolderTests
     Public Sub FolderPictureThatCannotBeDecodedFails()
         Dim intTerminal As Integer = AddTerminal(cs, 2, "")
         Sql(cs, "insert into NVImages (Name, Image) values ('p', @p0)", New Byte() {1, 2, 3})
-        Assert.Equal("N,1", Run(AddJob(cs, 0, intTerminal, intImage:=1)))
+        Assert.Equal("N,1", RunJob(cs, AddJob(cs, 0, intTerminal, intImage:=1)))
         Assert.Equal(3, Sql(cs, "select Status from NVTerminal where ID = @p0", intTerminal))
     End Sub
 
@@ -83,7 +76,7 @@ Public Class FolderTests
         Dim strMovie As String = Path.Combine(strExport, "clip.mp4")
         File.WriteAllBytes(strMovie, {1, 2, 3})
         Sql(cs, "insert into NVMovies (Name, Local, PhysicalPath, X, Y, Width, Height) values ('clip.mp4', 1, @p0, 10, 20, 320, 240)", strMovie)
-        Assert.Equal("S,0", Run(AddJob(cs, 9, 7, intMovie:=1)))
+        Assert.Equal("S,0", RunJob(cs, AddJob(cs, 9, 7, intMovie:=1)))
         Dim strMedia As String = File.ReadAllText(Folder("h5media.html"))
         Assert.Contains("<video id=""media"" width=""320"" height=""240""", strMedia)
         Assert.Contains("<source src=""clip.mp4""", strMedia)
@@ -97,6 +90,6 @@ Public Class FolderTests
         Dim intTerminal As Integer = AddTerminal(cs, 6, "")
         File.WriteAllText(Path.Combine(strExport, "7"), "a file where the folder should be")
         Sql(cs, "insert into NVImages (Name, Image) values ('p', @p0)", Jpeg(Color.Red))
-        Assert.Equal("N,1", Run(AddJob(cs, 0, intTerminal, intImage:=1)))
+        Assert.Equal("N,1", RunJob(cs, AddJob(cs, 0, intTerminal, intImage:=1)))
     End Sub
 End Class

@@ -70,13 +70,6 @@ Public Class FtpTests
         intTerminal = AddTerminal(cs, 0, "127.0.0.1:" & ftp.Port)
     End Sub
 
-    Private Function Run(ByVal intJob As Integer) As String
-        Using f = StartForm(cs)
-            Tick(f)
-            Return WaitJob(cs, intJob)
-        End Using
-    End Function
-
     <Fact>
     Public Sub PictureReplacesTheImagesOnTheTerminal()
         File.WriteAllText(Path.Combine(ftp.Root, "old.png"), "x")
@@ -84,7 +77,7 @@ Public Class FtpTests
         Dim bytImage As Byte() = Jpeg(Color.Red)
         Sql(cs, "insert into NVImages (Name, Image) values ('p', @p0)", bytImage)
         Dim intJob As Integer = AddJob(cs, 0, intTerminal, intImage:=1)
-        Assert.Equal("S,0", Run(intJob))
+        Assert.Equal("S,0", RunJob(cs, intJob))
         Assert.Equal(bytImage, File.ReadAllBytes(Path.Combine(ftp.Root, "picture.jpg")))
         Assert.False(File.Exists(Path.Combine(ftp.Root, "old.png")))
         Assert.True(File.Exists(Path.Combine(ftp.Root, "notes.txt")))
@@ -97,7 +90,7 @@ Public Class FtpTests
         Dim bytImage As Byte() = Jpeg(Color.Red)
         Sql(cs, "insert into NVImages (Name, Image) values ('p', @p0)", bytImage)
         Dim intJob As Integer = AddJob(cs, 0, intTerminal, intImage:=1)
-        Assert.Equal("S,0", Run(intJob))
+        Assert.Equal("S,0", RunJob(cs, intJob))
         Assert.Equal(bytImage, File.ReadAllBytes(Path.Combine(ftp.Root, "picture.jpg")))
     End Sub
 
@@ -107,7 +100,7 @@ Public Class FtpTests
         Sql(cs, "insert into NVImages (Name, Image, NVSequenceID, SequenceOrder) values ('b', @p0, 1, 2)", Jpeg(Color.Blue))
         Sql(cs, "insert into NVImages (Name, Image, NVSequenceID, SequenceOrder) values ('a', @p0, 1, 1)", Jpeg(Color.Green))
         Dim intJob As Integer = AddJob(cs, 6, intTerminal, intSequence:=1, strXML:="<parameter interval=""8"" />")
-        Assert.Equal("S,0", Run(intJob))
+        Assert.Equal("S,0", RunJob(cs, intJob))
         Assert.Equal("<parameter interval=""8"" />", File.ReadAllText(Path.Combine(ftp.Root, "parameter.xml")))
         Assert.Equal(Jpeg(Color.Green), File.ReadAllBytes(Path.Combine(ftp.Root, "picture01.jpg")))
         Assert.Equal(Jpeg(Color.Blue), File.ReadAllBytes(Path.Combine(ftp.Root, "picture02.jpg")))
@@ -119,12 +112,12 @@ Public Class FtpTests
         File.WriteAllBytes(strMovie, {1, 2, 3, 4})
         Sql(cs, "insert into NVMovies (Name, Local, PhysicalPath, FileHash) values ('clip.mp4', 1, @p0, 'h1')", strMovie)
         Dim intJob As Integer = AddJob(cs, 9, intTerminal, intMovie:=1, strXML:="<mplayer play=""1"" />")
-        Assert.Equal("S,0", Run(intJob))
+        Assert.Equal("S,0", RunJob(cs, intJob))
         Assert.Equal(New Byte() {1, 2, 3, 4}, File.ReadAllBytes(Path.Combine(ftp.Root, "movie", "movie1.mp4")))
         Assert.Equal("<mplayer play=""1"" />", File.ReadAllText(Path.Combine(ftp.Root, "mplayer.xml")))
 
         Dim intStop As Integer = AddJob(cs, 11, intTerminal, intMovie:=1, strXML:="<mplayer play=""0"" />")
-        Assert.Equal("gone", Run(intStop))
+        Assert.Equal("gone", RunJob(cs, intStop))
         Assert.Equal("<mplayer play=""0"" />", File.ReadAllText(Path.Combine(ftp.Root, "mplayer.xml")))
         Assert.Empty(Directory.GetFiles(Path.Combine(ftp.Root, "movie")))
         Assert.False(File.Exists(strMovie))
@@ -136,7 +129,7 @@ Public Class FtpTests
         Sql(cs, "update NVTerminal set IP_Add = '127.0.0.1:1'")
         Sql(cs, "insert into NVImages (Name, Image) values ('p', @p0)", Jpeg(Color.Red))
         Dim intJob As Integer = AddJob(cs, 0, intTerminal, intImage:=1)
-        Assert.Equal("N,1", Run(intJob))
+        Assert.Equal("N,1", RunJob(cs, intJob))
         Assert.Equal(3, Sql(cs, "select Status from NVTerminal where ID = @p0", intTerminal))
 
         ' With the connector's Retries at 2 the second failure is final (SF), and the job thread's log line reaches the window.
@@ -173,10 +166,7 @@ Public Class ActiveFtpTests
         Sql(cs, "insert into NVSequences (ImageCount, Interval, NVTerminalID) values (1, 8, @p0)", intTerminal)
         Sql(cs, "insert into NVImages (Name, Image, NVSequenceID, SequenceOrder) values ('a', @p0, 1, 1)", Jpeg(Color.Green))
         Dim intJob As Integer = AddJob(cs, 6, intTerminal, intSequence:=1, strXML:="<parameter interval=""8"" />")
-        Using f = StartForm(cs)
-            Tick(f)
-            Assert.Equal("S,0", WaitJob(cs, intJob))
-        End Using
+        Assert.Equal("S,0", RunJob(cs, intJob))
         Assert.Equal("<parameter interval=""8"" />", File.ReadAllText(Path.Combine(ftp.Root, "parameter.xml")))
     End Sub
 End Class

@@ -92,6 +92,14 @@ Public Module Helpers
         Return If(Sql(cs, "select Status + ',' + convert(varchar, Counter) from NVFTPUpload where ID = @p0", intJob), "gone")
     End Function
 
+    ''' <summary>One upload tick of a connector started on cs, then the job's result as WaitJob gives it.</summary>
+    Public Function RunJob(ByVal cs As String, ByVal intJob As Integer) As String
+        Using f = StartForm(cs)
+            Tick(f)
+            Return WaitJob(cs, intJob)
+        End Using
+    End Function
+
     ''' <summary>An HTTP GET on another thread while this one pumps the window's messages (the web server logs through Invoke).</summary>
     Public Function Fetch(ByVal strUrl As String) As String
         Dim t = Threading.Tasks.Task.Run(Function() New Net.WebClient().DownloadString(strUrl))
