@@ -226,10 +226,9 @@ Public Class frmEventDetails
 
                     Using readerNVInfo As SqlClient.SqlDataReader = commandNVInfo.ExecuteReader()
 
-                        ' No row leaves every control unchanged. An empty text column also leaves
-                        ' its box as it was, so switching events through cboDailyEvents can keep
-                        ' text from the previous event. The logos are cleared before loading and
-                        ' so never carry over.
+                        ' No row leaves every control unchanged. The text boxes and logos are
+                        ' cleared before loading, so switching events through cboDailyEvents
+                        ' carries nothing over from the previous event.
                         If readerNVInfo.Read() Then
 
                             ' room info
@@ -264,6 +263,13 @@ Public Class frmEventDetails
                             cdePublicPreStart.Value = DateAdd(DateInterval.Minute, -CDbl(cboPublicPreStart.Text), CDate(dtpEventDateFrom.Text & " " & cdeEventTimeFrom.Text))
 
                             ' get display text details
+                            txtRDText1.Text = ""
+                            txtRDText2.Text = ""
+                            txtRDText3.Text = ""
+                            txtPDText1.Text = ""
+                            txtPDText2.Text = ""
+                            txtPDText3.Text = ""
+                            TxtBRemark.Text = ""
                             If readerNVInfo("RoomDisplayText").ToString <> "" Then
                                 txtRDText1.Text = readerNVInfo("RoomDisplayText").ToString
                             End If
@@ -1444,10 +1450,10 @@ Public Class frmEventDetails
         ' FillForm do not cascade, and setting cdePreStart here does not feed back through
         ' cdePreStart_TextChanged.
         If cboPreStart.Focused Or cdeEventTimeFrom.Focused Then
-            If IsDate(dtpEventDateFrom.Text & " " & cdeEventTimeFrom.Text) Then
+            If IsNumeric(cboPreStart.Text) AndAlso IsDate(dtpEventDateFrom.Text & " " & cdeEventTimeFrom.Text) Then
                 cdePreStart.Value = DateAdd(DateInterval.Minute, -CDbl(cboPreStart.Text), CDate(dtpEventDateFrom.Text & " " & cdeEventTimeFrom.Text))
             End If
-            If IsDate(dtpEventDateFrom.Text & " " & cdeEventTimeFrom.Text) Then
+            If IsNumeric(cboPublicPreStart.Text) AndAlso IsDate(dtpEventDateFrom.Text & " " & cdeEventTimeFrom.Text) Then
                 cdePublicPreStart.Value = DateAdd(DateInterval.Minute, -CDbl(cboPublicPreStart.Text), CDate(dtpEventDateFrom.Text & " " & cdeEventTimeFrom.Text))
             End If
         End If
@@ -1455,7 +1461,7 @@ Public Class frmEventDetails
 
     Private Sub cboPreStart_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cboPreStart.TextChanged
         If cboPreStart.Focused Or cdeEventTimeFrom.Focused Then
-            If IsDate(dtpEventDateFrom.Text & " " & cdeEventTimeFrom.Text) Then
+            If IsNumeric(cboPreStart.Text) AndAlso IsDate(dtpEventDateFrom.Text & " " & cdeEventTimeFrom.Text) Then
                 cdePreStart.Value = DateAdd(DateInterval.Minute, -CDbl(cboPreStart.Text), CDate(dtpEventDateFrom.Text & " " & cdeEventTimeFrom.Text))
             End If
         End If
@@ -1463,7 +1469,7 @@ Public Class frmEventDetails
 
     Private Sub cboPublicPreStart_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cboPublicPreStart.TextChanged
         If cboPublicPreStart.Focused Then
-            If IsDate(dtpEventDateFrom.Text & " " & cdeEventTimeFrom.Text) Then
+            If IsNumeric(cboPublicPreStart.Text) AndAlso IsDate(dtpEventDateFrom.Text & " " & cdeEventTimeFrom.Text) Then
                 cdePublicPreStart.Value = DateAdd(DateInterval.Minute, -CDbl(cboPublicPreStart.Text), CDate(dtpEventDateFrom.Text & " " & cdeEventTimeFrom.Text))
             End If
         End If
@@ -1493,7 +1499,7 @@ Public Class frmEventDetails
     ''' </summary>
     Private Sub cdePublicPreStart_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cdePublicPreStart.TextChanged
         If cdePublicPreStart.Focused Then
-            If IsDate(dtpEventDateFrom.Text & " " & cdeEventTimeFrom.Text) Then
+            If IsDate(dtpEventDateFrom.Text & " " & cdePublicPreStart.Text) Then
                 cboPublicPreStart.Text = DateDiff(DateInterval.Minute, CDate(dtpEventDateFrom.Text & " " & cdePublicPreStart.Text), CDate(dtpEventDateFrom.Text & " " & cdeEventTimeFrom.Text)).ToString
             End If
         End If

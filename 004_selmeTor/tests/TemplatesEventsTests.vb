@@ -396,7 +396,7 @@ Public Class TemplatesEventsTests
                                       "PublicDatetime_From, PublicDatetime_To, RoomDisplayText) values (@p0, @p3, @p1, @p2, @p1, @p2, @p1, @p2, 'Draft')",
                                       intRoom, Today.AddHours(10), Today.AddHours(11), intTemplate)
         Dim intBare As Integer = Insert("insert into NVInfoBoard (NVRoomID, Datetime_From, Datetime_To, EventDtTime_From, EventDtTime_To, " &
-                                        "PublicDatetime_From, PublicDatetime_To, RoomDisplayText) values (@p0, @p1, @p2, @p1, @p2, @p1, @p2, 'Bare')",
+                                        "PublicDatetime_From, PublicDatetime_To, RoomDisplayText, Description) values (@p0, @p1, @p2, @p1, @p2, @p1, @p2, 'Bare', 'Side door')",
                                         intRoom, Today.AddHours(17), Today.AddHours(18))
         Dim frm As frmEventOverview = Open(Of frmEventOverview)()
         ' Double-clicked booking: its text and start edited, saved.
@@ -404,13 +404,22 @@ Public Class TemplatesEventsTests
                                                 Dim det As frmEventDetails = CType(d, frmEventDetails)
                                                 Assert.Equal("Draft", det.txtRDText1.Text)
                                                 det.txtRDText1.Text = "Budget review"
+                                                ' Both lead-in combos cleared and typed anew, and a public clock time typed digit by digit.
+                                                For Each cbo As ComboBox In {det.cboPreStart, det.cboPublicPreStart}
+                                                    cbo.Focus()
+                                                    cbo.Text = ""
+                                                    cbo.Text = "20"
+                                                Next
+                                                det.cdePublicPreStart.Focus()
+                                                det.cdePublicPreStart.Text = "0"
+                                                det.cdePublicPreStart.Text = "09:30"
                                                 det.cdeEventTimeFrom.Value = Today.AddHours(9)
                                                 Press(det.btnSave)
                                                 det.Close()
                                             End Sub)
         Dim sel As Func(Of Object(), String()) = Function(r) r.Select(Function(o) o.ToString()).ToArray()
-        Assert.Equal({intRoom.ToString(), Today.AddHours(9).ToString(), Today.AddHours(11).ToString(), "Budget review"},
-                     sel(Rows("select NVRoomID, EventDtTime_From, EventDtTime_To, RoomDisplayText from NVInfoBoard where ID = @p0", intID).Single()))
+        Assert.Equal({intRoom.ToString(), Today.AddHours(9).ToString(), Today.AddHours(11).ToString(), "Budget review", Today.AddMinutes(520).ToString(), Today.AddHours(8.5).ToString()},
+                     sel(Rows("select NVRoomID, EventDtTime_From, EventDtTime_To, RoomDisplayText, Datetime_From, PublicDatetime_From from NVInfoBoard where ID = @p0", intID).Single()))
 
         ' The booking selected, then Copy: moved to 14:00 - 15:00 and saved as a new row.
         Dim g As C1.Win.C1FlexGrid.C1FlexGrid = frm.GridActivity
@@ -435,9 +444,13 @@ Public Class TemplatesEventsTests
                                                 Assert.Equal(0, det.cboTemplateSelect.SelectedIndex)
                                                 det.txtRDText1.Text = "Bare 2"
                                                 Press(det.btnSave)
+                                                ' Then the copy, picked from the day's events: this booking's remark does not carry over to it.
+                                                det.cboDailyEvents.SelectedIndex = 1
+                                                Press(det.btnSave)
                                                 det.Close()
                                             End Sub)
         Assert.Equal("Bare 2", Scalar("select RoomDisplayText from NVInfoBoard where ID = @p0", intBare))
+        Assert.Equal("", Scalar("select Description from NVInfoBoard where ID <> @p0 and ID <> @p1", intID, intBare).ToString())
         Assert.Equal({"Event Details", "Event Details", "Event Details"}, lstDialogs)
     End Sub
 
