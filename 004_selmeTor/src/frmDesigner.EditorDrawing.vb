@@ -157,11 +157,11 @@ Partial Public Class frmDesigner
         intTemplateID = AddTemplate()
     End Sub
 
-    Private Sub EditAllTemplate(ByVal TemplateID As Integer)
+    Private Function EditAllTemplate(ByVal TemplateID As Integer) As Boolean
 
-        UpdateTemplate(TemplateID)
+        Return UpdateTemplate(TemplateID)
 
-    End Sub
+    End Function
 
     ''' <summary>
     ''' Inserts one NVTemplate row and returns its new id. Errors are logged and shown, and the

@@ -553,6 +553,7 @@ Partial Public Class frmDesigner
             If Not IsValidForm() Then Exit Sub
 
             Try
+                Dim bolSaved As Boolean = True
                 SaveCustomColors()
 
                 p.Show("Updating ....")
@@ -564,7 +565,7 @@ Partial Public Class frmDesigner
 
                 p.Show("Design Save")           ' show wait form
                 If intTemplateID > 0 And Mode = "Update" Then
-                    EditAllTemplate(intTemplateID)
+                    bolSaved = EditAllTemplate(intTemplateID)
                 Else
                     AddAllTemplate()
                     If intTemplateID = 0 Then Exit Sub
@@ -578,8 +579,9 @@ Partial Public Class frmDesigner
                 p.Show("Text Save")                 ' show wait form
                 AddTemplateText(intTemplateID)
 
-                ' reset changes flags
-                FormChangedComponent1.ResetDirtyFlags()
+                ' reset changes flags, unless the template row failed to update: the form then
+                ' keeps its edits marked as unsaved
+                If bolSaved Then FormChangedComponent1.ResetDirtyFlags()
             Catch ex As Exception
                 MsgBox("Save Fail", MsgBoxStyle.Information, "Error")
             End Try

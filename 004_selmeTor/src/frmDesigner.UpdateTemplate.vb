@@ -13,9 +13,9 @@ Partial Public Class frmDesigner
     ''' <summary>
     ''' Saves the current designer state over the existing NVTemplate row with this ID. It writes
     ''' the background, the serialized text objects, the row and group settings, and the XML
-    ''' description in one UPDATE.
+    ''' description in one UPDATE. Returns False, after showing the error, when the update failed.
     ''' </summary>
-    Private Sub UpdateTemplate(ByVal TemplateID As Integer)
+    Private Function UpdateTemplate(ByVal TemplateID As Integer) As Boolean
         Try
             Dim sqlString As String
             Dim arrImage As Byte()
@@ -170,12 +170,13 @@ Partial Public Class frmDesigner
                     End With
                 End Using
             End Using
+            Return True
         Catch ex As Exception
             Console.WriteLine(ex.ToString)
             frmMain.LogMessage("ERROR > " & ex.ToString)
             MsgBox(ex.Message, MsgBoxStyle.Critical, "General Error")
         End Try
-    End Sub
+    End Function
     ''' <summary>
     ''' Builds the XML description of the template. It has Parameters (every public field of
     ''' TemplateParameter), Screen (the background), an optional Pictures section and an

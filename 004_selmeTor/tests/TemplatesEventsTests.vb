@@ -300,13 +300,21 @@ Public Class TemplatesEventsTests
                              des.txtName.Text = "Bare"
                              des.radScreenImage.Checked = True
                              Press(des.btnSave)
+                             ' Saved with a gradient, then renamed and saved again without the picture: the failed update keeps
+                             ' the rename unsaved, so closing asks first.
+                             des.radScreenGradient.Checked = True
+                             Press(des.btnSave)
+                             des.txtName.Text = "Bare 2"
+                             des.radScreenImage.Checked = True
+                             Press(des.btnSave)
                              Press(des.btnExit)
                          End Sub)
         Press(frm.btnAdd)
         Assert.Equal({20, 250}, {recPicture.Left, recPicture.Right})
         Assert.Equal({"Picture (2)", "Picture (3)"}, lstNames)
         Assert.Contains(lstDialogs, Function(s) s.StartsWith("General Error"))
-        Assert.Equal(0, CInt(Scalar("select count(*) from NVTempPic")))
+        Assert.Equal(0, CInt(Scalar("select count(*) from NVTempPic where NVTemplateID = 0")))
+        Assert.Equal("Discard changes?: Do you really want to discard your changes?", lstDialogs.Last())
     End Sub
 
 #End Region
