@@ -172,8 +172,8 @@ Namespace viewMAXEvent
         End Function
 
         ''' <summary>
-        ''' Sets 'PA' on this terminal's tasks whose start, compared as style 113 text, is not after
-        ''' now, except those in 'EX' or 'S'.
+        ''' Sets 'PA' on this terminal's tasks whose start is not after now, except those in 'EX' or
+        ''' 'S'.
         ''' </summary>
         Public Shared Sub PauseAllTasks(ByVal viewMAXModule As String, ByVal strDBConnection As String, ByVal intTerminalID As Integer)
             Try
